@@ -1,0 +1,4 @@
+Partial Class frmOtherType13
+    Inherits DevComponents.DotNetBar.OfficeForm
+
+End Class

@@ -1,0 +1,402 @@
+Option Strict Off
+Option Explicit On
+
+Imports pelnodexModCommon.modCommon
+Imports pelnodexModComRecord.modComRecord
+Imports milaVia.modOtherConversion
+Imports milaVia.modOtherStructure
+
+Partial Public Class frmOtherType3
+    Inherits DevComponents.DotNetBar.OfficeForm
+
+    Private Sub mcConvHotkey(ByVal msCon As SqlClient.SqlConnection)
+        Dim hkR As mcRecord = New mcRecord
+        Dim mceR As mceRecord = New mceRecord
+
+        Dim mcKey As String
+        Dim tbl As DataTable = Nothing
+        Dim tbl1 As DataTable = Nothing
+        Dim SQL As String
+        Dim mcCnt As Integer, mcCnt1 As Integer
+        Dim cnt As Integer = 0
+
+        motherForm.barSub.Value = 0
+        motherForm.lblInfoMain.Text = ""
+        motherForm.lblInfoSub.Text = ""
+
+        SQL = " SELECT * FROM " & tblR.hotkeyTbl & " "
+        SQL = SQL & " ORDER BY hotkey_gubun ASC, hotkey_cnt ASC, hotkey_key ASC "
+        tbl = MSSQL_SELECT(msCon, SQL, "")
+        If tbl.Rows.Count < 1 Then
+            MsgBox("변환할 묶음이 없습니다.!!", MsgBoxStyle.Information, "예 시 상 사 (주)")
+            tbl = Nothing
+            Exit Sub
+        End If
+        mcCnt = tbl.Rows.Count
+        mcCnt1 = 0
+        For Each mcRow As DataRow In tbl.Rows
+            System.Windows.Forms.Application.DoEvents()
+
+            mcCnt1 = mcCnt1 + 1
+
+            Dim hkDept As String = Trim(mcRow("hotkey_dept") & "")
+            Dim hkKey As Integer = mcRow("hotkey_key")
+            Dim hkCode As String = Trim(mcRow("hotkey_code") & "")
+            Dim hkGubun As String = Trim(mcRow("hotkey_gubun") & "")
+            Dim hkCnt As Integer = mcRow("hotkey_cnt")
+
+            ' Bundle code is "H", the key padded to 3 digits, "_", and the count padded to 3
+            ' digits; key 7 with count 12 gives "H007_012". A null key or count makes the Integer
+            ' assignments above raise an error.
+            mcKey = "H" & Format(hkKey, "000") & "_" & Format(hkCnt, "000")
+
+            hkR.Initialize()
+            hkR.Code = mcKey
+            hkR.Jinchal = "00"
+            hkR.HmCode = "99"
+            hkR.Myung = GetStr(Trim(mcRow("hotkey_name") & ""), 0)
+            hkR.grpCheck = "0"
+
+            motherForm.lblInfoSub.Text = "묶음코드변환 (" & mcCnt1 & "/" & mcCnt & ")  => 묶음코드:" & hkR.Code & " 묶음명칭:" & hkR.Myung
+
+            ' Gubun "0" is a one-drug bundle: the header plus a single item with Dup 1, built from
+            ' the bundle row's own code. Any other gubun takes its items from the detail table.
+            Select Case Trim(hkGubun)
+                Case "0"
+                    mcTableInsert(hkR)
+
+                    mceR.Initialize()
+                    mceR.Code = hkR.Code
+                    mceR.Dup = 1
+                    mceR.Index = "B"
+                    mceR.ysCode = skCodeSlice(hkCode)
+                    mceR.Gupyeo = ""
+                    mceR.ilto = 0
+                    mceR.chongto = 0
+                    mceR.Haesu = 0
+                    mceR.Yongbup = ""
+                    mceTableInsert(mceR)
+
+                Case Else
+                    cnt = 0
+                    SQL = " SELECT * FROM " & tblR.hotkeysTbl & " "
+                    SQL = SQL & " WHERE hotkeys_dept = " & hkDept & " "
+                    SQL = SQL & " AND hotkeys_key = " & hkKey & " "
+                    SQL = SQL & " AND hotkeys_code = '" & Replace(hkCode, "'", "''") & "' "
+                    ' Only detail rows whose end date is 99991231 are read.
+                    SQL = SQL & " AND hotkeys_edate = '99991231' "
+                    SQL = SQL & " ORDER BY hotkeys_cnt ASC "
+                    tbl1 = MSSQL_SELECT(msCon, SQL, "")
+                    ' With no such rows neither the header nor any items are written, so that
+                    ' bundle is left out entirely.
+                    If tbl1.Rows.Count < 1 Then
+                        tbl1 = Nothing
+                    Else
+                        ' The header is written before its items, which are numbered 1, 2, 3… in
+                        ' hotkeys_cnt order.
+                        mcTableInsert(hkR)
+
+                        For Each his1Row As DataRow In tbl1.Rows
+                            System.Windows.Forms.Application.DoEvents()
+
+                            Dim hksGubun As String = Trim(his1Row("hotkeys_gubun") & "")
+                            Dim hksMomu As String = Trim(his1Row("hotkeys_momu") & "")        'HIS묶음 약품코드
+
+                            cnt = cnt + 1
+                            ' mceR is shared by every item, so it is re-initialized here to keep
+                            ' values such as Chamgo from carrying over to the next row.
+                            mceR.Initialize()
+                            mceR.Code = hkR.Code
+                            mceR.Dup = cnt
+
+                            Select Case Trim(hksGubun)
+                                Case "0"
+                                    mceR.Index = "B"
+                                    mceR.ysCode = skCodeSlice(hksMomu)
+                                    mceR.Gupyeo = ""
+                                    mceR.ilto = 0
+                                    mceR.chongto = 0
+                                    mceR.Haesu = 0
+                                    mceR.Yongbup = ""
+                                ' Gubun "8" is a text line: it has no drug code and the detail
+                                ' name goes into Chamgo.
+                                Case "8"
+                                    mceR.Index = "A"
+                                    mceR.ysCode = ""
+                                    mceR.Chamgo = GetStr(Trim(his1Row("hotkeys_name") & ""), 0)
+                                    mceR.Gupyeo = ""
+                                    mceR.ilto = 0
+                                    mceR.chongto = 0
+                                    mceR.Haesu = 0
+                                    mceR.Yongbup = ""
+                                Case Else
+                                    mceR.Index = "A"
+                                    mceR.ysCode = brainYscodeSeek(hksMomu)
+                                    ' Dosage, days and times default to 1 and keep that value when
+                                    ' the source is blank or not numeric.
+                                    mceR.ilto = "1"
+                                    If IsNumeric(Trim(his1Row("hotkeys_dosage") & "")) Then
+                                        mceR.ilto = CSng(Trim(his1Row("hotkeys_dosage") & ""))
+                                    End If
+                                    mceR.chongto = "1"
+                                    If IsNumeric(Trim(his1Row("hotkeys_day") & "")) Then
+                                        ' Int drops the fraction, so "3.7" days becomes 3 and
+                                        ' "0.5" becomes 0, which the check below turns back into
+                                        ' 1.
+                                        mceR.chongto = Int(Trim(his1Row("hotkeys_day") & ""))
+                                    End If
+                                    mceR.Haesu = "1"
+                                    If IsNumeric(Trim(his1Row("hotkeys_times") & "")) Then
+                                        mceR.Haesu = Int(Trim(his1Row("hotkeys_times") & ""))
+                                    End If
+                                    ' A zero from the source is also replaced by 1, so all three
+                                    ' values are at least 1 when stored.
+                                    If Val(mceR.ilto) = 0 Then mceR.ilto = 1
+                                    If Val(mceR.Haesu) = 0 Then mceR.Haesu = 1
+                                    If Val(mceR.chongto) = 0 Then mceR.chongto = 1
+
+                                    Dim hksBigup As String = Trim(his1Row("hotkeys_bigub") & "")
+                                    Select Case Trim(hksBigup)
+                                        Case "1"    '조제
+                                            mceR.Gupyeo = "2"
+                                        Case "2"    '주사
+                                            mceR.Gupyeo = "3"
+                                        ' Any other bigub leaves Gupyeo at whatever Initialize
+                                        ' set.
+                                        Case Else
+                                    End Select
+                                    mceR.Yongbup = GetStr(Trim(his1Row("hotkeys_usag") & ""), 0)
+                            End Select
+
+                            mceTableInsert(mceR)
+                        Next
+                        tbl1 = Nothing
+                    End If
+            End Select
+
+            With motherForm
+                ' Percent done, rounded by CLng; row 3 of 8 gives 37.5, which rounds to 38.
+                .barSub.Value = CLng((mcCnt1 / mcCnt) * 100)
+                .barSub.Text = .barSub.Value & " %"
+            End With
+        Next
+        tbl = Nothing
+    End Sub
+
+    Private Sub YongbupConv(ByVal msCon As SqlClient.SqlConnection)
+        Dim brR As brRecord = New brRecord
+        Dim tbl As DataTable = Nothing
+        Dim SQL As String
+        Dim usagKey As String, saveUsagCode As String = ""
+        Dim brcode As String = "", edilevel As String, mCode As String = ""
+        Dim allCnt As Long, Cnt As Long
+
+        Call TableExist(myCon, "", WSREC.DBDir, "br", True)
+
+        SQL = " SELECT * From " & tblR.usagTbl & " "
+        SQL = SQL & " ORDER BY usag_gubun1 ASC, usag_key ASC "
+        tbl = MSSQL_SELECT(msCon, SQL, "")
+        If tbl.Rows.Count < 1 Then
+            tbl = Nothing
+            MsgBox("용법자료가 없습니다.!!", MsgBoxStyle.Information, "예 시 상 사 (주)")
+            Exit Sub
+        End If
+
+        ' The old 04/13/14 codes are deleted only after the source is known to have rows, so an
+        ' empty source keeps the existing data.
+        SQL = " DELETE FROM br "
+        SQL = SQL & " WHERE LEFT(br_code, 2) = '04' "
+        SQL = SQL & " OR LEFT(br_code, 2) = '13' "
+        SQL = SQL & " OR LEFT(br_code, 2) = '14' "
+        Call My_EXECUTE(myCon, SQL, WSREC.DBDir)
+
+        allCnt = tbl.Rows.Count
+        Cnt = 0
+        For Each usgRow As DataRow In tbl.Rows
+            System.Windows.Forms.Application.DoEvents()
+
+            Cnt = Cnt + 1
+
+            usagKey = Trim(usgRow("usag_key") & "")
+            edilevel = Trim(usgRow("usag_gubun1") & "")
+            mCode = Trim(usgRow("usag_connect") & "")
+            saveUsagCode = ""
+
+            ' Level 1 maps to prefix 13, level 2 to 04 and level 3 to 14; rows with any other
+            ' level are skipped. Levels 1 and 2 jump past the connect-code mapping, so their mCode
+            ' stays "".
+            Select Case Trim(edilevel)
+                Case "1"
+                    brcode = "13"
+                    GoTo nextStep
+                Case "2"
+                    brcode = "04"
+                    GoTo nextStep
+                Case "3"
+                    brcode = "14"
+                Case Else
+                    Continue For
+            End Select
+
+            Select Case UCase(mCode)
+                Case "KK010"
+                    saveUsagCode = "10"
+                Case "KK020"
+                    saveUsagCode = "20"
+                Case "KK051"
+                    saveUsagCode = "30"
+                Case "KK052"
+                    saveUsagCode = "31"
+                Case "KK053"
+                    saveUsagCode = "32"
+                Case "KK054"
+                    saveUsagCode = "41"
+                Case Else
+                    saveUsagCode = "50"
+            End Select
+
+nextStep:
+            ' The stored code is the prefix plus the source key; level 3 with key "5" gives "145".
+            mCode = brcode & usagKey
+            brR.Initialize()
+            brR.Code = mCode
+            brR.Myung = GetStr(Trim(usgRow("usag_name") & ""), 0)
+            brR.Toyak = "00000"
+            brR.mCode = saveUsagCode
+
+            motherForm.lblInfoSub.Text = "용법자료 변환 => 용법코드:" & mCode & " 용법내용:" & brR.Myung
+            brTableInsert(brR)
+
+            ' A level-1 usage is stored twice, under 13 and again under 04; key "5" gives "135"
+            ' and "045".
+            If Trim(brcode) = "13" Then
+                brcode = "04"
+                brR.Code = brcode & usagKey
+                brTableInsert(brR)
+            End If
+
+            With motherForm
+                .barSub.Value = CLng((Cnt / allCnt) * 100)
+                .barSub.Text = .barSub.Value & " %"
+            End With
+        Next
+
+        MsgBox("용법변환이 완료되었습니다.!!!", MsgBoxStyle.Information, "예 시 상 사 (주)")
+    End Sub
+
+    Private Sub yakSugaConvH(ByVal msCon As SqlClient.SqlConnection)
+
+    End Sub
+
+    Private Function hyCodeSeek(ByVal msCon As SqlClient.SqlConnection, ByVal hyMyung As String) As String
+        Dim SQL As String
+        Dim tbl As DataTable = Nothing
+
+        hyCodeSeek = ""
+
+        SQL = " SELECT * FROM baspoint "
+        SQL = SQL & " WHERE pointname = '" & Replace(hyMyung, "'", "''") & "' "
+        tbl = MSSQL_SELECT(msCon, SQL, "")
+        If tbl.Rows.Count < 1 Then
+            hyCodeSeek = ""
+        Else
+            hyCodeSeek = Trim(tbl.Rows(0).Item("edicode") & "")
+        End If
+        tbl = Nothing
+    End Function
+
+    Private Sub bsBaseAdd(ByVal Dong As String)
+        Dim bsbR As bsBaseRecord = New bsBaseRecord
+
+        bsbR.Index = "0"
+        bsbR.Station = Dong
+        bsbR.Dup = 0
+        bsbR.Ward = ""
+        ' The ward name is the ward code's first character plus "병동"; "300" gives "3병동".
+        bsbR.stationName = Strings.Left(Dong, 1) & "병동"
+        bsbR.wardName = ""
+        bsbR.Etc1 = ""
+        bsbR.Etc2 = ""
+        bsbR.Etc3 = ""
+        bsBaseTableInsert(bsbR)
+    End Sub
+
+    Private Sub bsConv(ByVal msCon As SqlClient.SqlConnection)
+        Dim tbl As DataTable = Nothing
+        Dim SQL As String
+        Dim allCnt As Integer, cnt As Integer
+        Dim bsR As bsRecord = New bsRecord
+        Dim fromDong As String = ""
+        Dim Sql1 As String = ""
+
+        motherForm.barSub.Value = 0
+        motherForm.lblInfoMain.Text = ""
+        motherForm.lblInfoSub.Text = ""
+
+        Call TableExist(myCon, "", WSREC.DBDir, "bs", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "bsbase", True)
+
+        SQL = " SELECT bedm_room, COUNT(bedm_key) AS bed FROM " & tblR.bedmTbl & " "
+        SQL = SQL & " GROUP BY bedm_room "
+        SQL = SQL & " ORDER BY bedm_room ASC "
+        tbl = MSSQL_SELECT(msCon, SQL, "")
+        If tbl.Rows.Count < 1 Then
+            MsgBox("병실 자료가 없습니다.!!", MsgBoxStyle.Information, "예 시 상 사 (주)")
+            tbl = Nothing
+            Exit Sub
+        End If
+
+        ' Existing rooms are cleared only after the source returned rows.
+        Sql1 = " DELETE FROM bs "
+        Call My_EXECUTE(myCon, Sql1, WSREC.DBDir)
+
+        allCnt = tbl.Rows.Count
+        cnt = 0
+        For Each bsRow As DataRow In tbl.Rows
+            System.Windows.Forms.Application.DoEvents()
+
+            cnt = cnt + 1
+
+            bsR.Initialize()
+            ' The ward is the numeric value of the room's first character followed by "00". Room
+            ' "305" belongs to ward "300", and a room that starts with a non-digit goes to "000".
+            bsR.Dong = Val(Strings.Left(Trim(bsRow("bedm_room") & ""), 1)) & "00"
+            bsR.Sil = Trim(bsRow("bedm_room") & "")
+            If IsNumeric(bsR.Sil) Then
+                ' Numeric room numbers are padded to 4 digits, so "305" becomes "0305". Other room
+                ' numbers are stored as read.
+                bsR.Sil = Format(Val(bsR.Sil), "0000")
+            End If
+            bsR.Bed = CInt(Val(Trim(bsRow("bed") & "")))
+            bsR.Symd = "19950101"
+            bsR.Eymd = "99991231"
+            bsR.Sex = ""
+            bsR.Chamgo = ""
+            bsR.Username = ""
+            bsR.Gubun = ""
+            bsR.Yewe = ""
+            bsR.ysCode = ""
+            bsR.Etc1 = ""
+            bsR.Etc2 = ""
+            bsR.Etc3 = ""
+
+            motherForm.lblInfoSub.Text = "병실자료 변환 (" & cnt & "/" & allCnt & ") => 병동:" & bsR.Dong & " 병실:" & bsR.Sil
+
+            ' A ward row is added each time the ward changes from the previous room. Because rooms
+            ' are sorted by bedm_room and the ward comes from the first character, rooms of one
+            ' digit-ward are adjacent and that ward is added once.
+            If Trim(fromDong) <> Trim(bsR.Dong) Then
+                Call bsBaseAdd(bsR.Dong)
+                fromDong = bsR.Dong
+            End If
+            bsTableInsert(bsR)
+
+            With motherForm
+                .barSub.Value = CLng((cnt / allCnt) * 100)
+                .barSub.Text = .barSub.Value & " %"
+            End With
+        Next
+        tbl = Nothing
+        MsgBox("병실변환이 완료되었습니다.!!", MsgBoxStyle.Information, "예 시 상 사 (주)")
+    End Sub
+End Class
