@@ -25,7 +25,7 @@ Partial Public Class clsConnection
         If lLen Then
             ' The buffer holds 260 characters and the API ends the path with a NUL, so everything
             ' from the first Chr(0) on is dropped.
-            AppPath = Left$(temp, InStr(temp, Chr$(0)) - 1)
+            AppPath = Left$(temp, InStr(temp, Chr(0)) - 1)
             TestPath = Dir(AppPath)
             ' A file name starting with "VB" means the process is not this tool's own executable,
             ' so the caller's path is kept. Otherwise only the file name is cut off, e.g.
@@ -169,7 +169,7 @@ ErrTrap:
     End Function
 
 
-    Private Function ClientSetupRead(ByRef appPath As String, ByRef Section As String, ByRef ID As String) As String
+    Public Function ClientSetupRead(ByRef appPath As String, ByRef Section As String, ByRef ID As String) As String
         Dim retLong As Integer
         Dim retVal As New StringBuilder(80)
         Dim IniHeader As String
@@ -177,7 +177,20 @@ ErrTrap:
         IniHeader = appPath + "\SuClient.ini"
         ' Reads SuClient.ini in appPath. The result is at most 79 characters, and a missing key
         ' gives the default " ".
-        retLong = GetPrivateProfileString(Section, ID, " ", retVal, 80, IniHeader)
+        ' A managed read of the same file: section and key compare without case, the value is trimmed.
+        Dim inSection As Boolean = False
+        retVal.Append(" ")
+        If IO.File.Exists(IniHeader) Then
+            For Each line As String In IO.File.ReadAllLines(IniHeader)
+                line = Trim(line)
+                If line.StartsWith("[") Then
+                    inSection = (StrComp(line, "[" & Section & "]", CompareMethod.Text) = 0)
+                ElseIf inSection AndAlso InStr(line, "=") > 0 AndAlso StrComp(Trim(Left(line, InStr(line, "=") - 1)), ID, CompareMethod.Text) = 0 Then
+                    retVal = New StringBuilder(Left(Trim(Mid(line, InStr(line, "=") + 1)), 79))
+                    Exit For
+                End If
+            Next
+        End If
 
         ClientSetupRead = retVal.ToString()
 
@@ -241,8 +254,7 @@ ErrTrap:
 
 
                 ' Defines the connection string, with userid and password.
-                mido = "Provider=MySQLProv;" & _
-                            "Location=" & UserDir & ";" & _
+                mido = "SERVER=" & UserDir & ";" & _
                             "USER ID=" & mid & ";" & _
                             "PASSWORD=" & mPass & ";" & _
                             "PORT=" & Port & ";"

@@ -1,0 +1,102 @@
+Namespace pelnodexModCommon
+
+    Public Module modCommon
+
+        ''' <summary>The program's folder; SuClient.ini is read from here.</summary>
+        Public BasePath As String = ""
+
+        ''' <summary>The one shared connection to the target MariaDB, opened by DbConLoad.</summary>
+        Public myCon As MySqlConnection
+
+        Public WSREC As pelnodexVarSetup.clsVarSetup.SuRec
+
+        ''' <summary>Name of the database server's computer, offered as the source server on the screens.</summary>
+        Public COMNAME As String = ""
+
+        ''' <summary>
+        ''' Reads the setup from SuClient.ini and opens myCon through clsConnection.Connect.
+        ''' Returns False when the server cannot be reached.
+        ''' </summary>
+        Public Function DbConLoad(Optional ByVal showMessage As Boolean = True) As Boolean
+
+            ' The library cannot reference the program, so its clsConnection is made by ProgId.
+            Dim cls As Object = CreateObject("clsConnection_NET.clsConnection")
+
+            Dim server As String = Trim(cls.ClientSetupRead(BasePath, "0002", "101"))
+            If server = "" Then server = "localhost"
+
+            With WSREC
+                .DBDir = Trim(cls.ClientSetupRead(BasePath, "0002", "102"))
+                .JinryoDir = Trim(cls.ClientSetupRead(BasePath, "0002", "103"))
+                .MisDir = Trim(cls.ClientSetupRead(BasePath, "0002", "104"))
+                .DBEtc = Trim(cls.ClientSetupRead(BasePath, "0002", "105"))
+                .Setup237 = Trim(cls.ClientSetupRead(BasePath, "0002", "107"))
+                .JaboPer = Trim(cls.ClientSetupRead(BasePath, "0002", "108"))
+                .IlbanPer = Trim(cls.ClientSetupRead(BasePath, "0002", "109"))
+            End With
+
+            cls.Connect("3", server, WSREC.DBDir)
+            myCon = cls.Con
+
+            If myCon Is Nothing OrElse myCon.State <> ConnectionState.Open Then
+                If showMessage Then
+                    MessageBox.Show("데이터베이스 서버(" & server & ")에 연결할 수 없습니다." & vbCrLf &
+                                    "SuClient.ini의 서버와 포트를 확인하세요.", "milaVia", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End If
+                Return False
+            End If
+
+            myCon.ChangeDatabase(WSREC.DBDir)
+            Return True
+
+        End Function
+
+        ''' <summary>COMNAME: the database server's name from SuClient.ini, else this computer's name.</summary>
+        Public Sub ComNameSeek()
+            Dim cls As Object = CreateObject("clsConnection_NET.clsConnection")
+            COMNAME = Trim(cls.ClientSetupRead(BasePath, "0002", "101"))
+            If COMNAME = "" Then COMNAME = Environment.MachineName
+        End Sub
+
+        ' One clsConnection serves the library's database calls; the library cannot reference the program,
+        ' so it is made by its ProgId.
+        Private mCls As Object
+
+        Friend Function Cls() As Object
+            If mCls Is Nothing Then mCls = CreateObject("clsConnection_NET.clsConnection")
+            Return mCls
+        End Function
+
+        ''' <summary>Runs a query on database dbName (blank: WSREC.DBDir); never Nothing.</summary>
+        Public Function My_SELECT(ByVal con As MySqlConnection, ByVal sql As String, Optional ByVal dbName As String = "") As DataTable
+            If Trim(dbName) = "" Then dbName = WSREC.DBDir
+            Return Cls().DB_SELECT(con, sql, dbName)
+        End Function
+
+        ''' <summary>Runs a statement on database dbName (blank: WSREC.DBDir); returns the rows affected, -1 on error.</summary>
+        Public Function My_EXECUTE(ByVal con As MySqlConnection, ByVal sql As String, Optional ByVal dbName As String = "") As Integer
+            If Trim(dbName) = "" Then dbName = WSREC.DBDir
+            If UCase(con.Database) <> UCase(dbName) Then con.ChangeDatabase(dbName)
+            Try
+                Using cmd As New MySqlCommand(sql, con) With {.CommandTimeout = 600}
+                    Return cmd.ExecuteNonQuery()
+                End Using
+            Catch ex As Exception
+                Cls().ErrLog2(ex.Message & "/ Query => " & sql)
+                Return -1
+            End Try
+        End Function
+
+        ''' <summary>Key of the resident-number encryption, from SuClient.ini.</summary>
+        Private Function EncKey() As String
+            Return Trim(Cls().ClientSetupRead(BasePath, "0002", "110"))
+        End Function
+
+        ''' <summary>An SQL expression (not quoted) that stores value encrypted with MariaDB's AES.</summary>
+        Public Function Encryptsql(ByVal value As String) As String
+            Return "HEX(AES_ENCRYPT('" & MySqlHelper.EscapeString(value & "") & "', '" & MySqlHelper.EscapeString(EncKey()) & "'))"
+        End Function
+
+    End Module
+
+End Namespace

@@ -1,0 +1,28 @@
+#!/usr/bin/env bash
+# Starts what milaVia needs on this machine: MariaDB on 127.0.0.1:3306 with the user and the
+# databases the code names, and the SQL Server stand-in once it is built.
+set -euo pipefail
+cd "$(dirname "$0")/.."
+
+if ! mysqladmin ping >/dev/null 2>&1; then
+  if command -v service >/dev/null && [ -x /etc/init.d/mariadb ]; then
+    service mariadb start >/dev/null
+  else
+    (mysqld_safe >/dev/null 2>&1 &)
+  fi
+  for i in $(seq 1 60); do mysqladmin ping >/dev/null 2>&1 && break; sleep 1; done
+fi
+
+# The user and password that clsConnection.Connect gives; the databases that SuClient.ini and the screens name.
+mysql -uroot <<'SQL'
+CREATE USER IF NOT EXISTS 'csuser'@'localhost' IDENTIFIED BY '<DB_PASSWORD>';
+CREATE USER IF NOT EXISTS 'csuser'@'127.0.0.1' IDENTIFIED BY '<DB_PASSWORD>';
+GRANT ALL PRIVILEGES ON *.* TO 'csuser'@'localhost' WITH GRANT OPTION;
+GRANT ALL PRIVILEGES ON *.* TO 'csuser'@'127.0.0.1' WITH GRANT OPTION;
+CREATE DATABASE IF NOT EXISTS milavia;
+CREATE DATABASE IF NOT EXISTS test;
+CREATE DATABASE IF NOT EXISTS emr;
+CREATE DATABASE IF NOT EXISTS jinryo01;
+CREATE DATABASE IF NOT EXISTS hjinryo01;
+FLUSH PRIVILEGES;
+SQL
