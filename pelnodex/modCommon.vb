@@ -1,6 +1,6 @@
 Namespace pelnodexModCommon
 
-    Public Module modCommon
+    Partial Public Module modCommon
 
         ''' <summary>The program's folder; SuClient.ini is read from here.</summary>
         Public BasePath As String = ""
@@ -85,6 +85,20 @@ Namespace pelnodexModCommon
                 Cls().ErrLog2(ex.Message & "/ Query => " & sql)
                 Return -1
             End Try
+        End Function
+
+        ''' <summary>Runs a query on an open SQL Server connection (the source system), in dbName when one is given.</summary>
+        Public Function MSSQL_SELECT(ByVal con As SqlClient.SqlConnection, ByVal sql As String, Optional ByVal dbName As String = "") As DataTable
+            Dim dt As New DataTable
+            If Trim(dbName) <> "" AndAlso UCase(con.Database) <> UCase(dbName) Then con.ChangeDatabase(dbName)
+            Try
+                Using cmd As New SqlClient.SqlCommand(sql, con) With {.CommandTimeout = 600}
+                    Call New SqlClient.SqlDataAdapter(cmd).Fill(dt)
+                End Using
+            Catch ex As Exception
+                Cls().ErrLog2(ex.Message & "/ Query => " & sql)
+            End Try
+            Return dt
         End Function
 
         ''' <summary>Key of the resident-number encryption, from SuClient.ini.</summary>

@@ -286,9 +286,8 @@ ErrTrap:
     Public Function MSSQLConnection(ByRef MSSQLCon As System.Data.SqlClient.SqlConnection, ByRef ServerIP As String, ByRef DBName As String, ByRef ID As String, ByRef PW As String) As Boolean
 
         Dim mido As String
-        mido = "Provider=SQLOLEDB;" & _
-                    "Data Source= " + ServerIP + ";" & _
-                    "Initial zCatalog=" + DBName + ";" & _
+        mido = "Data Source= " + ServerIP + ";" & _
+                    "Initial Catalog=" + DBName + ";" & _
                     "User Id=" + ID + ";Password=" + PW + ";"
 
         MSSQLCon.ConnectionString = mido
