@@ -15,6 +15,15 @@ Namespace pelnodexVarSetup
             Public IlbanPer As String
         End Structure
 
+        ''' <summary>
+        ''' The setup of one site (WKSREC(saup)), read from the setup table.
+        ''' </summary>
+        Public Structure SpRec
+            Public Yoyangno As String
+            Public SYoyangNo As String
+            Public kSetup11 As String
+        End Structure
+
     End Class
 
 End Namespace

@@ -116,15 +116,15 @@ Namespace pelnodexModComRecord
 
         Public Structure JkRecord
             Public yCode As String
-            Public BoDanga As Double
+            Public BoDanga As String
             Public Ymd As String
             Public Tejang As String
             Public KorMyung As String
             Public BoGasan As String
             Public BoKDanga As String
-            Public ilDanga As Double
+            Public ilDanga As String
             Public boGu As String
-            Public jbDanga As Double
+            Public jbDanga As String
             Public Age As String
             Public AgeDanwi As String
             Public Dur As String
@@ -170,15 +170,15 @@ Namespace pelnodexModComRecord
 
             Public Sub Initialize()
                 yCode = ""
-                BoDanga = 0
+                BoDanga = ""
                 Ymd = ""
                 Tejang = ""
                 KorMyung = ""
                 BoGasan = ""
                 BoKDanga = ""
-                ilDanga = 0
+                ilDanga = ""
                 boGu = ""
-                jbDanga = 0
+                jbDanga = ""
                 Age = ""
                 AgeDanwi = ""
                 Dur = ""

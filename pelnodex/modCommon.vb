@@ -13,6 +13,9 @@ Namespace pelnodexModCommon
         ''' <summary>Name of the database server's computer, offered as the source server on the screens.</summary>
         Public COMNAME As String = ""
 
+        ''' <summary>The user written into the *_username columns of converted rows.</summary>
+        Public USERNAME As String = ""
+
         ''' <summary>
         ''' Reads the setup from SuClient.ini and opens myCon through clsConnection.Connect.
         ''' Returns False when the server cannot be reached.
@@ -109,6 +112,91 @@ Namespace pelnodexModCommon
         ''' <summary>An SQL expression (not quoted) that stores value encrypted with MariaDB's AES.</summary>
         Public Function Encryptsql(ByVal value As String) As String
             Return "HEX(AES_ENCRYPT('" & MySqlHelper.EscapeString(value & "") & "', '" & MySqlHelper.EscapeString(EncKey()) & "'))"
+        End Function
+
+        ''' <summary>
+        ''' An SQL expression that reads back a column written by Encryptsql, followed by "AS aliasName"
+        ''' when an alias is given; also usable in a WHERE clause.
+        ''' </summary>
+        Public Function Decryptsql(ByVal column As String, Optional ByVal aliasName As String = "") As String
+            Decryptsql = "CAST(AES_DECRYPT(UNHEX(" & column & "), '" & MySqlHelper.EscapeString(EncKey()) & "') AS CHAR)"
+            If Trim(aliasName) <> "" Then Decryptsql = Decryptsql & " AS " & aliasName
+        End Function
+
+        ''' <summary>
+        ''' A resident number as the caller holds it, with its encryption type. Values read through
+        ''' Decryptsql are already plain, whatever their row's *_enctype ("Y", the setting 107 that the
+        ''' writers copy there); only "H" marks a value still in the stored form of Encryptsql (the hex
+        ''' text, as in an exported sheet), which MariaDB decrypts here.
+        ''' </summary>
+        Public Function DecryptValue(ByVal value As String, ByVal encType As String) As String
+            If UCase(Trim(encType)) <> "H" Then Return value
+            Using cmd As New MySqlCommand("SELECT CAST(AES_DECRYPT(UNHEX(@value), @key) AS CHAR)", myCon)
+                cmd.Parameters.AddWithValue("@value", Trim(value))
+                cmd.Parameters.AddWithValue("@key", EncKey())
+                Return cmd.ExecuteScalar() & ""
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' Whether table tableName exists in database dbName (blank: WSREC.DBDir). When it does not and
+        ''' createIfMissing is set, clsConnection.TableCreate builds it from its layout for the data area
+        ''' dataDir ("", "jinryo", "history", ...), and the result tells whether it exists now.
+        ''' </summary>
+        Public Function TableExist(ByVal con As MySqlConnection, ByVal dataDir As String, ByVal dbName As String, ByVal tableName As String, Optional ByVal createIfMissing As Boolean = False) As Boolean
+            If Trim(dbName) = "" Then dbName = WSREC.DBDir
+            If TableFound(con, dbName, tableName) Then Return True
+            If Not createIfMissing Then Return False
+            TableCreate(con, dataDir, dbName, tableName)
+            Return TableFound(con, dbName, tableName)
+        End Function
+
+        ' TableCreate makes every name lower case, so the name is compared without case.
+        Private Function TableFound(ByVal con As MySqlConnection, ByVal dbName As String, ByVal tableName As String) As Boolean
+            Using cmd As New MySqlCommand("SELECT COUNT(*) FROM information_schema.TABLES WHERE TABLE_SCHEMA = @db AND LOWER(TABLE_NAME) = LOWER(@tbl)", con)
+                cmd.Parameters.AddWithValue("@db", Trim(dbName))
+                cmd.Parameters.AddWithValue("@tbl", Trim(tableName))
+                Return CInt(cmd.ExecuteScalar()) > 0
+            End Using
+        End Function
+
+        ''' <summary>Creates (or brings up to date) one table through clsConnection.TableCreate.</summary>
+        Public Sub TableCreate(ByVal con As MySqlConnection, ByVal dataDir As String, ByVal dbName As String, ByVal tableName As String)
+            Cls().TableCreate(WSREC, con, dbName, tableName, dataDir)
+        End Sub
+
+        ''' <summary>
+        ''' Runs a statement whose binary values are written ?1, ?2, ... in its text: blobs(0) is ?1, and so on.
+        ''' </summary>
+        Public Sub byteToBlobField(ByVal con As MySqlConnection, ByVal sql As String, ByVal dbName As String, ByVal ParamArray blobs As Byte()())
+            If Trim(dbName) = "" Then dbName = WSREC.DBDir
+            If UCase(con.Database) <> UCase(dbName) Then con.ChangeDatabase(dbName)
+            Try
+                Using cmd As New MySqlCommand(sql, con) With {.CommandTimeout = 600}
+                    For i As Integer = 0 To blobs.Length - 1
+                        cmd.Parameters.Add("?" & (i + 1), MySqlDbType.MediumBlob).Value = If(blobs(i) Is Nothing, CObj(DBNull.Value), blobs(i))
+                    Next
+                    cmd.ExecuteNonQuery()
+                End Using
+            Catch ex As Exception
+                ErrLog2(ex.Message & "/ Query => " & sql)
+            End Try
+        End Sub
+
+        ''' <summary>Appends message to the program's error log (clsConnection.ErrLog2).</summary>
+        Public Sub ErrLog2(ByVal message As String, Optional ByVal flag As Boolean = False)
+            Cls().ErrLog2(message)
+        End Sub
+
+        ''' <summary>The file's bytes, gzip-compressed, for a BLOB column.</summary>
+        Public Function CompressByte(ByVal fileName As String) As Byte()
+            Using packed As New IO.MemoryStream()
+                Using zip As New IO.Compression.GZipStream(packed, IO.Compression.CompressionMode.Compress)
+                    Dim data As Byte() = IO.File.ReadAllBytes(fileName)
+                    zip.Write(data, 0, data.Length)
+                End Using
+                Return packed.ToArray()
+            End Using
         End Function
 
     End Module

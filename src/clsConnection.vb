@@ -196,7 +196,7 @@ ErrTrap:
 
     End Function
 
-    Private Function GetStr(ByRef Myung As String, Optional ByRef StrSize As Short = 0) As String
+    Public Function GetStr(ByRef Myung As String, Optional ByRef StrSize As Short = 0) As String
         ' 이 함수는 주어진 Myung에서 StrSize의 길이만큼의 문자열을 되돌려준다
         ' 만일 StrSize 가 0이거나 생략되었다면 문자열의 길이만큼 되돌려 준다
         ' 만일 문자열 안에 NULL 값이나 작은 따옴표 값이 있다면 아래와 같이 변환

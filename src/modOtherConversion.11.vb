@@ -475,12 +475,6 @@ Partial Module modOtherConversion
 
     End Sub
 
-    Private Function sqlStr(value As Object) As String
-        ' Escapes quotes and backslashes only. The caller must still wrap the result in single
-        ' quotes.
-        Return MySqlHelper.EscapeString(CStr(value) & "")
-    End Function
-
     Private Function sqlName(name As String) As String
         ' Each dot-separated part is quoted on its own, with backticks doubled: "db.kt1" becomes
         ' `db`.`kt1`. A name that itself contains a dot cannot be expressed this way.

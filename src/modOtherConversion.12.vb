@@ -253,10 +253,6 @@ Partial Module modOtherConversion
         End If
     End Sub
 
-    Private Function sqlLiteral(value As String) As String
-        Return MySql.Data.MySqlClient.MySqlHelper.EscapeString(If(value, ""))
-    End Function
-
     Public Function testJuminSeek(bChart As String) As String
         Dim sqlT As String
         Dim testDt As DataTable

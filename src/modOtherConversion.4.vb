@@ -3,15 +3,6 @@ Imports MySql.Data.MySqlClient
 Partial Module modOtherConversion
 
     ''' <summary>
-    ''' Nothing becomes an empty string. Every other value is escaped because the callers wrap it in
-    ''' single quotes inside the statement.
-    ''' </summary>
-    Private Function SqlText(value As Object) As String
-        If value Is Nothing Then Return ""
-        Return MySqlHelper.EscapeString(CStr(value))
-    End Function
-
-    ''' <summary>
     ''' Builds one price-code record from a row. Every jk_ column read below must exist in the row's
     ''' table, or the DataRow indexer throws.
     ''' </summary>

@@ -221,7 +221,7 @@ Partial Module modOtherConversion
         sysString = sysString & " " & jyR.Auto & ", " & jyR.jrAuto & ", '" & jyR.Saup & "', '" & jyR.Weibgu & "', '" & jyR.Chart & "', " &
                                 "'" & jyR.Yuhyung & "', '" & jyR.Jinchal & "', '" & jyR.Dd & "', '" & jyR.Ymd & "', "
         sysString = sysString & " " & jyR.Dup & ", " & jyR.mcAuto & ", '" & jyR.ysCode & "', " &
-                                "'" & SqlStr(jyR.Myung, 0) & "', '" & jyR.Gu & "', '" & jyR.Wecode & "', '" & jyR.hCode & "', " &
+                                "'" & modCommon.SqlStr(jyR.Myung, 0) & "', '" & jyR.Gu & "', '" & jyR.Wecode & "', '" & jyR.hCode & "', " &
                                 "'" & jyR.mCode & "', " & jyR.Danga & ", "
         sysString = sysString & " " & jyR.Jumsu & ", " & jyR.Ilto & ", " & jyR.Haesu & ", " & jyR.Chongto & ", " & jyR.Htoyak & ", " &
                                 "'" & jyR.Yongbup & "', '" & jyR.Simya & "', '" & jyR.Extendcode & "', " & jyR.Gyobu & ", "

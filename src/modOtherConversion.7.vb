@@ -173,8 +173,8 @@ Partial Module modOtherConversion
 
             ddR.Gubun = "A"
             If Trim(jcR.chGubun) <> "1" Then ddR.Gubun = "D"
-            ddR.Code = SqlStr(jcR.spCode, 0)
-            ddR.Myung = SqlStr(jcR.Chamgo, 0)
+            ddR.Code = modCommon.SqlStr(jcR.spCode, 0)
+            ddR.Myung = modCommon.SqlStr(jcR.Chamgo, 0)
             ddR.Ilto = ""
             ddR.Haesu = ""
             ddR.Chongto = ""
@@ -257,16 +257,16 @@ Partial Module modOtherConversion
 
             ddR.Gubun = "B"
             ddR.Code = jyR.ysCode
-            ddR.Myung = SqlStr(jyR.Myung, 0)
+            ddR.Myung = modCommon.SqlStr(jyR.Myung, 0)
             ddR.Ilto = CStr(jyR.Ilto)
             ddR.Haesu = CStr(jyR.Haesu)
             ddR.Chongto = CStr(jyR.Chongto)
-            ddR.Yongbup = SqlStr(jyR.Yongbup, 0)
+            ddR.Yongbup = modCommon.SqlStr(jyR.Yongbup, 0)
             ddR.Gupyeo = jyR.Gu
             ddR.Yewe = jyR.Wecode
             ddR.Gyobu = CStr(jyR.Gyobu)
             ddR.Username = jyR.Username
-            ddR.Chamgo = SqlStr(jyR.Chamgo, 0)
+            ddR.Chamgo = modCommon.SqlStr(jyR.Chamgo, 0)
             ddR.hCode = jyR.hCode
             ddR.mCode = jyR.mCode
             ddR.Seq = CLng(jyR.mIlto)

@@ -60,7 +60,7 @@ Partial Module modOtherConversion
                 ' Rows copied from jsTable are marked "C". Blank rows leave Gubun empty.
                 .Gubun = "C"
                 .Code = jsR.skCode
-                .Myung = SqlStr(jsR.skMyung, 0)
+                .Myung = modCommon.SqlStr(jsR.skMyung, 0)
                 ' Splits jsR.Ymd by position: "12345678" gives Ilto "123456" and Haesu "78". A
                 ' shorter value yields shorter or empty parts.
                 .Ilto = Left(jsR.Ymd, 6)
