@@ -10,7 +10,6 @@ Imports System.Security.Cryptography
 Imports System.Data
 Imports System.Windows.Forms
 
-<System.Runtime.InteropServices.ProgId("clsConnection_NET.clsConnection")> _
 Partial Public Class clsConnection
 
    ''' <summary>

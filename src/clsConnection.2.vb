@@ -561,9 +561,9 @@ Partial Public Class clsConnection '테이블 생성 파일
                 Case "po"
                     PoCreate(oConn, DataBasNm, TableName)
 
-                Case "ns", "nslog"
+                Case "ns", "nslog", "nslogs"
                     ' The table and its log share one definition. A column added in nsCreate
-                    ' appears in both "ns" and "nslog".
+                    ' appears in both "ns" and "nslog" (the screens name the log "nslogs").
                     nsCreate(oConn, DataBasNm, TableName)
                 Case "nsdrg"
                     NsDrgCreate(oConn, DataBasNm, TableName)

@@ -226,7 +226,7 @@ jumpCreate:
         strSql += " no_auto BIGINT(20) NOT NULL  AUTO_INCREMENT, "
         ' No foreign key is declared on no_neauto. The server neither checks the value nor removes
         ' these rows when a matching ne_auto row is deleted.
-        strSql += " no_neauto BIGINT(20) NOT NULL DEFAULT '', "
+        strSql += " no_neauto BIGINT(20) NOT NULL DEFAULT 0, "
         strSql += " no_gubun CHAR(1) NOT NULL DEFAULT '', "                                 '1:진료경과, 2:App, 3:처방 4:Med 5: 체크입력 6: 증상진료
         strSql += " no_gubun2 CHAR(1) NOT NULL DEFAULT '', "                                '구분
         ' no_dup is a signed INT, from -2,147,483,648 to 2,147,483,647.

@@ -1,0 +1,163 @@
+' clsConnection.TableCreate on MariaDB: the conversions create their tables through it (the library makes
+' the class by its ProgId, as these tests do). Every table is made in the database conn_test, which the
+' fixture creates and drops.
+Public Class ConnectionDb
+    Implements IDisposable
+
+    Public Const Db As String = "conn_test"
+    Public ReadOnly Cls As Object
+
+    Public Sub New()
+        Connect()
+        My_EXECUTE(myCon, "DROP DATABASE IF EXISTS " & Db, WSREC.DBDir)
+        My_EXECUTE(myCon, "CREATE DATABASE " & Db, WSREC.DBDir)
+        Cls = CreateObject("clsConnection_NET.clsConnection")
+    End Sub
+
+    Public Sub Create(area As String, name As String)
+        Cls.TableCreate(WSREC, myCon, Db, name, area)
+    End Sub
+
+    ''' <summary>The table's columns and their types; empty when the table does not exist.</summary>
+    Public Function Columns(table As String) As Dictionary(Of String, String)
+        Dim dt = My_SELECT(myCon, "SELECT COLUMN_NAME, COLUMN_TYPE FROM information_schema.COLUMNS WHERE TABLE_SCHEMA = '" & Db & "' AND TABLE_NAME = '" & table & "'", Db)
+        Return dt.Rows.Cast(Of DataRow).ToDictionary(Function(r) CStr(r(0)), Function(r) CStr(r(1)))
+    End Function
+
+    Public Function TableCount() As Integer
+        Return CInt(My_SELECT(myCon, "SELECT COUNT(*) FROM information_schema.TABLES WHERE TABLE_SCHEMA = '" & Db & "'", Db).Rows(0)(0))
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        My_EXECUTE(myCon, "DROP DATABASE IF EXISTS " & Db, WSREC.DBDir)
+    End Sub
+
+End Class
+
+Public Class ConnectionTests
+    Implements IClassFixture(Of ConnectionDb)
+
+    Private ReadOnly db As ConnectionDb
+
+    Public Sub New(fixture As ConnectionDb)
+        db = fixture
+    End Sub
+
+    ' One table layout from each piece of clsConnection (blank area: routed by the whole name).
+    <Theory>
+    <InlineData("clsConnection-2.vb", "", "f0805")>
+    <InlineData("clsConnection.3.vb", "", "hys")>
+    <InlineData("clsConnection.4.vb", "", "hmc")>
+    <InlineData("clsConnection.5.vb", "", "emsaup")>
+    <InlineData("clsConnection.6.vb", "", "computer")>
+    <InlineData("clsConnection.7.vb", "", "dp")>
+    <InlineData("clsConnection.8.vb", "", "ys")>
+    <InlineData("clsConnection.9.vb", "", "doctor")>
+    <InlineData("clsConnection.10.vb", "", "groupbase")>
+    <InlineData("clsConnection.11.vb", "", "wj")>
+    <InlineData("clsConnection.12.vb", "", "it")>
+    <InlineData("clsConnection.13.vb", "", "itlog")>
+    <InlineData("clsConnection.14.vb", "", "snjip")>
+    <InlineData("clsConnection.15.vb", "sunap", "st202401")>
+    <InlineData("clsConnection.16.vb", "", "cash")>
+    <InlineData("clsConnection.17.vb", "", "ma")>
+    <InlineData("clsConnection.18.vb", "", "jang")>
+    <InlineData("clsConnection.19.vb", "", "bang")>
+    <InlineData("clsConnection.20.vb", "", "gd01")>
+    <InlineData("clsConnection.21.vb", "", "kc")>
+    <InlineData("clsConnection.22.vb", "", "bs")>
+    <InlineData("clsConnection.23.vb", "", "op")>
+    <InlineData("clsConnection.24.vb", "", "f0102")>
+    <InlineData("clsConnection.25.vb", "", "f0209")>
+    <InlineData("clsConnection.26.vb", "", "f0406")>
+    <InlineData("clsConnection.27.vb", "", "f0601")>
+    <InlineData("clsConnection.28.vb", "", "f0612")>
+    <InlineData("clsConnection.29.vb", "", "ca")>
+    <InlineData("clsConnection.30.vb", "jego", "kj202401")>
+    <InlineData("clsConnection.31.vb", "jinryo", "jy202401")>
+    <InlineData("clsConnection.32.vb", "jinryo", "ji202401")>
+    <InlineData("clsConnection.33.vb", "", "setup")>
+    <InlineData("clsConnection.34.vb", "", "rrbo")>
+    <InlineData("clsConnection.35.vb", "", "pnelist")>
+    <InlineData("clsConnection.36.vb", "", "cc")>
+    <InlineData("clsConnection.37.vb", "", "ntp")>
+    <InlineData("clsConnection.38.vb", "", "ss")>
+    <InlineData("clsConnection.39.vb", "", "nmessage2")>
+    <InlineData("clsConnection.40.vb", "", "ltcdrglist")>
+    <InlineData("clsConnection.41.vb", "", "nmsgdis")>
+    <InlineData("clsConnection.42.vb", "", "medindate")>
+    <InlineData("clsConnection.43.vb", "", "vkdlist")>
+    <InlineData("clsConnection.44.vb", "", "hniplist")>
+    <InlineData("clsConnection.45.vb", "", "piinformation")>
+    <InlineData("clsConnection.46.vb", "", "counsel")>
+    <InlineData("clsConnection.47.vb", "", "outlablist")>
+    <InlineData("clsConnection.48.vb", "", "progset")>
+    <InlineData("clsConnection.49.vb", "", "patientgroup")>
+    <InlineData("clsConnection.50.vb", "", "snbaseinfo")>
+    <InlineData("clsConnection.51.vb", "", "dementiaresultlist")>
+    <InlineData("clsConnection.52.vb", "", "nedisorder")>
+    <InlineData("clsConnection.53.vb", "", "lastnumber")>
+    <InlineData("clsConnection.54.vb", "", "hielist")>
+    <InlineData("clsConnection.55.vb", "dur", "durmedi01")>
+    <InlineData("clsConnection.56.vb", "", "hcheop")>
+    <InlineData("clsConnection.Create.vb", "", "nslogs")>
+    <InlineData("clsConnectionPartOtherConversion.vb", "", "addorder")>
+    <InlineData("clsConnection_11.vb", "", "mrform")>
+    <InlineData("clsConnection_DB_Create.vb", "", "psygrouptherapy")>
+    <InlineData("clsConnection_DbOther.vb", "", "adllist")>
+    <InlineData("clsConnection_OtherConversion.vb", "", "drugin")>
+    <InlineData("clsDB.Create.vb", "", "ascontract")>
+    Public Sub TableCreate_builds_the_table(piece As String, area As String, name As String)
+        db.Create(area, name)
+        Assert.True(db.Columns(name).Count > 0, name & " (" & piece & ") was not created")
+    End Sub
+
+    ' A data area routes by prefix; the area is trimmed and compared without case, the name is lowered.
+    <Theory>
+    <InlineData("jinryo", "JR202402", "jr202402", "jr_auto", True)>
+    <InlineData(" Chung ", "cjn202402", "cjn202402", "jn_jumin", True)>
+    <InlineData("sunap", "snlog202402", "snlog202402", "sn_gubun", True)>
+    <InlineData("sunap", "sn202402", "sn202402", "sn_gubun", False)>
+    <InlineData("hjinryo", "jy202402", "jy202402", "jy_basis", True)>
+    <InlineData("jinryo", "jy202403", "jy202403", "jy_basis", False)>
+    <InlineData("history", "any202402", "any202402", "dd_code", True)>
+    <InlineData("hsupport", "hch202402", "hch202402", "ch_yscode", True)>
+    <InlineData("pham", "phamsub202402", "phamsub202402", "pl_phamauto", True)>
+    Public Sub TableCreate_routes_by_area_and_prefix(area As String, name As String, table As String, column As String, has As Boolean)
+        db.Create(area, name)
+        Dim cols = db.Columns(table)
+        Assert.True(cols.Count > 0, table & " was not created")
+        Assert.Equal(has, cols.ContainsKey(column))
+    End Sub
+
+    <Theory>
+    <InlineData("", "nosuchtable")>
+    <InlineData("nosucharea", "jr202404")>
+    <InlineData("jinryo", "zz202404")>
+    <InlineData("ldrg", "silver_patient_info2")>
+    Public Sub TableCreate_with_an_unknown_name_creates_nothing(area As String, name As String)
+        Dim before = db.TableCount()
+        db.Create(area, name)
+        Assert.Equal(before, db.TableCount())
+    End Sub
+
+    <Fact>
+    Public Sub Second_call_widens_su_jumsu_to_DOUBLE_and_keeps_the_rows()
+        My_EXECUTE(myCon, "CREATE TABLE hsuga (su_code VARCHAR(8) NOT NULL, su_ymd VARCHAR(8) NOT NULL, su_jumsu INT DEFAULT 0, PRIMARY KEY (su_code, su_ymd))", ConnectionDb.Db)
+        My_EXECUTE(myCon, "INSERT INTO hsuga VALUES ('AA100', '20240101', 12)", ConnectionDb.Db)
+        db.Create("", "hsuga")
+        Assert.Equal("double", db.Columns("hsuga")("su_jumsu"))
+        Assert.Equal(12.0, CDbl(My_SELECT(myCon, "SELECT su_jumsu FROM hsuga WHERE su_code = 'AA100'", ConnectionDb.Db).Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub Second_call_adds_the_missing_columns_and_index_of_bh()
+        My_EXECUTE(myCon, "CREATE TABLE bh (bh_auto BIGINT NOT NULL AUTO_INCREMENT, bh_wjauto BIGINT DEFAULT 0, bh_chart VARCHAR(8) NOT NULL, bh_pibojumin VARCHAR(13) DEFAULT '', bh_upchemyung VARCHAR(30) DEFAULT '', bh_sungkiho VARCHAR(20) DEFAULT '', PRIMARY KEY (bh_auto))", ConnectionDb.Db)
+        db.Create("", "bh")
+        Dim cols = db.Columns("bh")
+        Assert.True(cols.ContainsKey("bh_acceptno") AndAlso cols.ContainsKey("bh_enctype"))
+        Assert.Equal("varchar(48)", cols("bh_pibojumin"))
+        Assert.Equal(1, My_SELECT(myCon, "SHOW INDEX FROM bh WHERE Key_name = 'bhautoIndex'", ConnectionDb.Db).Rows.Count)
+    End Sub
+
+End Class
