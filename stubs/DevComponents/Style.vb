@@ -45,6 +45,23 @@ Namespace DevComponents.DotNetBar
         Vertical
     End Enum
 
+    Public Enum eStyleBorderType
+        None
+        Solid
+    End Enum
+
+    Public Enum eStyleTextAlignment
+        Near
+        Center
+        Far
+    End Enum
+
+    Public Enum eShortcut
+        None
+        AltDown
+        AltDownArrow
+    End Enum
+
     Public Class ColorEx
         Public Property ColorSchemePart As eColorSchemePart
         Public Property Color As Color
@@ -65,6 +82,23 @@ Namespace DevComponents.DotNetBar
     Public Class ElementStyle
         Public Property [Class] As String = ""
         Public Property CornerType As eCornerType
+        Public Property CornerDiameter As Integer
+        Public Property BackColorSchemePart As eColorSchemePart
+        Public Property BackColor2SchemePart As eColorSchemePart
+        Public Property BackColorGradientAngle As Integer
+        Public Property BorderColorSchemePart As eColorSchemePart
+        Public Property BorderTopColorSchemePart As eColorSchemePart
+        Public Property BorderTop As eStyleBorderType
+        Public Property BorderBottom As eStyleBorderType
+        Public Property BorderLeft As eStyleBorderType
+        Public Property BorderRight As eStyleBorderType
+        Public Property BorderTopWidth As Integer
+        Public Property BorderBottomWidth As Integer
+        Public Property BorderLeftWidth As Integer
+        Public Property BorderRightWidth As Integer
+        Public Property TextAlignment As eStyleTextAlignment
+        Public Property TextLineAlignment As eStyleTextAlignment
+        Public Property TextColorSchemePart As eColorSchemePart
     End Class
 
 End Namespace
