@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Starts what milaVia needs on this machine: MariaDB on 127.0.0.1:3306 with the user and the
-# databases the code names, and the SQL Server stand-in once it is built.
+# databases the code names, and the SQL Server stand-in (stubs/MssqlServer).
 set -euo pipefail
 cd "$(dirname "$0")/.."
 
@@ -30,3 +30,23 @@ CREATE DATABASE IF NOT EXISTS ORAHAN;
 GRANT ALL PRIVILEGES ON ORAHAN.* TO 'orahan'@'localhost';
 FLUSH PRIVILEGES;
 SQL
+
+# The SQL Server stand-in (stubs/MssqlServer) on 127.0.0.1:1433, where the screens' server box
+# (SuClient.ini [0002] 101, localhost) points: built when its sources changed, started in the
+# background, and reused while the port answers; one that this script started is stopped and
+# started again after a rebuild.
+mssql_dir=stubs/MssqlServer
+mssql_exe=$mssql_dir/bin/Debug/net48/MssqlServer.exe
+mssql_pid=$mssql_dir/bin/MssqlServer.pid
+mssql_answers() { (exec 3<>/dev/tcp/127.0.0.1/1433) 2>/dev/null; }
+if ! out=$(dotnet build "$mssql_dir/MssqlServer.vbproj" -nologo -v q 2>&1); then echo "$out"; exit 1; fi
+if [ -f "$mssql_pid" ] && [ "$mssql_exe" -nt "$mssql_pid" ] && kill -0 "$(cat "$mssql_pid")" 2>/dev/null; then
+  kill "$(cat "$mssql_pid")"
+  for i in $(seq 1 40); do mssql_answers || break; sleep 0.25; done
+fi
+if ! mssql_answers; then
+  nohup mono "$mssql_exe" 1433 >"$mssql_dir/bin/MssqlServer.log" 2>&1 &
+  echo $! >"$mssql_pid"
+  for i in $(seq 1 120); do mssql_answers && break; sleep 0.25; done
+  mssql_answers || { echo "The SQL Server stand-in did not start: $mssql_dir/bin/MssqlServer.log"; exit 1; }
+fi
