@@ -4,6 +4,15 @@
 set -euo pipefail
 cd "$(dirname "$0")/.."
 
+# The server settings of the Windows MySQL the program was written for: table and database names
+# without regard to case, and no strict mode (the conversions store '' into numeric columns).
+cnf=/etc/mysql/mariadb.conf.d/90-milavia.cnf
+want=$'[mysqld]\nlower_case_table_names = 1\nsql_mode = NO_ENGINE_SUBSTITUTION'
+if [ "$(cat "$cnf" 2>/dev/null)" != "$want" ]; then
+  printf '%s\n' "$want" > "$cnf"
+  if mysqladmin ping >/dev/null 2>&1; then mysqladmin shutdown; sleep 2; fi
+fi
+
 if ! mysqladmin ping >/dev/null 2>&1; then
   if command -v service >/dev/null && [ -x /etc/init.d/mariadb ]; then
     service mariadb start >/dev/null
