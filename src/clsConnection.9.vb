@@ -56,7 +56,7 @@ Partial Public Class clsConnection
             SQL &= " doctor_code VARCHAR(2) NOT NULL, "
             SQL &= " doctor_ymd VARCHAR(8) NOT NULL, "
             SQL &= " doctor_saup VARCHAR(2) DEFAULT '', "             ' saup code
-            SQL &= " doctor_jungji VARCHAR(1) DEFAULT '', "          ' jungji/tosan ( 0/1 )
+            SQL &= " doctor_jungji VARCHAR(8) DEFAULT '', "          ' jungji date (yyyyMMdd), blank while working
             SQL &= " doctor_myung VARCHAR(30) DEFAULT '', "          ' 진료과목명
             SQL &= " doctor_name VARCHAR(50) DEFAULT '', "          ' 의사명
             SQL &= " doctor_meonheo VARCHAR(10) DEFAULT '', "        ' 면허번호
