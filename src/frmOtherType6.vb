@@ -123,7 +123,7 @@ Public Class frmOtherType6
     Private Sub cmdConv1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdConv1.Click, cmdConv3.Click, cmdConv2.Click, cmdConv4.Click, cmdConv11.Click, cmdConv13.Click, cmdConv12.Click, cmdConv22.Click, cmdConv21.Click, cmdConv23.Click
         Dim msCon As SqlClient.SqlConnection = Nothing
         selectRecordSetting()
-        If MSSQLConnection2(msCon, selR.Server, selR.Database, selR.ID, selR.Password) = False Then
+        If SQLConnection(msCon, selR.Server, selR.Database, selR.ID, selR.Password) = False Then
             MsgBox("데이터베이스연결을 확인하세요.!!", vbInformation + vbOKOnly, "샘 플 시 스 템 (주)")
             Exit Sub
         End If
