@@ -138,8 +138,8 @@ Partial Public Class frmOtherType7
         End If
         jyR.Jumsu = jyR.Danga
         '
-        jyR.hCode = Left(dt.Rows(0).Item("ys_hmcode") & "", 2)
-        jyR.mCode = Right(dt.Rows(0).Item("ys_hmcode") & "", 2)
+        jyR.hCode = Microsoft.VisualBasic.Left(dt.Rows(0).Item("ys_hmcode") & "", 2)
+        jyR.mCode = Microsoft.VisualBasic.Right(dt.Rows(0).Item("ys_hmcode") & "", 2)
         jyR.Yakgu = dt.Rows(0).Item("ys_yakgu") & ""
         jyR.Gasan = dt.Rows(0).Item("jk_bogasan") & ""
         If jrR.Yuhyung = "07" Then
@@ -237,7 +237,7 @@ Partial Public Class frmOtherType7
                 ' 1100, or 1200 for "2". CDbl throws if the slice is not numeric.
                 jkR.jbDanga = boDanga * (CDbl(Mid(WSREC.JaboPer, 4, 3)) / 100)
             Else
-                jkR.jbDanga = boDanga * (CDbl(Left(WSREC.JaboPer, 3)) / 100)
+                jkR.jbDanga = boDanga * (CDbl(Microsoft.VisualBasic.Left(WSREC.JaboPer, 3)) / 100)
             End If
         End If
         '일반단가
@@ -246,7 +246,7 @@ Partial Public Class frmOtherType7
                 ' IlbanPer uses the same two three-digit slices to derive ilDanga from boDanga.
                 jkR.ilDanga = boDanga * (CDbl(Mid(WSREC.IlbanPer, 4, 3)) / 100)
             Else
-                jkR.ilDanga = boDanga * (CDbl(Left(WSREC.IlbanPer, 3)) / 100)
+                jkR.ilDanga = boDanga * (CDbl(Microsoft.VisualBasic.Left(WSREC.IlbanPer, 3)) / 100)
             End If
         End If
 

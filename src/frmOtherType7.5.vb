@@ -317,12 +317,6 @@ Movie_Exit:
         modCommon.My_EXECUTE(myCon, mStrQuery, WSREC.DBDir)
     End Sub
 
-    ''' <summary>
-    ''' Nothing becomes "". The result is only valid inside a single-quoted SQL literal.
-    ''' </summary>
-    Private Shared Function SqlText(ByVal value As String) As String
-        Return MySql.Data.MySqlClient.MySqlHelper.EscapeString(If(value, ""))
-    End Function
 #End Region
 
     ''' <summary>

@@ -30,7 +30,7 @@ Partial Public Class frmOtherType7
 
         mbQuery = " SELECT 재료가 FROM 보상품목 "
         mbQuery = mbQuery + " WHERE 청구코드 = '" & Replace(yCode, "'", "''") & "' "
-        mbQuery = mbQuery + " AND 적용일 <= '" & Replace(Format(Ymd, "0000-00-00"), "'", "''") & "' "
+        mbQuery = mbQuery + " AND 적용일 <= '" & Replace(Format(Val(Ymd), "0000-00-00"), "'", "''") & "' "
         mbQuery = mbQuery + " ORDER BY 적용일 DESC "
 
         mbData = modOtherDatabaseConnect.mbSelect(mbCon1, mbQuery)

@@ -22,21 +22,21 @@ Partial Public Class frmOtherType7
         msR.Initialize()
         msR.Ym = Ym
 
-        If Trim(Ym) = Trim(Left(selR.Symd, 6)) Then
+        If Trim(Ym) = Trim(Microsoft.VisualBasic.Left(selR.Symd, 6)) Then
             msR.Fymd = selR.Symd
-            If Trim(Ym) = Trim(Left(selR.Eymd, 6)) Then
+            If Trim(Ym) = Trim(Microsoft.VisualBasic.Left(selR.Eymd, 6)) Then
                 msR.Lymd = selR.Eymd
             Else
-                msR.Lymd = Ym & NalsuGaesan2(Val(Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
+                msR.Lymd = Ym & NalsuGaesan2(Val(Microsoft.VisualBasic.Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
             End If
         Else
 
-            If Trim(Ym) = Trim(Left(selR.Eymd, 6)) Then
+            If Trim(Ym) = Trim(Microsoft.VisualBasic.Left(selR.Eymd, 6)) Then
                 msR.Fymd = Ym & "01"
                 msR.Lymd = selR.Eymd
             Else
                 msR.Fymd = Ym & "01"
-                msR.Lymd = Ym & NalsuGaesan2(Val(Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
+                msR.Lymd = Ym & NalsuGaesan2(Val(Microsoft.VisualBasic.Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
             End If
 
         End If
@@ -58,12 +58,12 @@ Partial Public Class frmOtherType7
         TableExist(myCon, "jinryo", msR.jinryoDbName, msR.kbTable, True)
         TableExist(myCon, "jinryo", msR.jinryoDbName, msR.syTable, True)
         ' These tables are per year, so 202304 gives jsi2023.
-        msR.jsiTable = "jsi" & Left(Ym, 4)
-        msR.disiTable = "disi" & Left(Ym, 4)
-        msR.triTable = "tri" & Left(Ym, 4)
-        msR.jsoTable = "jso" & Left(Ym, 4)
-        msR.disoTable = "diso" & Left(Ym, 4)
-        msR.troTable = "tro" & Left(Ym, 4)
+        msR.jsiTable = "jsi" & Microsoft.VisualBasic.Left(Ym, 4)
+        msR.disiTable = "disi" & Microsoft.VisualBasic.Left(Ym, 4)
+        msR.triTable = "tri" & Microsoft.VisualBasic.Left(Ym, 4)
+        msR.jsoTable = "jso" & Microsoft.VisualBasic.Left(Ym, 4)
+        msR.disoTable = "diso" & Microsoft.VisualBasic.Left(Ym, 4)
+        msR.troTable = "tro" & Microsoft.VisualBasic.Left(Ym, 4)
 
         ' This always returns True, so the caller's If never skips a month.
         monthSelectRecordSetting = True
@@ -126,15 +126,15 @@ Partial Public Class frmOtherType7
         daysCur = 0
 
         ' Months are converted newest first, from the end month back to the start month.
-        iDate = Left(selR.Eymd, 6)
+        iDate = Microsoft.VisualBasic.Left(selR.Eymd, 6)
 
         ' A string comparison is enough because both sides are 6-digit yyyyMM.
-        While Trim(iDate) >= Trim(Left(selR.Symd, 6))
+        While Trim(iDate) >= Trim(Microsoft.VisualBasic.Left(selR.Symd, 6))
             ' This keeps the form repainting during a long run. The buttons were turned off by
             ' buttonEnabled(False) above.
             System.Windows.Forms.Application.DoEvents()
 
-            iYear = CInt(Val(Left(iDate, 4)))
+            iYear = CInt(Val(Microsoft.VisualBasic.Left(iDate, 4)))
             iMonth = CInt(Val(Mid(iDate, 5, 2)))
 
             If monthSelectRecordSetting(msR, iDate) Then
