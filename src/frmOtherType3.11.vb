@@ -286,6 +286,344 @@ nextStep:
 
     Private Sub yakSugaConvH(ByVal msCon As SqlClient.SqlConnection)
 
+        Dim hjkTable As DataTable
+        Dim selectQuery As String
+
+        Dim recCount As Integer
+        Dim tmpRecCount As Integer
+
+        Dim hysRec As hysRecord
+        hysRec = Nothing
+        Dim hjkRec As hjkRecord
+        hjkRec = Nothing
+
+        motherForm.barSub.Value = 0
+        motherForm.lblInfoMain.Text = ""
+        motherForm.lblInfoSub.Text = ""
+
+        TableExist(myCon, "", WSREC.DBDir, "hys", True)
+        TableExist(myCon, "", WSREC.DBDir, "hjk", True)
+        TableExist(myCon, "", WSREC.DBDir, "hyj", True)
+
+        ' Created once before the loop. Each code later clears and refills it.
+        Call tempTableCreate()
+
+        selectQuery = " SELECT * FROM bas510t "
+        selectQuery = selectQuery & " WHERE ( codetype1 = '1' OR codetype1 IS NULL ) "
+        selectQuery = selectQuery & " AND codeflag > 'B' "
+        selectQuery = selectQuery & " AND incomeflag <> '52' "
+        selectQuery = selectQuery & " ORDER BY macode ASC "
+        hjkTable = MSSQL_SELECT(msCon, selectQuery, "")
+
+        ' Unlike the bundle conversion, an empty source ends silently without a message.
+        If hjkTable.Rows.Count < 1 Then
+            hjkTable = Nothing
+            Exit Sub
+        End If
+
+        recCount = hjkTable.Rows.Count
+        tmpRecCount = 0
+
+        For Each cHypy As DataRow In hjkTable.Rows
+            System.Windows.Forms.Application.DoEvents()
+            tmpRecCount = tmpRecCount + 1
+
+            Dim maCode As String
+            Dim mbCode As String
+            Dim mark As String
+            Dim forDel As String
+
+
+            Dim gubun As String
+
+            maCode = Trim(cHypy.Item("maCode") & "")
+            mbCode = Trim(cHypy.Item("stdrdcode") & "")
+            ' A blank stdrdcode falls back to edpscode.
+            If Trim(mbCode) = "" Then
+                mbCode = Trim(cHypy.Item("edpscode") & "")
+            End If
+
+
+            forDel = Trim(cHypy.Item("bilClsFlag") & "")
+
+            hysRec.Initialize()
+
+            ' The converted code, not the source maCode, is the key used for fyaksuga and every
+            ' target table.
+            hysRec.Code = brainYscodeSeek(maCode)
+            hysRec.Yakgu = friposHYakguSeek(Trim(cHypy.Item("codeflag") & ""))
+            hysRec.hmCode = hmCodeSeek(forDel, Trim(cHypy.Item("actCode") & ""))
+
+            ' Codes with no hmCode are skipped entirely, with no hys, hjk or hyj rows. The
+            ' progress bar is not advanced for them.
+            If Trim(hysRec.hmCode) = "" Then Continue For
+
+            hysRec.sutakGu = ""
+            hysRec.Yoyangno = ""
+            hysRec.Bunryu = ""
+            hysRec.Danwi = ""
+            hysRec.DCode = ""
+            hysRec.Ilto = 1
+            hysRec.Haesu = 1
+            hysRec.Day = 1
+            gubun = Strings.Left(hysRec.hmCode, 2)
+
+            ' Only hmCode values starting with "03" set buCode. Others keep their value from
+            ' Initialize.
+            If gubun = "03" Then
+                hysRec.buCode = "01"
+            End If
+            hysRec.skCode = ""
+            hysRec.Yewe = "*"
+            hysRec.gmCode = ""
+            hysRec.Amp = ""
+            hysRec.DayCheck = 0
+            hysRec.HaesuCheck = 0
+            hysRec.Yongbup = ""
+            hysRec.Jobang = ""
+            hysRec.Chamgo = ""
+            hysRec.Sungbun = ""
+            hysRec.Username = ""
+            hysRec.Minwg = 0
+            hysRec.Maxwg = 0
+            hysRec.Addwg = 0
+            hysRec.MinIlto = 0
+            hysRec.AddIlto = 0
+            hysRec.WeChk = ""
+            hysRec.Etc1 = ""
+            hysRec.Etc2 = ""
+            hysRec.Etc3 = "000"
+            hysRec.Jinchal = ""
+            hysRec.MaxIlto = 0
+            hysRec.Etc4 = ""
+            hysRec.Etc5 = ""
+            ' The stop date is copied as text from endDate. A null endDate becomes an empty
+            ' string.
+            hysRec.Jungji = Trim(cHypy.Item("endDate") & "")
+
+            hysTableInsert(hysRec)
+
+            motherForm.lblInfoSub.Text = "약수가 변환 => 약수가코드:" & hysRec.Code & " 약수가명칭:" & Trim(cHypy.Item("makorname") & "")
+
+            ' Clears the temporary rows of the previous code so tempAdd starts from an empty set
+            ' for this code.
+            Call tmpTableDelete()
+            Call tempAdd(msCon, hysRec.Code, Trim(cHypy.Item("maCode") & ""), "bas515t")
+
+            '-------금액--------------------------------------
+            Dim sQuery As String
+            Dim sTable As DataTable
+
+            sQuery = " SELECT * FROM fyaksuga "
+            ' Backslashes are doubled because MySQL string literals treat them as escapes by
+            ' default. Quotes are doubled as for the SQL Server queries.
+            sQuery = sQuery & " WHERE fy_yscode = '" & Replace(Replace(hysRec.Code, "\", "\\"), "'", "''") & "' "
+            selectQuery = sQuery
+            selectQuery = selectQuery & " ORDER BY fy_ymd ASC "
+
+            sTable = My_SELECT(myCon, sQuery, "test")
+
+            ' Without price history in fyaksuga, one hjk row is written, dated by the source
+            ' startDate, with all prices zero.
+            If sTable.Rows.Count < 1 Then
+
+                hjkRec.Initialize()
+                hjkRec.Code = Trim(hysRec.Code)
+                hjkRec.Ymd = Trim(cHypy.Item("startDate") & "")
+                mark = Trim(cHypy.Item("priceflag") & "")
+                hjkRec.yCode = mbCode
+
+                hjkRec.korMyung = GetStr(Trim(cHypy.Item("makorname") & ""), 0)
+                hjkRec.engMyung = Trim(hjkRec.korMyung)
+                hjkRec.boGu = "0"
+                hjkRec.jbGu = "0"
+                hjkRec.sjGu = "0"
+                hjkRec.boGasan = Trim(cHypy.Item("codetype2") & "")
+                hjkRec.jbGasan = Trim(cHypy.Item("codetype2") & "")
+                hjkRec.sjGasan = Trim(cHypy.Item("codetype2") & "")
+
+                ' A blank codetype2 defaults all three gasan values to "1".
+                If Trim(hjkRec.boGasan) = "" Then
+                    hjkRec.boGasan = "1"
+                    hjkRec.jbGasan = "1"
+                    hjkRec.sjGasan = "1"
+                End If
+
+                ' Price flag "2" maps to "3" and "3" maps to "4". Any other flag keeps "0".
+                Select Case mark
+                    Case "2"
+                        hjkRec.boGu = "3"
+                        hjkRec.jbGu = "3"
+                        hjkRec.sjGu = "3"
+                    Case "3"
+                        hjkRec.boGu = "4"
+                        hjkRec.jbGu = "4"
+                        hjkRec.sjGu = "4"
+
+                End Select
+
+                hjkRec.GhCheck = ""
+                hjkRec.SmCheck = ""
+                hjkRec.NaiCheck = ""
+                hjkRec.XrayCheck = ""
+                hjkRec.MaCheck = ""
+                hjkRec.yCodeCheck = ""
+                hjkRec.BoDanga = 0
+                hjkRec.BoKDanga = 0
+                hjkRec.BoSDanga = 0
+                hjkRec.jbDanga = 0
+                hjkRec.JbKDanga = 0
+                hjkRec.JbSDanga = 0
+                hjkRec.IlDanga = 0
+                hjkRec.NoinCheck = ""
+
+                hjkRec.Extend = ""
+                hjkRec.Daeche = ""
+                hjkRec.Username = ""
+                hjkRec.AddPct = "0"
+                hjkRec.MinusPct = "0"
+
+                hjkRec.Etc1 = ""
+                hjkRec.Etc2 = ""
+                hjkRec.Etc3 = ""
+                hjkRec.Dur = ""
+                hjkRec.Age = ""
+                hjkRec.ageDanwi = ""
+                hjkRec.Tejang = 0
+
+                hjkTableInsert(hjkRec)
+
+            Else
+
+                Dim minusDate As String
+
+                Dim Boss As String
+                Dim Jbss As String
+                Dim SrayN As String
+                Dim tBoss As String
+                Dim tJbss As String
+                Dim tSrayN As String
+
+
+                Boss = 0
+                Jbss = 0
+                SrayN = 0
+
+
+                For Each sHuanja As DataRow In sTable.Rows
+
+                    minusDate = Trim(sHuanja.Item("fy_ymd") & "")
+                    tBoss = sHuanja.Item("fy_bodanga")
+                    tSrayN = sHuanja.Item("fy_ildanga")
+                    tJbss = sHuanja.Item("fy_jbdanga")
+
+                    ' A zero price in a row reuses the last non-zero price from an earlier row of
+                    ' the same code. For example, bodanga 1200 then 0 gives the second row 1200.
+                    If Val(tBoss) = 0 And Val(Boss) <> 0 Then tBoss = Boss
+                    If Val(tJbss) = 0 And Val(Jbss) <> 0 Then tJbss = Jbss
+                    If Val(tSrayN) = 0 And Val(SrayN) <> 0 Then tSrayN = SrayN
+
+                    ' Zero insurance and daily prices fall back to the base price, so a row
+                    ' holding only bodanga 900 stores 900 in all three columns.
+                    If Trim(tJbss) = 0 Then tJbss = tBoss
+                    If Trim(tSrayN) = 0 Then tSrayN = tBoss
+                    ' For a Yakgu of "1", all three prices always equal the base price, whatever
+                    ' the source row holds.
+                    If Trim(hysRec.Yakgu) = "1" Then
+                        tJbss = tBoss
+                        tSrayN = tBoss
+                    End If
+
+                    ' Carries this row's final prices forward for the next row's zero check.
+                    Boss = tBoss
+                    Jbss = tJbss
+                    SrayN = tSrayN
+
+                    hjkRec.Initialize()
+                    hjkRec.Code = Trim(hysRec.Code)
+                    hjkRec.Ymd = Trim(minusDate)
+
+                    hjkRec.yCode = mbCode
+
+                    hjkRec.korMyung = GetStr(Trim(cHypy.Item("makorname") & ""), 0)
+                    hjkRec.engMyung = Trim(hjkRec.korMyung)
+                    hjkRec.boGu = "0"
+                    hjkRec.jbGu = "0"
+                    hjkRec.sjGu = "0"
+                    hjkRec.boGasan = Trim(cHypy.Item("codetype2") & "")
+                    hjkRec.jbGasan = Trim(cHypy.Item("codetype2") & "")
+                    hjkRec.sjGasan = Trim(cHypy.Item("codetype2") & "")
+
+                    If Trim(hjkRec.boGasan) = "" Then
+                        hjkRec.boGasan = "1"
+                        hjkRec.jbGasan = "1"
+                        hjkRec.sjGasan = "1"
+                    End If
+
+                    mark = Trim(cHypy.Item("priceflag") & "")
+
+                    Select Case mark
+                        Case "2", "8"
+                            hjkRec.boGu = "3"
+                            hjkRec.jbGu = "3"
+                            hjkRec.sjGu = "3"
+                        Case "3"
+                            hjkRec.boGu = "4"
+                            hjkRec.jbGu = "4"
+                            hjkRec.sjGu = "4"
+
+                    End Select
+
+                    hjkRec.GhCheck = ""
+                    hjkRec.SmCheck = ""
+                    hjkRec.NaiCheck = ""
+                    hjkRec.XrayCheck = ""
+                    hjkRec.MaCheck = ""
+                    hjkRec.yCodeCheck = ""
+                    hjkRec.BoDanga = tBoss
+                    hjkRec.BoKDanga = 0
+                    hjkRec.BoSDanga = 0
+                    hjkRec.jbDanga = tJbss
+                    hjkRec.JbKDanga = 0
+                    hjkRec.JbSDanga = 0
+                    hjkRec.IlDanga = tSrayN
+                    hjkRec.NoinCheck = ""
+
+                    hjkRec.Extend = ""
+                    hjkRec.Daeche = ""
+                    hjkRec.Username = ""
+                    hjkRec.AddPct = "0"
+                    hjkRec.MinusPct = "0"
+
+                    hjkRec.Etc1 = ""
+                    hjkRec.Etc2 = ""
+                    hjkRec.Etc3 = ""
+                    hjkRec.Dur = ""
+                    hjkRec.Age = ""
+                    hjkRec.ageDanwi = ""
+
+                    hjkRec.Tejang = 0
+
+                    hjkTableInsert(hjkRec)
+
+                Next
+            End If
+
+
+            sTable = Nothing
+
+            '----------------------------------------------------
+            hyjTableInsert(hysRec, hjkRec)
+
+            motherForm.barSub.Value = CLng((tmpRecCount / recCount) * 100)
+            motherForm.barSub.Text = motherForm.barSub.Value & " %"
+
+        Next
+
+        hjkTable = Nothing
+
+        MsgBox("한방약수가코드 변환이 완료되었습니다.!!!", MsgBoxStyle.Information, "예 제 회 사 (주)")
+
     End Sub
 
     Private Function hyCodeSeek(ByVal msCon As SqlClient.SqlConnection, ByVal hyMyung As String) As String

@@ -176,7 +176,7 @@ Partial Public Class frmOtherType3
         End If
 
         ' If the connection fails, the handler returns before the buttons are disabled.
-        If Not MSSQLConnection2(msCon, selR.Server, "ASP", selR.ID, selR.Password) Then
+        If Not SQLConnection(msCon, selR.Server, "ASP", selR.ID, selR.Password) Then
             Exit Sub
         End If
 

@@ -257,7 +257,7 @@ Partial Public Class frmOtherType3
             Return False
         End If
         ' ys_hmcode holds both codes: "0322" gives hCode "03" and mCode "22".
-        hCode = Left(Trim(dt.Rows(0).Item("ys_hmCode") & ""), 2)
+        hCode = Microsoft.VisualBasic.Left(Trim(dt.Rows(0).Item("ys_hmCode") & ""), 2)
         mCode = Mid(Trim(dt.Rows(0).Item("ys_hmCode") & ""), 3, 2)
         Wecode = Trim(dt.Rows(0).Item("ys_yewe") & "")
         Danga = 0
@@ -318,14 +318,14 @@ Partial Public Class frmOtherType3
             If Trim(usrGasan) = "2" Then
                 jkR.jbDanga = boDanga * (CDbl(Mid(WSREC.JaboPer, 4, 3)) / 100)
             Else
-                jkR.jbDanga = boDanga * (CDbl(Left(WSREC.JaboPer, 3)) / 100)
+                jkR.jbDanga = boDanga * (CDbl(Microsoft.VisualBasic.Left(WSREC.JaboPer, 3)) / 100)
             End If
         End If
         If ilDanga = 0 Then
             If Trim(usrGasan) = "2" Then
                 jkR.ilDanga = boDanga * (CDbl(Mid(WSREC.IlbanPer, 4, 3)) / 100)
             Else
-                jkR.ilDanga = boDanga * (CDbl(Left(WSREC.IlbanPer, 3)) / 100)
+                jkR.ilDanga = boDanga * (CDbl(Microsoft.VisualBasic.Left(WSREC.IlbanPer, 3)) / 100)
             End If
         End If
         ' These fields are cleared so that they come only from the lookup below, not from the
@@ -474,7 +474,7 @@ Partial Public Class frmOtherType3
         Call InjukSeek(jrR.Chart, jrR.Yuhyung, jrR.Ymd, jrR.SaupKiho, jrR.Suname, jrR.Jumin, jrR.jungno, jrR.piboname, jrR.Jongbl, jrR.Sex, jrR.birthDay)
         docMeonheoSeek(jrR.Jinchal, jrR.Ymd, jrR.Etc10, jrR.Etc11)
         ' birthDay is filled by InjukSeek above, so this line must stay after that call.
-        jrR.Age = Val(Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3))
+        jrR.Age = Val(Microsoft.VisualBasic.Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3))
         jrR.encType = WSREC.Setup237
         ' The key is looked up before the insert. If it is still 0 afterwards, the inserted row is
         ' looked up again so that jc and jy rows can carry a real jrAuto.

@@ -42,7 +42,7 @@ Partial Public Class frmOtherType3
             For Each dr As DataRow In maxRsDt.Rows
                 maxCnt = Trim(maxRsDt.Rows(0).Item("tjs_cnt") & "")
                 jsR.skCode = Trim(maxRsDt.Rows(0).Item("tjs_sk") & "")
-                If Len(jsR.skCode) > 3 Then jsR.skCode = Left(jsR.skCode, 3) & "." & Mid(jsR.skCode, 4)
+                If Len(jsR.skCode) > 3 Then jsR.skCode = Microsoft.VisualBasic.Left(jsR.skCode, 3) & "." & Mid(jsR.skCode, 4)
                 jsR.Kwamok = Format(Val(Trim(maxRsDt.Rows(0).Item("tjs_kwamok") & "")), "00")
                 jsR.Sanghae = ""
                 jsR.SpecialCode = Trim(maxRsDt.Rows(0).Item("tjs_specialCode") & "")
@@ -118,7 +118,7 @@ Partial Public Class frmOtherType3
             Dim dd As String
             dd = strYmd
             Do
-                If Left(Trim(dd), 6) > Left(strdupYmd, 6) Then Exit Do
+                If Microsoft.VisualBasic.Left(Trim(dd), 6) > Microsoft.VisualBasic.Left(strdupYmd, 6) Then Exit Do
                 jsR.Initialize()
 
                 maxCnt = Trim(dr.Item("idis_cnt") & "")
@@ -133,7 +133,7 @@ Partial Public Class frmOtherType3
                 If spcIn > 1 Or spcOut > 1 Then
                     spcFind = spcIn
                     If spcOut > 1 Then spcFind = spcOut
-                    jsR.skCode = Left(Trim(dr.Item("idis_dism") & ""), spcFind - 1)
+                    jsR.skCode = Microsoft.VisualBasic.Left(Trim(dr.Item("idis_dism") & ""), spcFind - 1)
                 Else
                     jsR.skCode = Trim(dr.Item("idis_dism") & "")
                 End If
@@ -145,7 +145,7 @@ Partial Public Class frmOtherType3
                 jsR.Yuhyung = Trim(jrR.Yuhyung)
                 jsR.Jinchal = Trim(jrR.Jinchal)
                 jsR.Ymd = dd
-                jsR.Dd = Right(dd, 2)
+                jsR.Dd = Microsoft.VisualBasic.Right(dd, 2)
                 jsR.Dup = maxCnt
 
                 jsR.Symd = jsR.Ymd
@@ -162,8 +162,8 @@ Partial Public Class frmOtherType3
                 jsR.docMeonheo = jrR.Etc11
 
                 Call jsTableInsert(msR.jinryoDbName, msR.jsTable, jsR)
-                dd = Replace(DateAdd("m", 1, Format(Val(dd), "0000-00-00")), "-", "")
-                dd = Left(dd, 6) & "01"
+                dd = Format(DateAdd("m", 1, Format(Val(dd), "0000-00-00")), "yyyyMMdd")
+                dd = Microsoft.VisualBasic.Left(dd, 6) & "01"
             Loop
 
         Next
@@ -279,6 +279,63 @@ Partial Public Class frmOtherType3
         Next
         IbwonDt = Nothing
 
+    End Function
+
+    '''<summary>입원 처방(idam)을 jy로 변환</summary>
+    '''<param name="lastJrNo">앞 줄의 진료(jr) 번호: 진료가 바뀌면 그 진료의 jy를 지우고 번호를 1부터 다시 매긴다</param>
+    '''<param name="Dup">그 진료의 jy 번호 (퇴원약조제료, 처방 순)</param>
+    Private Function IbwonJyConv(ByVal msCon As SqlConnection, ByVal msR As monthSelectRecord, ByVal bjR As brainJinryoRecord,
+                                 ByVal jrR As jrRecord, ByRef lastJrNo As Integer, ByRef Dup As Integer) As Boolean
+        Dim damDt As DataTable
+        Dim strSql As String
+        Dim jyR As New jyRecord
+        Dim clsCalculate As Object
+
+        If lastJrNo <> jrR.Auto Then
+            Call jyDateDelete(msR.jinryoDbName, msR.jyTable, jrR)
+            Dup = 0
+            '퇴원약 조제일수가 있으면 퇴원약조제료를 먼저 넣는다
+            If bjR.Teyakilsu > 0 Then
+                jrR.teChongto = bjR.Teyakilsu
+                Call tewonTalmeroInsert(msR, jrR, Dup)
+            End If
+            lastJrNo = jrR.Auto
+        End If
+
+        strSql = " SELECT * FROM " & tblR.idamTbl & " "
+        strSql +=
+            vbLf & " WHERE idam_hid = '" & Replace(bjR.hid & "", "'", "''") & "' "
+        strSql +=
+            vbLf & " AND idam_cham = '" & Replace(bjR.Cham & "", "'", "''") & "' "
+        strSql +=
+            vbLf & " AND idam_in_date = '" & Replace(bjR.Ibymd & "", "'", "''") & "' "
+        strSql +=
+            vbLf & " AND idam_date = '" & Replace(bjR.Yymmdd & "", "'", "''") & "' "
+        strSql +=
+            vbLf & " AND idam_tprt = '" & Replace(bjR.tPrt & "", "'", "''") & "' "
+        strSql +=
+            vbLf & " AND idam_dctr = '" & Replace(bjR.ID & "", "'", "''") & "' "
+        strSql +=
+            vbLf & " ORDER BY idam_cnt ASC "
+        damDt = MSSQL_SELECT(msCon, strSql, "")
+
+        If damDt.Rows.Count < 1 Then
+            damDt = Nothing
+            Return False
+        End If
+
+        clsCalculate = DllReflection("pelnodexCalculate.dll", "clsCalculate")
+        For Each dr As DataRow In damDt.Rows
+            If Not damJyRecordSetting(dr, "idam", jrR, clsCalculate, False, jyR) Then Continue For
+            Dup += 1
+            jyR.Dup = Dup
+            jyR.mIlto = jyR.Dup
+            Call jyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+        Next
+
+        damDt = Nothing
+        clsCalculate = Nothing
+        Return True
     End Function
 
     Private Sub TempJsCreate()

@@ -44,7 +44,7 @@ Partial Public Class frmOtherType3
             Return False
         End If
 
-        ysKeyInfo = DllReflection("cspCalculate.dll", "clsCalculate")
+        ysKeyInfo = DllReflection("pelnodexCalculate.dll", "clsCalculate")
 
         ' Returns True as soon as any source row exists, even if every row is later skipped.
         ibwonStartH = True
@@ -414,6 +414,158 @@ SKIP_XXX:
 
         wereKbConv = True
     End Function
+    '''<summary>외래 처방(odam)을 jy로 변환</summary>
+    '''<param name="Maxil">원외처방(kb)의 투약일수: 약(03, 04) 가운데 가장 긴 일수</param>
+    '''<param name="Dup">jy 번호</param>
+    Private Function wereJyConv(ByVal mscon As SqlConnection, ByVal msR As monthSelectRecord, ByVal bjR As brainJinryoRecord, ByVal jrR As jrRecord,
+                                ByRef Maxil As Integer, ByRef Dup As Integer) As Boolean
+        Dim tempDt As DataTable
+        Dim sqlStr As String
+        Dim jyR As New jyRecord
+        Dim clsCalculate As Object
+
+        sqlStr = " SELECT * FROM " & tblR.odamTbl & " "
+        sqlStr = sqlStr & vbLf & " WHERE odam_hid = '" & msText(bjR.hid) & "' "
+        sqlStr = sqlStr & vbLf & " AND odam_cham = '" & msText(bjR.Cham) & "' "
+        sqlStr = sqlStr & vbLf & " AND odam_date = '" & msText(bjR.Yymmdd) & "' "
+        sqlStr = sqlStr & vbLf & " AND odam_tprt = '" & msText(bjR.tPrt) & "' "
+        sqlStr = sqlStr & vbLf & " AND odam_dctr = '" & msText(bjR.ID) & "' "
+        sqlStr = sqlStr & vbLf & " ORDER BY odam_cnt ASC "
+        tempDt = MSSQL_SELECT(mscon, sqlStr, "")
+
+        Maxil = 0
+        If tempDt.Rows.Count < 1 Then
+            tempDt = Nothing
+            Return False
+        End If
+
+        clsCalculate = DllReflection("pelnodexCalculate.dll", "clsCalculate")
+        For Each tempR As DataRow In tempDt.Rows
+            If Not damJyRecordSetting(tempR, "odam", jrR, clsCalculate, False, jyR) Then Continue For
+            Dup += 1
+            jyR.Dup = Dup
+            jyR.mIlto = jyR.Dup
+            Call jyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+            If (Trim(jyR.hCode) = "03" Or Trim(jyR.hCode) = "04") And jyR.Chongto > Maxil Then Maxil = jyR.Chongto
+        Next
+
+        tempDt = Nothing
+        clsCalculate = Nothing
+        Return True
+    End Function
+
+    '''<summary>한방 외래 처방(odam)을 hjy로 변환 (wereStartH가 정하는 차트, 일자, 의사로 찾는다)</summary>
+    '''<param name="Dup">jy 번호</param>
+    Private Function wereJyConvH(ByVal mscon As SqlConnection, ByVal msR As monthSelectRecord, ByVal bjR As brainJinryoRecord, ByVal jrR As jrRecord,
+                                 ByRef Dup As Integer) As Boolean
+        Dim tempDt As DataTable
+        Dim sqlStr As String
+        Dim jyR As New jyRecord
+        Dim clsCalculate As Object
+
+        sqlStr = " SELECT * FROM " & tblR.odamTbl & " "
+        sqlStr = sqlStr & vbLf & " WHERE odam_cham = '" & msText(bjR.Cham) & "' "
+        sqlStr = sqlStr & vbLf & " AND odam_date = '" & msText(bjR.Yymmdd) & "' "
+        sqlStr = sqlStr & vbLf & " AND odam_dctr = '" & msText(bjR.ID) & "' "
+        sqlStr = sqlStr & vbLf & " ORDER BY odam_cnt ASC "
+        tempDt = MSSQL_SELECT(mscon, sqlStr, "")
+
+        If tempDt.Rows.Count < 1 Then
+            tempDt = Nothing
+            Return False
+        End If
+
+        clsCalculate = DllReflection("pelnodexCalculate.dll", "clsCalculate")
+        For Each tempR As DataRow In tempDt.Rows
+            If Not damJyRecordSetting(tempR, "odam", jrR, clsCalculate, True, jyR) Then Continue For
+            Dup += 1
+            jyR.Dup = Dup
+            jyR.mIlto = jyR.Dup
+            Call hjyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+        Next
+
+        tempDt = Nothing
+        clsCalculate = Nothing
+        Return True
+    End Function
+
+    '''<summary>원본 처방 한 줄(idam, odam: 열 이름의 앞머리 Pre)을 jy 구조로 옮긴다. 코드가 없는 줄은 False</summary>
+    Private Function damJyRecordSetting(ByVal dR As DataRow, ByVal Pre As String, ByVal jrR As jrRecord, ByVal clsCalculate As Object,
+                                        ByVal Hanbang As Boolean, ByRef jyR As jyRecord) As Boolean
+        Dim wysR As wysRecord
+        Dim hCode As String = "", mCode As String = "", Yewe As String = ""
+        Dim Usag As String
+
+        If Trim(dR.Item(Pre & "_code") & "") = "" Then Return False
+
+        jyR.Initialize()
+        jyR.Auto = 0
+        jyR.jrAuto = jrR.Auto
+        jyR.Saup = jrR.Saup
+        jyR.Weibgu = jrR.Weibgu
+        jyR.Chart = jrR.Chart
+        jyR.Yuhyung = jrR.Yuhyung
+        jyR.Jinchal = jrR.Jinchal
+        jyR.Ymd = jrR.Ymd
+        jyR.Dd = jrR.Dd
+        jyR.ysCode = brainYscodeSeek(Trim(dR.Item(Pre & "_code") & ""))
+
+        jyR.Ilto = 1
+        If IsNumeric(dR.Item(Pre & "_dosage")) Then jyR.Ilto = dR.Item(Pre & "_dosage")
+        jyR.Haesu = 1
+        If IsNumeric(dR.Item(Pre & "_times")) Then jyR.Haesu = dR.Item(Pre & "_times")
+        jyR.Chongto = 1
+        If IsNumeric(dR.Item(Pre & "_day")) Then jyR.Chongto = dR.Item(Pre & "_day")
+        If jyR.Haesu > 0 Then jyR.Htoyak = jyR.Ilto / jyR.Haesu
+
+        '급여구분은 묶음(mce)과 같이: bigub 1 => 2, 2 => 3
+        jyR.Gu = "0"
+        Select Case Trim(dR.Item(Pre & "_bigub") & "")
+            Case "1" : jyR.Gu = "2"
+            Case "2" : jyR.Gu = "3"
+        End Select
+
+        If Hanbang Then
+            wysR = clsCalculate.ysReadFromCodeH(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, jyR.Gu)
+        Else
+            wysR = clsCalculate.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, jyR.Gu)
+            '단가는 보험유형, 급여구분의 약가(jk)
+            Call ysSeek(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, hCode, mCode, Yewe, jyR.Danga, jyR.Gu)
+        End If
+        jyR.Myung = wysR.korMyung
+        jyR.hCode = wysR.hCode
+        jyR.mCode = wysR.mCode
+        jyR.Jumsu = jyR.Danga
+        jyR.Kumak = jyR.Danga * jyR.Ilto * jyR.Chongto
+
+        '입원은 예외코드(숫자) 아니면 "*", 외래는 비워 둔다 (원외처방 교부번호는 wereKbConv가 넣는다)
+        If Trim(jrR.Weibgu) = "1" Then
+            If IsNumeric(Trim(wysR.Yewe)) Then
+                jyR.Wecode = Trim(wysR.Yewe)
+            Else
+                jyR.Wecode = "*"
+            End If
+        End If
+
+        '용법코드는 용법변환(br)과 같이 입원 04, 외래 13 + 원본 용법
+        Usag = Trim(dR.Item(Pre & "_usag") & "")
+        If Usag <> "" Then jyR.Yongbup = IIf(Trim(jrR.Weibgu) = "1", "04", "13") & Usag
+
+        jyR.Gumsaymd = jyR.Ymd
+        jyR.gsChk = "0"
+        jyR.Giwang = "0"
+        jyR.Simya = "0"
+        jyR.Chim = "0"
+        jyR.OrderDay = jyR.Ymd
+        jyR.OrderChongto = jyR.Chongto
+        jyR.Chamgo = GetStr(Trim(dR.Item(Pre & "_remark") & ""), 0)
+        jyR.Etc8 = jrR.Jinchal
+        jyR.Etc9 = jrR.Etc10
+        jyR.Etc10 = jrR.Etc11
+
+        Return True
+    End Function
+
     ''' <summary>
     ''' Doubles single quotes for SQL Server string literals; a Nothing value becomes an empty
     ''' string.

@@ -90,14 +90,14 @@ Partial Public Class frmOtherType3
             End If
 
             .replaceChar = Trim(txtChar.Text)
-            .hanGubun = Left(cmbYh.Text, 1)
+            .hanGubun = Microsoft.VisualBasic.Left(cmbYh.Text, 1)
             ' Anything but a leading "1" becomes "0", so an empty or typed-over combo still gives
             ' a valid value.
             If Trim(.hanGubun) <> "1" Then
                 .hanGubun = "0"
             End If
 
-            .Saup = Left(cmbSaup.Text, 2)
+            .Saup = Microsoft.VisualBasic.Left(cmbSaup.Text, 2)
 
             .Weibgu = "0"
             ' Inpatient is tested first and wins if both boxes are checked. With neither checked
@@ -224,7 +224,7 @@ Partial Public Class frmOtherType3
 
         ' If the connection fails, the routine returns before the tab is disabled, so the form
         ' stays usable.
-        If MSSQLConnection2(msCon, selR.Server, "ASP", selR.ID, selR.Password) <> True Then Exit Sub
+        If SQLConnection(msCon, selR.Server, "ASP", selR.ID, selR.Password) <> True Then Exit Sub
 
         ' Disabling the whole tab stops a second conversion from being started while this one
         ' runs.
@@ -342,7 +342,7 @@ Partial Public Class frmOtherType3
 
                 ' Only the first six characters are kept; for example, "800101-1234567" becomes
                 ' "800101".
-                sValue = Left(Trim(r("medm_jumin") & ""), 6)
+                sValue = Microsoft.VisualBasic.Left(Trim(r("medm_jumin") & ""), 6)
                 Call setupTableInsert(sFKey, "025", sValue)
 
                 ' The hospital type chosen on the form decides these keys. Type "0" writes "1" and

@@ -388,7 +388,7 @@ Partial Public Class frmOtherType3
             ' = "10123456", and "0012345678" keeps its last 8 characters, "12345678".
             If orgLen > 8 Then
                 If Mid(bChart, 3, 1) = "-" Then
-                    orgStr = Left(bChart, 2) & Format(Right(bChart, 6), "000000")
+                    orgStr = Microsoft.VisualBasic.Left(bChart, 2) & Format(Microsoft.VisualBasic.Right(bChart, 6), "000000")
                 Else
                     orgStr = Mid(bChart, orgLen - 8 + 1, 8)
                 End If

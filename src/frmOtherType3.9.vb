@@ -137,13 +137,13 @@ Partial Public Class frmOtherType3
 
             ' These codes get a yoyangno looked up from the dp table, Ilto 1.1, and Xays forced to
             ' "1". That Xays later fills all three Gasan fields of jk.
-            If Left(ysR.hmCode, 2) = "09" And Trim(ysR.Sutakgu) >= "01" Then
+            If Microsoft.VisualBasic.Left(ysR.hmCode, 2) = "09" And Trim(ysR.Sutakgu) >= "01" Then
                 ysR.Yoyangno = dpYoyangkihoSeek("01", ysR.Sutakgu)
                 ysR.Ilto = 1.1
                 Xays = "1"
             End If
 
-            If Left(ysR.hmCode, 2) = "04" Then
+            If Microsoft.VisualBasic.Left(ysR.hmCode, 2) = "04" Then
                 Select Case UCase(Yboone)
                     Case "KK010" : ysR.hmCode = "0410" '- 가압좌상법
                     Case "KK020" : ysR.hmCode = "0420" '- 가압좌하법
@@ -157,7 +157,7 @@ Partial Public Class frmOtherType3
             End If
 
             ' Prefixes not listed leave buCode as Initialize set it.
-            Select Case Left(ysR.hmCode, 2)
+            Select Case Microsoft.VisualBasic.Left(ysR.hmCode, 2)
                 Case "03" : ysR.buCode = "01"
                 Case "04" : ysR.buCode = "02"
                 Case "06" : ysR.buCode = "04"
@@ -204,14 +204,14 @@ Partial Public Class frmOtherType3
             Select Case Trim(nRow("momn_bigub") & "")
                 Case "1" : Jgubun = "3"
                 Case "2"
-                    If Left(ysR.hmCode, 2) = "02" And Mid(ysR.hmCode, 3, 2) = "91" Then
+                    If Microsoft.VisualBasic.Left(ysR.hmCode, 2) = "02" And Mid(ysR.hmCode, 3, 2) = "91" Then
                         Jgubun = "3"
                     Else
                         Jgubun = "4"
                     End If
             End Select
 
-            If (Trim(Left(ysR.hmCode, 2)) = "03" Or Trim(Left(ysR.hmCode, 2)) = "04") And Trim(ysR.Yakgu) = "3" Then
+            If (Trim(Microsoft.VisualBasic.Left(ysR.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(ysR.hmCode, 2)) = "04") And Trim(ysR.Yakgu) = "3" Then
                 Call yakgaSeekFromYs(brainYscode, ysR.Bunryu, ysR.Sungbun, ysR.gmCode)
             End If
 
@@ -313,7 +313,7 @@ Partial Public Class frmOtherType3
 
                     ' This must follow the defaults above, because it may overwrite BoKDanga and
                     ' Tejang for drug codes.
-                    If (Trim(Left(ysR.hmCode, 2)) = "03" Or Trim(Left(ysR.hmCode, 2)) = "04") And Trim(ysR.Yakgu) = "3" Then
+                    If (Trim(Microsoft.VisualBasic.Left(ysR.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(ysR.hmCode, 2)) = "04") And Trim(ysR.Yakgu) = "3" Then
                         Call yakgaSeekFromJk(jkR.yCode, jkR.Ymd, jkR.Tejang, "", "", "", jkR.BoKDanga)
                     End If
 
