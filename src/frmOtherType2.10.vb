@@ -226,7 +226,7 @@ Partial Public Class frmOtherType2
             hysRec.Ilto = 1
             hysRec.Haesu = 1
             hysRec.Day = 1
-            gubun = Left(hysRec.hmCode, 2)
+            gubun = Microsoft.VisualBasic.Left(hysRec.hmCode, 2)
 
             ' Only hmCode values starting with "03" set buCode. Others keep their value from
             ' Initialize.

@@ -133,7 +133,7 @@ Partial Public Class frmOtherType2
 
     Private Sub bsBaseAdd(ByVal Dong As String) '병실코드
         ' The station name is the ward code's first character plus "병동", so "300" gives "3병동".
-        Call bsBaseTableInsert(New bsBaseRecord With {.Index = "0", .Station = Dong, .Dup = 0, .Ward = "", .stationName = Left(Dong, 1) & "병동", .wardName = "", _
+        Call bsBaseTableInsert(New bsBaseRecord With {.Index = "0", .Station = Dong, .Dup = 0, .Ward = "", .stationName = Microsoft.VisualBasic.Left(Dong, 1) & "병동", .wardName = "", _
                                                       .Etc1 = "", .Etc2 = "", .Etc3 = ""})
     End Sub
 
@@ -301,20 +301,20 @@ Partial Public Class frmOtherType2
         ' Only the month holding selR.Symd starts on that day, and only the month holding
         ' selR.Eymd ends on that day. Every other month runs from day 01 to the last day from
         ' NalsuGaesan2. When both dates fall in Ym, the period is exactly Symd to Eymd.
-        If Trim(Ym) = Trim(Left(selR.Symd, 6)) Then
+        If Trim(Ym) = Trim(Microsoft.VisualBasic.Left(selR.Symd, 6)) Then
             msR.Fymd = selR.Symd
-            If Trim(Ym) = Trim(Left(selR.Eymd, 6)) Then
+            If Trim(Ym) = Trim(Microsoft.VisualBasic.Left(selR.Eymd, 6)) Then
                 msR.Lymd = selR.Eymd
             Else
-                msR.Lymd = Ym & NalsuGaesan2(Val(Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
+                msR.Lymd = Ym & NalsuGaesan2(Val(Microsoft.VisualBasic.Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
             End If
         Else
-            If Trim(Ym) = Trim(Left(selR.Eymd, 6)) Then
+            If Trim(Ym) = Trim(Microsoft.VisualBasic.Left(selR.Eymd, 6)) Then
                 msR.Fymd = Ym & "01"
                 msR.Lymd = selR.Eymd
             Else
                 msR.Fymd = Ym & "01"
-                msR.Lymd = Ym & NalsuGaesan2(Val(Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
+                msR.Lymd = Ym & NalsuGaesan2(Val(Microsoft.VisualBasic.Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
             End If
         End If
 

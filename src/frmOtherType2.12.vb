@@ -44,13 +44,13 @@ Partial Public Class frmOtherType2
 
         myCount = DateDiff("m", Format(Val(selR.Symd), "0000-00-00"), Format(Val(selR.Eymd), "0000-00-00")) + 1
         myTemp = 0
-        myYm = Left(selR.Eymd, 6)
+        myYm = Microsoft.VisualBasic.Left(selR.Eymd, 6)
 
-        Do While Trim(myYm) >= Trim(Left(selR.Symd, 6))
+        Do While Trim(myYm) >= Trim(Microsoft.VisualBasic.Left(selR.Symd, 6))
 
             Application.DoEvents()
 
-            myYear = Val(Left(myYm, 4))
+            myYear = Val(Microsoft.VisualBasic.Left(myYm, 4))
             myMonth = Val(Mid(myYm, 5, 2))
 
             If Not monthSelectRecordSetting(msR, myYm, selR.hanGubun) Then GoTo nextStep

@@ -55,7 +55,7 @@ Partial Public Class frmOtherType2
         Else
             ' ys_hmcode is split by position: characters 1-2 go to hCode and characters 3-4 go to
             ' mCode.
-            hCode = Left(Trim(RecordSet.Rows(0).Item("ys_hmCode") & ""), 2)
+            hCode = Microsoft.VisualBasic.Left(Trim(RecordSet.Rows(0).Item("ys_hmCode") & ""), 2)
             mCode = Mid(Trim(RecordSet.Rows(0).Item("ys_hmCode") & ""), 3, 2)
 
             Wecode = Trim(RecordSet.Rows(0).Item("ys_yewe") & "")
@@ -132,14 +132,14 @@ Partial Public Class frmOtherType2
             If Trim(usrGasan) = "2" Then
                 jkR.jbDanga = boDanga * (Mid(WSREC.JaboPer, 4, 3) / 100)
             Else
-                jkR.jbDanga = boDanga * (Left(WSREC.JaboPer, 3) / 100)
+                jkR.jbDanga = boDanga * (Microsoft.VisualBasic.Left(WSREC.JaboPer, 3) / 100)
             End If
         End If
         If ilDanga = 0 Then
             If Trim(usrGasan) = "2" Then
                 jkR.ilDanga = boDanga * (Mid(WSREC.IlbanPer, 4, 3) / 100)
             Else
-                jkR.ilDanga = boDanga * (Left(WSREC.IlbanPer, 3) / 100)
+                jkR.ilDanga = boDanga * (Microsoft.VisualBasic.Left(WSREC.IlbanPer, 3) / 100)
             End If
         End If
 
@@ -317,7 +317,7 @@ Partial Public Class frmOtherType2
 
                 ' birthDay is passed to InjukSeek above before the age is computed. Only the first
                 ' three characters of the age text are kept.
-                jrR.Age = Val(Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3))
+                jrR.Age = Val(Microsoft.VisualBasic.Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3))
 
                 jrR.encType = WSREC.Setup237
 
@@ -413,7 +413,7 @@ Partial Public Class frmOtherType2
         q += $" AND a.ENTERSEQ = b.ENTERSEQ  "
         q += $" AND a.chartno = '{OraText(fjR.chartNo)}' "
         q += $" AND a.enterseq = '{OraText(fjR.enterSeq)}' "
-        q += $" AND a.orderdate LIKE '{OraText(Left(fjR.orderDate, 6))}%' "
+        q += $" AND a.orderdate LIKE '{OraText(Microsoft.VisualBasic.Left(fjR.orderDate, 6))}%' "
         q += $" AND a.deptcode = '{OraText(fjR.deptCode)}' "
         q += $" AND b.delflag  IS NULL"
         q += $" GROUP BY a.chartno, a.enterseq, a.deptcode, a.disecode, a.diseseq, b.enterdate "
@@ -440,15 +440,15 @@ Partial Public Class frmOtherType2
 
                 ' If the diagnosis first appears in the admission month, the admission date is
                 ' used. In a later month, the first day of that month is used.
-                If Left(dr.Item("ymd"), 6) = Left(dr.Item("enterdate"), 6) Then
+                If Microsoft.VisualBasic.Left(dr.Item("ymd"), 6) = Microsoft.VisualBasic.Left(dr.Item("enterdate"), 6) Then
                     jsR.Ymd = dr.Item("enterdate")
-                ElseIf Left(dr.Item("ymd"), 6) > Left(dr.Item("enterdate"), 6) Then
-                    jsR.Ymd = Left(dr.Item("ymd"), 6) & "01"
+                ElseIf Microsoft.VisualBasic.Left(dr.Item("ymd"), 6) > Microsoft.VisualBasic.Left(dr.Item("enterdate"), 6) Then
+                    jsR.Ymd = Microsoft.VisualBasic.Left(dr.Item("ymd"), 6) & "01"
 
                 End If
 
 
-                jsR.Dd = Right(jsR.Ymd, 2)
+                jsR.Dd = Microsoft.VisualBasic.Right(jsR.Ymd, 2)
 
                 ' Diagnoses are numbered from 1 in query row order.
                 jsR.Dup = Loop1

@@ -79,7 +79,7 @@ Partial Public Class frmOtherType2
                 ibwonJcConv(orCon, msR, AdmDs, jnR)
                 ' Only runs when the first 19 key characters change. Keys that differ only after
                 ' that share one run.
-                If Left(jrKey, 19) <> Left(jrKeyOld, 19) Then
+                If Microsoft.VisualBasic.Left(jrKey, 19) <> Microsoft.VisualBasic.Left(jrKeyOld, 19) Then
                     ibwonJsConv(orCon, msR, AdmDs, jnR)
                 End If
                 Call jyDateDelete(msR.jinryoDbName, msR.jyTable, jnR)
@@ -105,7 +105,7 @@ Partial Public Class frmOtherType2
             jyR.yCode = Trim(ordStr("edpscode") & "")
 
             ' Codes with these two-character prefixes are excluded, in any letter case.
-            Select Case UCase(Left(jyR.yCode, 2))
+            Select Case UCase(Microsoft.VisualBasic.Left(jyR.yCode, 2))
                 Case "AA", "AB", "KK", "AL", "J1", "J2", "J5"
                     GoTo ordqSkip_1
             End Select
@@ -139,7 +139,7 @@ Partial Public Class frmOtherType2
 
             jyR.Myung = wysR.korMyung
             othercode = hmCodeSeek(gubun, Trim(ordStr("actCode") & ""))
-            jyR.hCode = Left(othercode, 2)
+            jyR.hCode = Microsoft.VisualBasic.Left(othercode, 2)
             jyR.mCode = Mid(othercode, 3, 2)
 
             jyR.Danga = 0

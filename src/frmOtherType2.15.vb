@@ -47,7 +47,7 @@ Partial Public Class frmOtherType2
             myDt = Nothing
             Return False
         Else
-            wonCalculate = DllReflection("cspCalculate.dll", "clsCalculate")
+            wonCalculate = DllReflection("pelnodexCalculate.dll", "clsCalculate")
 
             Tcnt = myDt.Rows.Count
             i = 0
@@ -80,7 +80,7 @@ Partial Public Class frmOtherType2
                     '수납컨버젼
                     Call ibwonJcConv(orCon, msR, janData, jrData)
                     '수납마감컨버젼
-                    If Left(pChartNo, 19) <> Left(pPrevChartNo, 19) Then
+                    If Microsoft.VisualBasic.Left(pChartNo, 19) <> Microsoft.VisualBasic.Left(pPrevChartNo, 19) Then
                         Call ibwonJsConv(orCon, msR, janData, jrData)
                     End If
                     Call jyDateDelete(msR.jinryoDbName, msR.jyTable, jrData)
@@ -104,7 +104,7 @@ Partial Public Class frmOtherType2
 
                 jyData.ysCode = friposCodeSeek(Trim(myDr("maCode") & ""))  '수가원코드변환
                 jyData.yCode = Trim(myDr("edpscode") & "")
-                Select Case UCase(Left(jyData.yCode, 2))
+                Select Case UCase(Microsoft.VisualBasic.Left(jyData.yCode, 2))
                     Case "AA", "AB", "KK", "AL", "J1", "J2", "J5"  '원외처방전료 제외
                         GoTo ExitSub
 
@@ -135,7 +135,7 @@ Partial Public Class frmOtherType2
 
 
                 getMhCode = hmCodeSeek(str_bilclsflag, Trim(myDr("actCode") & ""))
-                jyData.hCode = Left(getMhCode, 2)
+                jyData.hCode = Microsoft.VisualBasic.Left(getMhCode, 2)
                 jyData.mCode = Mid(getMhCode, 3, 2)
 
 
@@ -363,6 +363,153 @@ ExitSub:
         Return True
 
 
+    End Function
+
+    ' One outpatient visit's orders in adm130t, keyed as adm050t and adm120t key the visit.
+    Private Const wereVisitOrders As String = " chartno = :p0 AND acpdate = :p1 AND acpseq = :p2 AND deptcode = :p3 "
+
+    ''' <summary>
+    ''' Outpatient orders of one visit (wereStart): the orders of adm130t, the outpatient twin of
+    ''' adm230t. Orders issued on a prescription slip are left to wereCherbangConv, which wereKbConv
+    ''' runs for the visit's slip.
+    ''' </summary>
+    Private Function wereJyConv(ByVal orCon As OracleConnection, ByVal msR As monthSelectRecord, ByVal fjR As friposJinryoRecord,
+                                ByVal jrR As jrRecord, ByRef jyDup As Integer) As Boolean
+        Return wereOrderConv(orCon, msR, jrR, wereOrderSelect(orCon, wereVisitOrders & " AND slipseq IS NULL ",
+                                                              fjR.chartNo, fjR.orderDate, fjR.enterSeq, fjR.deptCode), jyDup, 0, False)
+    End Function
+
+    ''' <summary>
+    ''' 한방 outpatient orders of one visit (wereStartH): every order of the visit, with the 한방 fee
+    ''' codes; the 한방 visit has no prescription slip step.
+    ''' </summary>
+    Private Function wereJyConvH(ByVal orCon As OracleConnection, ByVal msR As monthSelectRecord, ByVal fjR As friposJinryoRecord,
+                                 ByVal jrR As jrRecord, ByRef jyDup As Integer) As Boolean
+        Return wereOrderConv(orCon, msR, jrR, wereOrderSelect(orCon, wereVisitOrders,
+                                                              fjR.chartNo, fjR.orderDate, fjR.enterSeq, fjR.deptCode), jyDup, 0, True)
+    End Function
+
+    ''' <summary>
+    ''' Orders issued on the visit's prescription slip (adm120t slipdate, slipseq): numbered on after the
+    ''' visit's orders, each carrying the slip's number as its issue number (Gyobu), as kb does.
+    ''' </summary>
+    Private Function wereCherbangConv(ByVal orCon As OracleConnection, ByVal msR As monthSelectRecord, ByVal fjR As friposJinryoRecord,
+                                      ByVal jrR As jrRecord, ByRef jyDup As Integer, ByVal slipDate As String, ByVal slipSeq As String) As Boolean
+        Return wereOrderConv(orCon, msR, jrR, wereOrderSelect(orCon, " chartno = :p0 AND slipdate = :p1 AND slipseq = :p2 ",
+                                                              fjR.chartNo, slipDate, slipSeq), jyDup, Val(slipSeq), False)
+    End Function
+
+    ''' <summary>
+    ''' The outpatient orders (adm130t) that match the condition, undeleted and not of incomflag 52, in
+    ''' order sequence; values(i) is the condition's :p{i}.
+    ''' </summary>
+    Private Function wereOrderSelect(ByVal orCon As OracleConnection, ByVal condition As String, ByVal ParamArray values() As String) As DataTable
+        Dim orCmd As New OracleCommand(" SELECT * FROM adm130t WHERE " & condition &
+                                       " AND ( incomflag <> '52' OR incomflag IS NULL ) AND delflag IS NULL ORDER BY orderseq ASC ", orCon)
+        Dim orDt As New DataTable
+        For i As Integer = 0 To values.Length - 1
+            orCmd.Parameters.AddWithValue("p" & i, values(i))
+        Next
+        Call New OracleDataAdapter With {.SelectCommand = orCmd}.Fill(orDt)
+        Return orDt
+    End Function
+
+    ''' <summary>
+    ''' Writes one jy row per order, numbered on from jyDup, by the rules ibwonStart and ibwonStartH
+    ''' apply to the inpatient orders; Hanbang takes the 한방 fee codes and the acupoints. Returns
+    ''' False when there is no order.
+    ''' </summary>
+    Private Function wereOrderConv(ByVal orCon As OracleConnection, ByVal msR As monthSelectRecord, ByVal jrR As jrRecord, ByVal orders As DataTable,
+                                   ByRef jyDup As Integer, ByVal Gyobu As Double, ByVal Hanbang As Boolean) As Boolean
+        Dim jyR As New jyRecord
+        Dim wysR As wysRecord
+        Dim hmCode As String
+        Dim orderCalc As Object
+
+        If orders.Rows.Count < 1 Then Return False
+
+        orderCalc = DllReflection("pelnodexCalculate.dll", "clsCalculate")
+
+        For Each dr As DataRow In orders.Rows
+            jyR.Initialize()
+            jyR.jrAuto = jrR.Auto
+            jyR.Saup = jrR.Saup
+            jyR.Weibgu = jrR.Weibgu
+            jyR.Chart = jrR.Chart
+            jyR.Yuhyung = jrR.Yuhyung
+            jyR.Jinchal = jrR.Jinchal
+            jyR.Ymd = jrR.Ymd
+            jyR.Dd = jrR.Dd
+
+            jyR.ysCode = friposCodeSeek(Trim(dr("maCode") & ""))
+            jyR.yCode = Trim(dr("edpscode") & "")
+            '원외처방전료 제외
+            Select Case UCase(Microsoft.VisualBasic.Left(jyR.yCode, 2))
+                Case "AA", "AB", "KK", "AL", "J1", "J2", "J5"
+                    Continue For
+            End Select
+
+            jyR.Gu = "0"
+            Select Case Trim(dr("priceflag") & "")
+                Case "2", "3"
+                    jyR.Gu = Trim(dr("priceflag") & "")
+            End Select
+            jyR.Ilto = 1 : If IsNumeric(dr("orderqty")) Then jyR.Ilto = dr("orderqty")
+            jyR.Haesu = 1 : If IsNumeric(dr("ordercnt")) Then jyR.Haesu = dr("ordercnt")
+            jyR.Chongto = 1 : If IsNumeric(dr("orderday")) Then jyR.Chongto = dr("orderday")
+            If jyR.Haesu > 0 Then jyR.Htoyak = jyR.Ilto / jyR.Haesu
+
+            If Hanbang Then
+                wysR = orderCalc.ysReadFromCodeH(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, jyR.Gu)
+            Else
+                wysR = orderCalc.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, jyR.Gu)
+            End If
+            If Trim(wysR.hCode) = "14" And Trim(wysR.mCode) = "10" Then Continue For
+            jyR.Myung = wysR.korMyung
+
+            hmCode = hmCodeSeek(Trim(dr("bilClsFlag") & ""), Trim(dr("actCode") & ""))
+            jyR.hCode = Microsoft.VisualBasic.Left(hmCode, 2)
+            jyR.mCode = Mid(hmCode, 3, 2)
+
+            jyR.Danga = 0 : If IsNumeric(dr("maprice")) Then jyR.Danga = dr("maprice")
+            jyR.Jumsu = jyR.Danga
+            jyR.Kumak = jyR.Danga * jyR.Ilto * jyR.Chongto
+            jyR.Gyobu = Gyobu
+            jyR.Gumsaymd = Trim(jrR.Ymd)
+            jyR.gsChk = "0"
+            jyR.Giwang = "0"
+            jyR.Simya = "0"
+
+            If Trim(jyR.hCode) = "05" And Trim(jyR.mCode) = "16" Then
+                jyR.dpGubun = "03"
+                jyR.dpCode = "01"
+            ElseIf Trim(jyR.hCode) = "09" And (Trim(dr("bilClsFlag") & "") = "09031" Or Trim(dr("bilClsFlag") & "") = "09032") Then
+                jyR.dpGubun = "01"
+                jyR.dpCode = "01"
+            End If
+
+            jyDup = jyDup + 1
+            jyR.Etc8 = jrR.Jinchal
+            jyR.Etc9 = jrR.Etc10
+            jyR.Etc10 = jrR.Etc11
+            jyR.Dup = jyDup
+            jyR.mIlto = jyR.Dup
+
+            If Hanbang Then
+                jyR.Chim = "0"
+                If Trim(jyR.hCode) = "04" Then
+                    jyR.Hyul1 = hyCodeSeek(orCon, Trim(dr("point1") & ""))
+                    jyR.Hyul2 = hyCodeSeek(orCon, Trim(dr("point2") & ""))
+                    jyR.Hyul3 = hyCodeSeek(orCon, Trim(dr("point3") & ""))
+                End If
+                hjyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+            Else
+                jyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+            End If
+        Next
+
+        orderCalc = Nothing
+        Return True
     End Function
 
 End Class

@@ -99,7 +99,7 @@ Partial Public Class frmOtherType2
 
         ' The first character of enterpath fills doLoad and the second fills ibLoad. Both are
         ' empty when enterpath is empty.
-        itR.doLoad = Left(Trim(dR("enterpath") & ""), 1)
+        itR.doLoad = Microsoft.VisualBasic.Left(Trim(dR("enterpath") & ""), 1)
         itR.ibLoad = Mid(Trim(dR("enterpath") & ""), 2, 1)
 
         itR.Chamgo = SqlStr(Trim(dR("address2") & ""), 0)
@@ -230,7 +230,7 @@ Partial Public Class frmOtherType2
 
         Dim iQ As String
 
-        Dim oA As Object = DllReflection("cspCalculate.dll", "clsCalculate")
+        Dim oA As Object = DllReflection("pelnodexCalculate.dll", "clsCalculate")
 
 
         Dim itT, itA As Integer
@@ -245,7 +245,7 @@ Partial Public Class frmOtherType2
         motherForm.lblInfoSub.Text = ""
 
         ipgnoEndymd = Format(Now, "yyyyMMdd")
-        ipgnoEndymd = Left(ipgnoEndymd, 6) & NalsuGaesan2(Val(Left(ipgnoEndymd, 4)), Val(Mid(ipgnoEndymd, 5, 2)))
+        ipgnoEndymd = Microsoft.VisualBasic.Left(ipgnoEndymd, 6) & NalsuGaesan2(Val(Microsoft.VisualBasic.Left(ipgnoEndymd, 4)), Val(Mid(ipgnoEndymd, 5, 2)))
 
         iQ = " SELECT * , " & Decryptsql("it_jumin", "itjumin") & " FROM it, ich "
         iQ = iQ & " WHERE it_auto = ch_itauto "
@@ -300,7 +300,7 @@ Partial Public Class frmOtherType2
         ' empty end date.
         If Trim(EYmd) = "" Then EYmd = Format(Now, "yyyyMMdd")
 
-        Dim ipgYm As String = Left(SYmd, 6)
+        Dim ipgYm As String = Microsoft.VisualBasic.Left(SYmd, 6)
         Dim ipgnoSymd As String
         Dim ipgnoEymd As String
         Dim ipgnoGubun As String = ""
@@ -310,14 +310,14 @@ Partial Public Class frmOtherType2
         ' Example: admitted on day 15 of month M and discharged on day 10 of month M+2 gives three
         ' rows: day 15 to month end (Gubun "1"), day 1 to month end (Gubun "1"), and day 1 to day
         ' 10 (the stay's own Gubun).
-        Do Until Trim(ipgYm) > Left(EYmd, 6)
+        Do Until Trim(ipgYm) > Microsoft.VisualBasic.Left(EYmd, 6)
 
-            Dim ipgYear As Integer = Left(ipgYm, 4)
+            Dim ipgYear As Integer = Microsoft.VisualBasic.Left(ipgYm, 4)
             Dim ipgMonth As Integer = Mid(ipgYm, 5, 2)
 
-            If Trim(ipgYm) = Left(SYmd, 6) Then
+            If Trim(ipgYm) = Microsoft.VisualBasic.Left(SYmd, 6) Then
                 ipgnoSymd = SYmd
-                If Trim(ipgYm) = Left(EYmd, 6) Then
+                If Trim(ipgYm) = Microsoft.VisualBasic.Left(EYmd, 6) Then
                     If Trim(itR.Teymd) = "" Then
                         ipgnoGubun = "0"
                         ipgnoEymd = ""
@@ -330,7 +330,7 @@ Partial Public Class frmOtherType2
                     ipgnoGubun = "1"
                 End If
             Else
-                If Trim(ipgYm) = Left(EYmd, 6) Then
+                If Trim(ipgYm) = Microsoft.VisualBasic.Left(EYmd, 6) Then
                     ipgnoSymd = ipgYm & "01"
                     If Trim(itR.Teymd) = "" Then
                         ipgnoGubun = "0"
@@ -393,7 +393,7 @@ Partial Public Class frmOtherType2
 
         Dim sQ As String
 
-        Dim oA As Object = DllReflection("cspCalculate.dll", "clsCalculate")
+        Dim oA As Object = DllReflection("pelnodexCalculate.dll", "clsCalculate")
 
         itR.Initialize()
         ichR.Initialize()

@@ -145,7 +145,7 @@ Partial Public Class frmOtherType2
                         .Sex = itRec.Sex '성별
                         ' Only the first three characters of the age text are kept before
                         ' converting to a number.
-                        .Nai = Val(Left(AgeCalculate(.Ymd, itRec.birthDay), 3))   '나이
+                        .Nai = Val(Microsoft.VisualBasic.Left(AgeCalculate(.Ymd, itRec.birthDay), 3))   '나이
                         .Jumin = itRec.Jumin '주민번호
                         .Byungsil = itRec.bsCode '병실
                         .Q1 = p3val(1)
@@ -174,7 +174,7 @@ Partial Public Class frmOtherType2
                         .Startymd = ichRec1.Startymd
                         .Suname = itRec.Suname '수진자명
                         .Sex = itRec.Sex '성별
-                        .Nai = Val(Left(AgeCalculate(.Ymd, itRec.birthDay), 3))
+                        .Nai = Val(Microsoft.VisualBasic.Left(AgeCalculate(.Ymd, itRec.birthDay), 3))
                         .Jumin = itRec.Jumin '주민번호
                         .Byungsil = itRec.bsCode '병실
                         .Q1 = p3val(1)
@@ -200,7 +200,7 @@ Partial Public Class frmOtherType2
             If Trim(enDate) = "" Then
                 ' A missing end date is replaced with the current year and month plus the day
                 ' NalsuGaesan2 returns for them.
-                enDate = Left(rebuildYM, 6) & NalsuGaesan2(Val(Left(rebuildYM, 4)), Val(Mid(rebuildYM, 5, 2)))
+                enDate = Microsoft.VisualBasic.Left(rebuildYM, 6) & NalsuGaesan2(Val(Microsoft.VisualBasic.Left(rebuildYM, 4)), Val(Mid(rebuildYM, 5, 2)))
             End If
 
             Dim pSyear As Integer
@@ -209,25 +209,25 @@ Partial Public Class frmOtherType2
             Dim pSdate As String
             Dim pEdate As String
 
-            pYM = Left(stDate, 6)
+            pYM = Microsoft.VisualBasic.Left(stDate, 6)
             ' yyyyMM strings have a fixed width, so the string comparison orders months correctly.
             ' For example, 20230315 to 20230510 gives periods 20230315-20230331, 20230401-20230430
             ' and 20230501-20230510.
-            Do While Trim(pYM) <= Left(enDate, 6)
-                pSyear = Val(Left(pYM, 4))
+            Do While Trim(pYM) <= Microsoft.VisualBasic.Left(enDate, 6)
+                pSyear = Val(Microsoft.VisualBasic.Left(pYM, 4))
                 pSmonth = Val(Mid(pYM, 5, 2))
 
                 ' Only the first month starts on the real start date; later months start on day
                 ' 01.
-                If Trim(pYM) = Left(stDate, 6) Then
+                If Trim(pYM) = Microsoft.VisualBasic.Left(stDate, 6) Then
                     pSdate = stDate
-                    If Trim(pYM) = Left(enDate, 6) Then
+                    If Trim(pYM) = Microsoft.VisualBasic.Left(enDate, 6) Then
                         pEdate = enDate
                     Else
                         pEdate = Trim(pYM) & NalsuGaesan2(pSyear, pSmonth)
                     End If
                 Else
-                    If Trim(pYM) = Left(enDate, 6) Then
+                    If Trim(pYM) = Microsoft.VisualBasic.Left(enDate, 6) Then
                         pSdate = Trim(pYM) & "01"
                         pEdate = enDate
                     Else
@@ -255,7 +255,7 @@ Partial Public Class frmOtherType2
                     .Etc5 = 0
                     ' The final month is marked with Etc5 "1". When the source row had no end
                     ' date, the stay stays open: Gubun "0", empty Endymd and Etc5 "0".
-                    If Trim(pYM) = Left(enDate, 6) Then
+                    If Trim(pYM) = Microsoft.VisualBasic.Left(enDate, 6) Then
                         .Etc5 = "1"
                         If Trim(readEnDate) = "" Then
                             .Gubun = "0"

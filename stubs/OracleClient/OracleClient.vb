@@ -107,8 +107,17 @@ Namespace Global.System.Data.OracleClient
             Me.Connection = connection
         End Sub
 
+        Public ReadOnly Property Parameters As New OracleParameterCollection
+
+        ' Oracle's placeholders :name become MariaDB's @name.
         Friend Function Inner() As MySqlCommand
-            Return New MySqlCommand(CommandText, Connection.Inner)
+            Dim cmd As New MySqlCommand(CommandText, Connection.Inner)
+            For Each p As OracleParameter In Parameters.Items
+                Dim name As String = p.ParameterName.TrimStart(":"c)
+                cmd.CommandText = Regex.Replace(cmd.CommandText, ":" & name & "\b", "@" & name)
+                cmd.Parameters.AddWithValue("@" & name, p.Value)
+            Next
+            Return cmd
         End Function
 
         Public Function ExecuteNonQuery() As Integer
@@ -119,6 +128,21 @@ Namespace Global.System.Data.OracleClient
             End Try
         End Function
 
+    End Class
+
+    Public Class OracleParameter
+        Public Property ParameterName As String
+        Public Property Value As Object
+    End Class
+
+    Public Class OracleParameterCollection
+        Friend ReadOnly Items As New List(Of OracleParameter)
+
+        Public Function AddWithValue(parameterName As String, value As Object) As OracleParameter
+            Dim p As New OracleParameter With {.ParameterName = parameterName, .Value = value}
+            Items.Add(p)
+            Return p
+        End Function
     End Class
 
     Public Class OracleDataAdapter
