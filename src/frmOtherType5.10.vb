@@ -94,6 +94,108 @@ Partial Public Class frmOtherType5
 
     End Sub
 
+    ''' <summary>
+    ''' Copies one visit-day's orders (처방내역) into jy, after removing that day's earlier jy rows of
+    ''' the visit record, so a second source row of the same day writes the same rows again. Dup
+    ''' continues the caller's count. maxChongto returns the longest days among the rows that
+    ''' kbConv stamps with the prescription number (hCode 03 or 04 with no Wecode).
+    ''' </summary>
+    Private Function jyConv(ByVal msCon As SqlConnection, ByVal msR As monthSelectRecord, ByVal ajR As welvavikJinryoRecord,
+                            ByVal jrR As clsCalculateStructure.jrRecord, ByRef maxChongto As Integer, ByRef Dup As Integer) As Boolean
+
+        Dim dTable As New DataTable : Dim sQuery As String
+        Dim jyR As New clsCalculateStructure.jyRecord
+        Dim wysR As clsCalculateStructure.wysRecord
+        Dim calC As Object = DllReflection("pelnodexCalculate.dll", "clsCalculate")
+
+        sQuery = " SELECT * FROM 처방내역 "
+        sQuery = sQuery & " WHERE 환자번호 = @chart AND 내원번호 = @number AND 외래입원 = @weibgu "
+        sQuery = sQuery & " AND CONVERT(VARCHAR(10), 처방일시, 23) = @ymd "
+        sQuery = sQuery & " ORDER BY 처방일시 ASC, 최종번호 ASC "
+        Using cmd As New SqlCommand(sQuery, msCon)
+            cmd.Parameters.AddWithValue("@chart", ajR.aChart & "")
+            cmd.Parameters.AddWithValue("@number", ajR.inNumber & "")
+            cmd.Parameters.AddWithValue("@weibgu", ajR.Weibgu & "")
+            cmd.Parameters.AddWithValue("@ymd", Format(Val(jrR.Ymd), "0000-00-00"))
+            Call New SqlDataAdapter(cmd).Fill(dTable)
+        End Using
+        If dTable.Rows.Count < 1 Then
+            dTable = Nothing
+            Return False
+        End If
+
+        Call jyDateDelete(msR.jinryoDbName, msR.jyTable, jrR)
+
+        For Each tRow As DataRow In dTable.Rows
+            jyR.Initialize()
+            ' Rows without a hospital code have nothing to look up and are skipped.
+            jyR.ysCode = welvavikYscodeSeek(Trim(tRow("병원전용코드") & ""), 0)
+            If Trim(jyR.ysCode) = "" Then Continue For
+
+            jyR.Auto = 0
+            jyR.jrAuto = jrR.Auto
+            jyR.Saup = jrR.Saup
+            jyR.Weibgu = jrR.Weibgu
+            jyR.Chart = jrR.Chart
+            jyR.Yuhyung = jrR.Yuhyung
+            jyR.Jinchal = jrR.Jinchal
+            jyR.Ymd = jrR.Ymd
+            jyR.Dd = jrR.Dd
+            jyR.yCode = Trim(tRow("연합회코드") & "")
+
+            ' Name, item codes and pay class come from the converted fee code (약수가) in force on
+            ' the day.
+            wysR = calC.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, "")
+            jyR.Myung = wysR.korMyung
+            jyR.hCode = wysR.hCode
+            jyR.mCode = wysR.mCode
+            jyR.Gu = wysR.Gu
+            If Trim(jyR.Gu) = "" Then jyR.Gu = "0"
+
+            ' Non-numeric or empty quantities fall back to 1; 용법 "3/1" gives 3 times.
+            jyR.Ilto = 1
+            If IsNumeric(Trim(tRow("일투") & "")) Then jyR.Ilto = CDbl(Trim(tRow("일투") & ""))
+            jyR.Haesu = welvavikYongbupHaesuSeek(Trim(tRow("용법") & ""))
+            jyR.Chongto = 1
+            If IsNumeric(Trim(tRow("일수") & "")) Then jyR.Chongto = CDbl(Trim(tRow("일수") & ""))
+            If jyR.Haesu > 0 Then jyR.Htoyak = jyR.Ilto / jyR.Haesu
+            jyR.Danga = Val(Trim(tRow("단가") & ""))
+            jyR.Jumsu = jyR.Danga
+            jyR.Kumak = jyR.Danga * jyR.Ilto * jyR.Chongto
+
+            ' Inpatient orders are given in the ward: the code's exception mark, or "*".
+            jyR.Wecode = ""
+            If Trim(jrR.Weibgu) = "1" Then
+                If IsNumeric(Trim(wysR.Yewe)) Then jyR.Wecode = Trim(wysR.Yewe) Else jyR.Wecode = "*"
+            End If
+
+            jyR.Yongbup = ""
+            jyR.Simya = "0"
+            jyR.Gyobu = 0
+            jyR.Gumsaymd = jrR.Ymd
+            jyR.gsChk = "0"
+            jyR.Giwang = "0"
+            jyR.Username = ""
+            jyR.Etc8 = jrR.Jinchal
+            jyR.Etc9 = jrR.Etc10
+            jyR.Etc10 = jrR.Etc11
+
+            Dup = Dup + 1
+            jyR.Dup = Dup
+            jyR.mIlto = jyR.Dup
+            jyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+
+            If (Trim(jyR.hCode) = "03" Or Trim(jyR.hCode) = "04") And Trim(jyR.Wecode) = "" Then
+                If jyR.Chongto > maxChongto Then maxChongto = CInt(jyR.Chongto)
+            End If
+        Next
+
+        dTable = Nothing
+        calC = Nothing
+        Return True
+
+    End Function
+
     Private Function kbConv(ByVal msCon As SqlConnection, ByVal msR As monthSelectRecord, ByVal ajR As welvavikJinryoRecord,
                             ByVal jrR As clsCalculateStructure.jrRecord, ByRef maxChongto As Integer) As Boolean
 

@@ -75,7 +75,7 @@ Partial Public Class frmOtherType5
 
         Dim msCon As SqlClient.SqlConnection = Nothing
         selectRecordSetting()
-        If CCP.MSSQLConnection2(msCon, selR.Server, selR.Database, selR.ID, selR.Password) = False Then
+        If CCX.SQLConnection(msCon, selR.Server, selR.Database, selR.ID, selR.Password) = False Then
             MsgBox("데이터베이스연결을 확인하세요.!!", vbInformation, "예 시 회 사 (주)")
             Exit Sub
         End If

@@ -72,7 +72,7 @@ Partial Public Class frmOtherType5
                 WReC.Bunji = GetStr(Trim(tRow("주소2") & ""), 0)    '  *  상세주소(동번지)
                 WReC.Gongje = ""                                    '  *  입력경로("03"-예약, "04"-방문예약)
                 If IsDate(Trim(tRow("등록일시") & "")) Then
-                    WReC.Fymd = Format(Trim(tRow("등록일시") & ""), "yyyyMMdd") '  *  입력일자
+                    WReC.Fymd = Format(CDate(Trim(tRow("등록일시") & "")), "yyyyMMdd") '  *  입력일자
                 End If
                 ' Used when 등록일시 is missing or not a date, so Fymd, Lymd and the insurance
                 ' fallback date are never blank.
@@ -180,13 +180,13 @@ Partial Public Class frmOtherType5
                         Case "07"                          '  자동차보험(자보)
                             BReC.Upchemyung = Trim(iRow("차량번호") & "")  '  차량번호
                             BReC.Sungkiho = Trim(iRow("사고자성명") & "")      '  사고자명
-                            BReC.Sagoymd = Format(Trim(iRow("사고일시") & ""), "yyyyMMdd")  '  사고일자
-                            BReC.Okymd = Format(Trim(iRow("사고일시") & ""), "HHmmss")      '  사고시간
+                            If IsDate(Trim(iRow("사고일시") & "")) Then BReC.Sagoymd = Format(CDate(Trim(iRow("사고일시") & "")), "yyyyMMdd")  '  사고일자
+                            If IsDate(Trim(iRow("사고일시") & "")) Then BReC.Okymd = Format(CDate(Trim(iRow("사고일시") & "")), "HHmmss")      '  사고시간
                         Case "08"                          '  산재
                             BReC.Upchemyung = Trim(iRow("업체명칭") & "")  '  업체명칭
                             BReC.Sungkiho = Trim(iRow("업체코드") & "")    '  업체코드
-                            BReC.Sagoymd = Format(Trim(iRow("사고일시") & ""), "yyyyMMdd")  '  사고일자
-                            BReC.Okymd = Format(Trim(iRow("승인일시") & ""), "yyyyMMdd")    '  승인일자
+                            If IsDate(Trim(iRow("사고일시") & "")) Then BReC.Sagoymd = Format(CDate(Trim(iRow("사고일시") & "")), "yyyyMMdd")  '  사고일자
+                            If IsDate(Trim(iRow("승인일시") & "")) Then BReC.Okymd = Format(CDate(Trim(iRow("승인일시") & "")), "yyyyMMdd")    '  승인일자
                     End Select
                     BReC.USERNAME = ""                     '  *  사용자정보
                     BReC.acceptNO = ""                     '  * 접수번호

@@ -386,11 +386,217 @@ nextLine:
         itRead = True
     End Function
 
+    ''' <summary>
+    ''' Copies each pneumonia (구분 1) and sepsis (구분 2) assessment of 폐렴패혈증 into pnelist or
+    ''' seplist, for the claim period that is open on the assessment day. Rows whose admission is not
+    ''' in it and ich are skipped. Items marked "Y" become 1.
+    ''' </summary>
     Private Sub pneSepConv(ByVal msCon As SqlClient.SqlConnection)
+        Dim msDt As New DataTable
+        Dim itR As New clsCalculateStructure.itRecord, ichR As New clsCalculateStructure.ichRecord
+        Dim pneR As New pneRecord, sepR As New sepRecord
+        Dim Q(6) As Integer, Ymd As String, Ibymd As String
 
+        motherForm.barSub.Value = 0
+        motherForm.lblInfoMain.Text = ""
+        motherForm.lblInfoSub.Text = ""
+
+        modCommon.TableExist(modCommon.myCon, "", modCommon.WSREC.DBDir, "pnelist", True)
+        modCommon.TableExist(modCommon.myCon, "", modCommon.WSREC.DBDir, "seplist", True)
+
+        Using cmd As New SqlClient.SqlCommand(" SELECT * FROM 폐렴패혈증 ORDER BY 구분 ASC, 환자번호 ASC, 평가일 ASC ", msCon)
+            Call New SqlClient.SqlDataAdapter(cmd).Fill(msDt)
+        End Using
+        If msDt.Rows.Count < 1 Then
+            MsgBox("변환할 폐렴.패혈증이 없습니다.!!", vbInformation, "샘 플 시 스 템 (주)")
+            msDt = Nothing
+            Return
+        End If
+
+        Dim nowCount As Integer = msDt.Rows.Count
+        Dim nowCNT As Integer = 0
+        For Each msR As DataRow In msDt.Rows
+            Application.DoEvents()
+            nowCNT += 1
+
+            Ymd = ""
+            If IsDate(Trim$(msR("평가일") & "")) Then Ymd = Format$(CDate(Trim$(msR("평가일") & "")), "yyyyMMdd")
+            Ibymd = ""
+            If IsDate(Trim$(msR("입원일시") & "")) Then Ibymd = Format$(CDate(Trim$(msR("입원일시") & "")), "yyyyMMdd")
+            If Trim$(Ymd) <> "" AndAlso itRead(welvavikChartSeek(Trim$(msR("환자번호") & "")), Ibymd, Ymd, itR, ichR) = True Then
+                For i As Integer = 1 To 6
+                    Q(i) = If(UCase$(Trim$(msR("항목" & i) & "")) = "Y", 1, 0)
+                Next
+                If Trim$(msR("구분") & "") = "1" Then
+                    pneR.Initialize()
+                    pneR.Auto = 0
+                    pneR.Ymd = Ymd
+                    pneR.Chart = ichR.Chart
+                    pneR.Yuhyung = ichR.Yuhyung
+                    pneR.Ibymd = ichR.Ibymd
+                    pneR.Startymd = ichR.Startymd
+                    pneR.Suname = itR.Suname
+                    pneR.Sex = itR.Sex
+                    pneR.Nai = Val(Strings.Left(AgeCalculate(Ymd, itR.birthDay), 3))
+                    pneR.Jumin = itR.Jumin
+                    pneR.Byungsil = itR.bsCode
+                    pneR.Q1 = Q(1) : pneR.Q2 = Q(2) : pneR.Q3 = Q(3) : pneR.Q4 = Q(4) : pneR.Q5 = Q(5) : pneR.Q6 = Q(6)
+                    pneR.Doctor = "0"
+                    pneR.Tester = Trim$(msR("평가자") & "")
+                    pneR.encType = WSREC.Setup237
+                    pneTableInsert(pneR)
+                ElseIf Trim$(msR("구분") & "") = "2" Then
+                    sepR.Initialize()
+                    sepR.Auto = 0
+                    sepR.Ymd = Ymd
+                    sepR.Chart = ichR.Chart
+                    sepR.Yuhyung = ichR.Yuhyung
+                    sepR.Ibymd = ichR.Ibymd
+                    sepR.Startymd = ichR.Startymd
+                    sepR.Suname = itR.Suname
+                    sepR.Sex = itR.Sex
+                    sepR.Nai = Val(Strings.Left(AgeCalculate(Ymd, itR.birthDay), 3))
+                    sepR.Jumin = itR.Jumin
+                    sepR.Byungsil = itR.bsCode
+                    sepR.Q1 = Q(1) : sepR.Q21 = Q(2) : sepR.Q22 = Q(3) : sepR.Q23 = Q(4) : sepR.Q24 = Q(5)
+                    sepR.Doctor = "0"
+                    sepR.Tester = Trim$(msR("평가자") & "")
+                    sepR.encType = WSREC.Setup237
+                    sepTableInsert(sepR)
+                End If
+                motherForm.lblInfoSub.Text = "폐렴,패혈증변환 => 차트번호:" & itR.Chart & "  수진자명:" & itR.Suname & "  평가일자:" & Format$(Val(Ymd), "0000년 00월 00일")
+            End If
+
+            With motherForm.barSub
+                .Value = CLng(nowCNT / nowCount * 100)
+                .Text = .Value & " %"
+            End With
+        Next
+
+        msDt = Nothing
+
+        MsgBox("폐렴,패혈증 변환이 완료되었습니다.!!", vbInformation, "샘 플 시 스 템 (주)")
     End Sub
 
+    ''' <summary>
+    ''' Copies each long-term care assessment of 환자평가표 (columns named by the form's items, b_1,
+    ''' c_5a, d_1, ...) into ltcdrglist, for the claim period that is open on the assessment day.
+    ''' Rows whose admission is not in it and ich are skipped.
+    ''' </summary>
     Private Sub ltcDrgConv(ByVal msCon As SqlClient.SqlConnection)
+        Dim msDt As New DataTable
+        Dim itR As New clsCalculateStructure.itRecord, ichR As New clsCalculateStructure.ichRecord
+        Dim ldlR As New ltcDrgListRecord
+        Dim Ymd As String, Ibymd As String, i As Integer
 
+        motherForm.barSub.Value = 0
+        motherForm.lblInfoMain.Text = ""
+        motherForm.lblInfoSub.Text = ""
+
+        modCommon.TableExist(modCommon.myCon, "", modCommon.WSREC.DBDir, "ltcdrglist", True)
+
+        Using cmd As New SqlClient.SqlCommand(" SELECT * FROM 환자평가표 ORDER BY 환자번호 ASC, 평가일 ASC ", msCon)
+            Call New SqlClient.SqlDataAdapter(cmd).Fill(msDt)
+        End Using
+        If msDt.Rows.Count < 1 Then
+            MsgBox("변환할 환자평가표가 없습니다.!!", vbInformation, "샘 플 시 스 템 (주)")
+            msDt = Nothing
+            Return
+        End If
+
+        Dim nowCount As Integer = msDt.Rows.Count
+        Dim nowCNT As Integer = 0
+        For Each dr As DataRow In msDt.Rows
+            Application.DoEvents()
+            nowCNT += 1
+
+            Ymd = ""
+            If IsDate(Trim$(dr("평가일") & "")) Then Ymd = Format$(CDate(Trim$(dr("평가일") & "")), "yyyyMMdd")
+            Ibymd = ""
+            If IsDate(Trim$(dr("입원일시") & "")) Then Ibymd = Format$(CDate(Trim$(dr("입원일시") & "")), "yyyyMMdd")
+            If Trim$(Ymd) <> "" AndAlso itRead(welvavikChartSeek(Trim$(dr("환자번호") & "")), Ibymd, Ymd, itR, ichR) = True Then
+                With ldlR
+                    .Initialize()
+                    .Auto = 0
+                    .Ymd = Ymd
+                    .Saup = ichR.Saup
+                    .YoyangKiho = WKSREC(ichR.Saup).Yoyangno
+                    .Chart = ichR.Chart
+                    .Yuhyung = ichR.Yuhyung
+                    .Fibymd = itR.Fymd
+                    .Ibymd = ichR.Ibymd
+                    .Startymd = ichR.Startymd
+                    .Jinchal = itR.Jinchal
+                    .Suname = itR.Suname
+                    .Sex = itR.Sex
+                    .Jumin = itR.Jumin
+                    .Nai = Val(Strings.Left(AgeCalculate(Ymd, itR.birthDay), 3))
+                    .Byungsil = itR.bsCode
+                    .Gubun = Trim$(dr("평가구분") & "")              '1:평가표 2:통합 3:중도퇴실
+                    .Stay = Trim$(dr("입원전상태") & "")
+                    .Career = Trim$(dr("교육수준") & "")
+                    .BPHigh = Val(dr("혈압1") & "")
+                    .BPLow = Val(dr("혈압2") & "")
+                    .B1 = Val(dr("b_1") & "")
+                    .B2 = Trim$(dr("b_2") & "")
+                    .C1 = Trim$(dr("c_1") & "")
+                    .C2 = Trim$(dr("c_2") & "")
+                    .C3 = Trim$(dr("c_3") & "")
+                    .C4 = Trim$(dr("c_4") & "")
+                    ' Lettered sub-items: c_5a .. c_5n fill C5(1) .. C5(14), and so on.
+                    For i = 1 To 14 : .C5(i) = Trim$(dr("c_5" & Chr(96 + i)) & "") : Next
+                    .C6_a = Trim$(dr("c_6a") & "")
+                    .C6_b1 = Val(dr("c_6b1") & "")
+                    .C6_b2 = Trim$(dr("c_6b2") & "")
+                    For i = 1 To 10 : .D(i) = Val(dr("d_" & i) & "") : Next
+                    .D11 = Val(dr("d_11") & "")
+                    .D12_a = Val(dr("d_12a") & "")
+                    .D12_b = Val(dr("d_12b") & "")
+                    .D12_c = Val(dr("d_12c") & "")
+                    .E1 = Val(dr("e_1") & "")
+                    .E2 = Val(dr("e_2") & "")
+                    For i = 1 To 8 : .E3(i) = Val(dr("e_3" & Chr(96 + i)) & "") : Next
+                    For i = 1 To 23 : .F1(i) = Val(dr("f_1" & Chr(96 + i)) & "") : Next
+                    For i = 1 To 8 : .F2(i) = Val(dr("f_2" & Chr(96 + i)) & "") : Next
+                    For i = 1 To 5 : .G1(i) = Val(dr("g_1" & Chr(96 + i)) & "") : Next
+                    .G3_a = Val(dr("g_3a") & "")
+                    .G3_b = Val(dr("g_3b") & "")
+                    .G4 = Val(dr("g_4") & "")
+                    .H1 = Val(dr("h_1") & "")
+                    .H3_a = Val(dr("h_3a") & "")
+                    .H3_b = Val(dr("h_3b") & "")
+                    .H4_a = Trim$(dr("h_4a") & "")
+                    .H4_b = Trim$(dr("h_4b") & "")
+                    For i = 1 To 4
+                        .I1_a(i) = Val(dr("i_1" & Chr(96 + i) & "1") & "")
+                        .I1_b(i) = Val(dr("i_1" & Chr(96 + i) & "2") & "")
+                    Next
+                    .I2_a = Val(dr("i_2a") & "")
+                    .I2_b = Trim$(dr("i_2b") & "")
+                    .I3 = Val(dr("i_3") & "")
+                    For i = 1 To 5 : .I4(i) = Val(dr("i_4" & Chr(96 + i)) & "") : Next
+                    For i = 1 To 7 : .I5(i) = Val(dr("i_5" & Chr(96 + i)) & "") : Next
+                    .J1 = Val(dr("j_1") & "")
+                    For i = 1 To 12 : .K1(i) = Val(dr("k_1" & Chr(96 + i)) & "") : Next
+                    .K2 = Val(dr("k_2") & "")
+                    .Doctor = "0"
+                    .Tester = Trim$(dr("평가자") & "")
+                    .Etc1 = "0"
+                    .Etc2 = itR.Fymd
+                    .encType = WSREC.Setup237
+                End With
+                ldlTableInsert(ldlR)
+                motherForm.lblInfoSub.Text = "환자평가표 => 차트번호:" & ldlR.Chart & "  수진자명:" & ldlR.Suname & "  시작일자:" & Format$(Val(ldlR.Startymd), "0000년 00월 00일")
+            End If
+
+            With motherForm.barSub
+                .Value = CLng(nowCNT / nowCount * 100)
+                .Text = .Value & " %"
+            End With
+        Next
+
+        msDt = Nothing
+
+        MsgBox("환자평가표 변환이 완료되었습니다.!!", vbInformation, "샘 플 시 스 템 (주)")
     End Sub
 End Class

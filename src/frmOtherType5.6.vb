@@ -68,7 +68,7 @@ Partial Public Class frmOtherType5
             ki = ki + 1
             JkCode = Trim(dtRow("병원전용코드") & "")
             sugaCode = Trim(dtRow("연합회코드") & "")
-            Yakgu = Left(Trim(dtRow("병원전용분류") & ""), 1)
+            Yakgu = Microsoft.VisualBasic.Left(Trim(dtRow("병원전용분류") & ""), 1)
             If UCase(Yakgu) = "J" Then
                 Yakgu = "1"
             Else
@@ -114,13 +114,13 @@ Partial Public Class frmOtherType5
             End If
             ' Dental codes with a commissioned-test flag take Ilto 1.1 and force the jk Gasan
             ' fields to "1", even for an S category.
-            If Left(ysRec.hmCode, 2) = "09" And Trim(ysRec.Sutakgu) >= "01" Then
+            If Microsoft.VisualBasic.Left(ysRec.hmCode, 2) = "09" And Trim(ysRec.Sutakgu) >= "01" Then
                 ysRec.Ilto = 1.1
                 Yakgu = "1"
             End If
 
             ' Other hmCode groups keep the buCode left by Initialize.
-            Select Case Left(ysRec.hmCode, 2)
+            Select Case Microsoft.VisualBasic.Left(ysRec.hmCode, 2)
                 Case "03" : ysRec.buCode = "01" '-- 내과
                 Case "04" : ysRec.buCode = "02" '-- 외과
                 Case "06" : ysRec.buCode = "04" '-- 안과
@@ -164,7 +164,7 @@ Partial Public Class frmOtherType5
             ysRec.Etc5 = ""
             ysRec.Etc6 = ""
 
-            ysRec.Jungji = Replace(Left(Trim(dtRow("중단일자") & ""), 10), "-", "")
+            ysRec.Jungji = Replace(Microsoft.VisualBasic.Left(Trim(dtRow("중단일자") & ""), 10), "-", "")
 
             ' 급여구분 "1" gives "0" and "2" gives "3". Anything else keeps "0".
             boGu = 0
@@ -175,7 +175,7 @@ Partial Public Class frmOtherType5
 
             '--------------------------------------------------------------------------------약가
             '--------------------------------------------------------------------------------약가
-            If (Trim(Left(ysRec.hmCode, 2)) = "03" Or Trim(Left(ysRec.hmCode, 2)) = "04") And Trim(ysRec.Yakgu) = "3" Then
+            If (Trim(Microsoft.VisualBasic.Left(ysRec.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(ysRec.hmCode, 2)) = "04") And Trim(ysRec.Yakgu) = "3" Then
                 yakgaSeekFromYs(sugaCode, ysRec.Bunryu, ysRec.Sungbun, ysRec.gmCode)
             End If
             motherForm.lblInfoSub.Text = "약수가 변환 => 약수가코드:" & ysRec.Code & " 약수가명칭:" & GetStr(Trim(dtRow("병원전용명칭") & ""), 0)
@@ -201,7 +201,7 @@ Partial Public Class frmOtherType5
             jkRec.Initialize()
             jkRec.Code = Trim(ysRec.Code)
             ' Turns a "yyyy-MM-dd…" value into "yyyyMMdd".
-            jkRec.Ymd = Replace(Left(Trim(dtRow("적용일") & ""), 10), "-", "")
+            jkRec.Ymd = Replace(Microsoft.VisualBasic.Left(Trim(dtRow("적용일") & ""), 10), "-", "")
             jkRec.yCode = sugaCode
             jkRec.KorMyung = GetStr(Trim(dtRow("병원전용명칭") & ""), 0)
             jkRec.EngMyung = Trim(jkRec.KorMyung)
@@ -243,7 +243,7 @@ Partial Public Class frmOtherType5
 
             '--------------------------------------------------------------------------------------약가
 
-            If (Trim(Left(ysRec.hmCode, 2)) = "03" Or Trim(Left(ysRec.hmCode, 2)) = "04") And Trim(ysRec.Yakgu) = "3" Then
+            If (Trim(Microsoft.VisualBasic.Left(ysRec.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(ysRec.hmCode, 2)) = "04") And Trim(ysRec.Yakgu) = "3" Then
                 ' Runs after the other price fields are set, so the fetched BoKDanga is what gets
                 ' inserted.
                 yakgaSeekFromJk(jkRec.yCode, jkRec.Ymd, jkRec.Tejang, "", "", "", jkRec.BoKDanga)

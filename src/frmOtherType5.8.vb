@@ -93,7 +93,7 @@ Partial Public Class frmOtherType5
         End If
 
         ' This exit comes before buttonEnabled(False), so there is nothing to re-enable.
-        If MSSQLConnection2(ms, selR.Server, selR.Database, selR.ID, selR.Password) = False Then Exit Sub
+        If SQLConnection(ms, selR.Server, selR.Database, selR.ID, selR.Password) = False Then Exit Sub
 
         TableExist(myCon, "", WSREC.DBDir, "it", True)
         TableExist(myCon, "", WSREC.DBDir, "ich", True)
