@@ -32,7 +32,7 @@ Partial Public Class frmOtherType8
             Return
         End If
         ' Returns before the buttons are disabled, so a failed connection leaves the form usable.
-        If modCommon.MSSQLConnection2(msCon, selR.Server, selR.Database, selR.ID, selR.Password) = False Then Return
+        If SQLConnection(msCon, selR.Server, selR.Database, selR.ID, selR.Password) = False Then Return
 
         ' These tables are checked in the main database before any month is processed.
         TableExist(modCommon.myCon, "", WSREC.DBDir, "it", True)
@@ -44,6 +44,10 @@ Partial Public Class frmOtherType8
         TableExist(modCommon.myCon, "", WSREC.DBDir, "ltcdrglist", True)
         TableExist(modCommon.myCon, "", WSREC.DBDir, "pnelist", True)
         TableExist(modCommon.myCon, "", WSREC.DBDir, "seplist", True)
+        TableExist(modCommon.myCon, "", WSREC.DBDir, "ns", True)
+        TableExist(modCommon.myCon, "", WSREC.DBDir, "vs", True)
+        TableExist(modCommon.myCon, "", WSREC.DBDir, "vslog", True)
+        TableExist(modCommon.myCon, "", WSREC.DBDir, "progressnote", True)
 
         buttonEnabled(False)
         ' Counts the months in the range, both ends included, for the progress bar. For example,

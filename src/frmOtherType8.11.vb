@@ -44,7 +44,7 @@ Partial Public Class frmOtherType8
         jrR.Kwamok = modCommon.doctorKwamokSeek(jrR.Jinchal, jrR.Ymd)   '과목은 변환단계에서는 의사기준으로
         ' Inpatient rows get a fixed "1200". Outpatient rows keep the first four digits of the
         ' visit time, so "14:35:10" becomes "1435".
-        jrR.Time = IIf(Weibgu = "1", "1200", Left(Replace(njR.진료시간, ":", ""), 4))
+        jrR.Time = IIf(Weibgu = "1", "1200", Microsoft.VisualBasic.Left(Replace(njR.진료시간, ":", ""), 4))
         jrR.Gyobu = 0
         jrR.Jy = ""
         jrR.Gongje = "0"
@@ -92,7 +92,7 @@ Partial Public Class frmOtherType8
 
         ' Only the first three characters of the age text are kept. Val gives 0 when they are not
         ' numeric.
-        jrR.Age = CInt(Val(Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3)))
+        jrR.Age = CInt(Val(Microsoft.VisualBasic.Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3)))
         jrR.encType = WSREC.Setup237
 
         ' The key is looked up before the insert so the row can carry it. If none was found, it is
@@ -202,7 +202,7 @@ Partial Public Class frmOtherType8
             If Trim(Endymd) = "" Then
                 ' When the end date is blank, it is built from the start's year and month plus
                 ' NalsuGaesan2 for that year and month.
-                Endymd = Left(retVal, 6) & NalsuGaesan2(Val(Left(retVal, 4)), Val(Mid(retVal, 5, 2)))
+                Endymd = Microsoft.VisualBasic.Left(retVal, 6) & NalsuGaesan2(Val(Microsoft.VisualBasic.Left(retVal, 4)), Val(Mid(retVal, 5, 2)))
             End If
             Jabo = Trim(ichRs.Rows(0)!ch_jabo & "")
             Return retVal
@@ -237,7 +237,7 @@ Partial Public Class frmOtherType8
         njArgu = " SELECT * FROM tb_진료기본 "
         ' Year and month come only from Fymd, and Lymd supplies just the last day. The range must
         ' therefore lie inside one month.
-        njArgu = njArgu & vbLf & " WHERE 진료년 = '" & Left(msR.Fymd, 4) & "' "
+        njArgu = njArgu & vbLf & " WHERE 진료년 = '" & Microsoft.VisualBasic.Left(msR.Fymd, 4) & "' "
         njArgu = njArgu & vbLf & " AND 진료월 = '" & Mid(msR.Fymd, 5, 2) & "' "
         njArgu = njArgu & vbLf & " AND 진료일 >= '" & Mid(msR.Fymd, 7, 2) & "' "
         njArgu = njArgu & vbLf & " AND 진료일 <= '" & Mid(msR.Lymd, 7, 2) & "' "
@@ -450,6 +450,145 @@ Partial Public Class frmOtherType8
         jcR.Username = ""
 
         jcTableInsert(msR.jinryoDbName, msR.jcTable, jcR)
+        Return True
+
+    End Function
+
+    ''' <summary>
+    ''' Converts the order lines of one visit row (tb_진료처방, or tb_h_진료처방 for 한방, found by
+    ''' 챠트번호 and 진료번호) into jy rows of the month. Dup is ByRef and numbers the rows written.
+    ''' Returns False when the visit has no order lines.
+    ''' </summary>
+    Private Function jyConv(ByVal msCon As SqlConnection, ByVal msR As monthSelectRecord, ByVal njR As neoJinryoRecord, ByVal jrR As clsCalculateStructure.jrRecord, ByRef Dup As Integer, Optional ByVal oHanbang As Boolean = False) As Boolean
+        Dim jyRs As DataTable
+        Dim jyArgu As String
+        Dim jyR As New clsCalculateStructure.jyRecord
+        Dim wysR As New clsCalculateStructure.wysRecord
+        Dim Cal As Object
+
+        '퇴원약 조제료 : 입원 원내투약일수(경구)-1 일분
+        If Trim(jrR.Weibgu) = "1" And jrR.teChongto > 0 Then
+            tewonTalmeroInsert(msR, jrR, Dup)
+        End If
+
+        jyArgu = " SELECT * FROM " & IIf(oHanbang, "tb_h_진료처방", "tb_진료처방") & " "
+        jyArgu = jyArgu & vbLf & " WHERE 챠트번호 = @chart "
+        jyArgu = jyArgu & vbLf & " AND 진료번호 = @number "
+        jyArgu = jyArgu & vbLf & " ORDER BY 처방순서 ASC "
+        jyRs = New DataTable
+        Using cmd As New SqlCommand(jyArgu, msCon)
+            cmd.Parameters.AddWithValue("@chart", njR.챠트번호)
+            cmd.Parameters.AddWithValue("@number", CStr(njR.진료번호))
+            Call New SqlDataAdapter(cmd).Fill(jyRs)
+        End Using
+        If jyRs.Rows.Count < 1 Then
+            jyRs = Nothing
+            Return False
+        End If
+
+        Cal = DllReflection("pelnodexCalculate.dll", "clsCalculate")
+
+        For Each jyRow As DataRow In jyRs.Rows
+            ' Memo lines carry no order.
+            If Trim(jyRow("처방코드") & "") = "-메모-" Then Continue For
+
+            jyR.Initialize()
+            jyR.jrAuto = jrR.Auto
+            jyR.Saup = jrR.Saup
+            jyR.Weibgu = jrR.Weibgu
+            jyR.Chart = jrR.Chart
+            jyR.Yuhyung = jrR.Yuhyung
+            jyR.Jinchal = jrR.Jinchal
+            jyR.Ymd = jrR.Ymd
+            jyR.Dd = jrR.Dd
+
+            ' The code as yakSugaConv / yakSugaConvH stored it in ys / hys.
+            jyR.ysCode = neoYscodeSeek(Trim(jyRow("처방코드") & ""))
+            If oHanbang = True Then
+                wysR = Cal.ysReadFromCodeH(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, "")
+            Else
+                wysR = Cal.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, "")
+            End If
+            jyR.hCode = Trim(wysR.hCode)
+            jyR.mCode = Trim(wysR.mCode)
+
+            ' 자동산정수가(진찰료 01, 입원료 02) and, with 식이변환안함, 식대 (14/10) are not converted.
+            If selR.autoSugaNotInsert = True And (jyR.hCode = "01" Or jyR.hCode = "02") Then Continue For
+            If selR.notEat = True And jyR.hCode = "14" And jyR.mCode = "10" Then Continue For
+
+            jyR.Myung = wysR.korMyung
+            jyR.Gu = Trim(wysR.Gu)
+            If jyR.Gu = "" Then jyR.Gu = "0"
+
+            ' Non-numeric or zero values count as 1. Example: 투여량 3, 투여횟수 3 give Htoyak 1.
+            jyR.Ilto = 1
+            If Val(jyRow("투여량") & "") > 0 Then jyR.Ilto = CDbl(jyRow("투여량"))
+            jyR.Haesu = 1
+            If Val(jyRow("투여횟수") & "") > 0 Then jyR.Haesu = CDbl(jyRow("투여횟수"))
+            jyR.Chongto = 1
+            If Val(jyRow("일수") & "") > 0 Then jyR.Chongto = CDbl(jyRow("일수"))
+            jyR.Htoyak = jyR.Ilto / jyR.Haesu
+            jyR.Yongbup = Trim(jyRow("복약법") & "")
+
+            jyR.Danga = Val(jyRow("단가") & "")
+            jyR.Jumsu = jyR.Danga
+            jyR.Kumak = jyR.Danga * jyR.Ilto * jyR.Chongto
+
+            ' 입원 and 원내 lines take the fee's exception code, or "*"; 원외 lines (원외구분 1) keep ""
+            ' so that kbConv gives them the prescription number, except in a 예외지역.
+            jyR.Wecode = ""
+            If Trim(jrR.Weibgu) = "1" Or Trim(jyRow("원외구분") & "") <> "1" Then
+                If IsNumeric(Trim(wysR.Yewe)) = True Then
+                    jyR.Wecode = Trim(wysR.Yewe)
+                Else
+                    jyR.Wecode = "*"
+                End If
+            ElseIf selR.yeweRegion = True Then
+                jyR.Wecode = "01"
+            End If
+
+            ' 위탁검사: the lab as sutakConv stored it in dp (gubun 01).
+            jyR.dpGubun = ""
+            jyR.dpCode = ""
+            If jyR.hCode = "09" And Trim(wysR.Sutakgu) >= "01" Then
+                jyR.dpGubun = "01"
+                jyR.dpCode = Trim(wysR.Sutakgu)
+            End If
+
+            ' 한방 침술 lines hold their points (혈) in 복약법, "혈1/혈2/혈3".
+            jyR.Chim = "0"
+            If oHanbang = True And jyR.hCode = "04" Then
+                hyCodeSetting(jyR.Yongbup, jyR.Hyul1, jyR.Hyul2, jyR.Hyul3)
+                jyR.Yongbup = ""
+            End If
+
+            jyR.Gumsaymd = jrR.Ymd
+            jyR.gsChk = "0"
+            jyR.Simya = "0"
+            jyR.Giwang = "0"
+            jyR.OrderDay = jrR.Ymd
+            jyR.OrderChongto = jyR.Chongto
+            jyR.Etc8 = jrR.Jinchal
+            jyR.Etc9 = jrR.Etc10
+            jyR.Etc10 = jrR.Etc11
+
+            Dup += 1
+            jyR.Dup = Dup
+            jyR.mIlto = Dup
+            jyR.Auto = 0
+            If oHanbang = True Then
+                hjyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+            Else
+                jyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+            End If
+        Next
+        jyRs = Nothing
+
+        '입원중 자가약(self 처방)
+        If Trim(jrR.Weibgu) = "1" And IsNumeric(njR.입원ID) Then
+            selfTalmeroConv(msCon, msR, njR, jrR, Dup, Cal)
+        End If
+
         Return True
 
     End Function

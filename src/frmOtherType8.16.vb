@@ -196,8 +196,8 @@ Partial Public Class frmOtherType8
             .Jumin = ""
             .Nurse = Nurse
             .Weymd = ""
-            .Neyong1 = SqlStr(처치기록, 0)
-            .Neyong2 = SqlStr(일지내용, 0)
+            .Neyong1 = modCommon.SqlStr(처치기록, 0)
+            .Neyong2 = modCommon.SqlStr(일지내용, 0)
             .Username = Trim(dR.Item("수정자ID") & "")
             .ntpsAuto = 0
             .Etc1 = ""
@@ -419,8 +419,8 @@ Partial Public Class frmOtherType8
             .Ymd = jrR.Ymd
             .Dup = progDup
             .Time = progTime
-            .Progess = SqlStr(Progress, 0)
-            .Rtf = SqlStr(progressRTF, 0)
+            .Progess = modCommon.SqlStr(Progress, 0)
+            .Rtf = modCommon.SqlStr(progressRTF, 0)
             .Username = 등록자ID
             .Etc1 = ""
             .Etc2 = ""

@@ -395,7 +395,7 @@ Partial Public Class frmOtherType8
         End If
 
         ' A failed connection exits before the buttons are disabled, so the form stays usable.
-        If MSSQLConnection2(msCon, selR.Server, selR.Database, selR.ID, selR.Password) = False Then Exit Sub
+        If SQLConnection(msCon, selR.Server, selR.Database, selR.ID, selR.Password) = False Then Exit Sub
 
         TableExist(myCon, "", WSREC.DBDir, "it", True)
         TableExist(myCon, "", WSREC.DBDir, "ich", True)
@@ -409,6 +409,10 @@ Partial Public Class frmOtherType8
         TableExist(myCon, "", WSREC.DBDir, "ltcdrglist", True)
         TableExist(myCon, "", WSREC.DBDir, "pnelist", True)
         TableExist(myCon, "", WSREC.DBDir, "seplist", True)
+        TableExist(myCon, "", WSREC.DBDir, "ns", True)
+        TableExist(myCon, "", WSREC.DBDir, "vs", True)
+        TableExist(myCon, "", WSREC.DBDir, "vslog", True)
+        TableExist(myCon, "", WSREC.DBDir, "progressnote", True)
 
         buttonEnabled(False)
         ' This is the number of calendar months in the range, counting both ends. For example, the

@@ -167,7 +167,7 @@ Partial Public Class frmOtherType8
 		
 		' This must run before connecting, because the connection is built from the selR fields.
 		Call selectRecordSetting()
-		If Not MSSQLConnection2(msCon, selR.Server, selR.Database, selR.ID, selR.Password) Then Exit Sub
+		If Not SQLConnection(msCon, selR.Server, selR.Database, selR.ID, selR.Password) Then Exit Sub
 		
 		Call buttonEnabled(False)
 		

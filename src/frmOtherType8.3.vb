@@ -321,7 +321,7 @@ Partial Public Class frmOtherType8
                 WjREC.birthDay = birthDaySeek(WjREC.Jumin)
             End If
             WjREC.Sex = sexSeek(WjREC.Jumin)
-            WjREC.Xray = SqlStr(brainChart, 0)
+            WjREC.Xray = modCommon.SqlStr(brainChart, 0)
 
             WjREC.Chamgo = GetStr(Trim(SqlRow.Item("비고사항") & ""), 0)
             WjREC.Memo = GetStr(Trim(SqlRow.Item("인적메모") & ""), 0)

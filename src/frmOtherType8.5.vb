@@ -27,11 +27,11 @@ Partial Public Class frmOtherType8
         End If
 
         '//운영기간의 마지막 월이 현재 Loop로 도달할때 까지 buntan 1건을 월단위로 분할
-        Dim tmpMonth As String = Left(tmpDate, 6)
+        Dim tmpMonth As String = Microsoft.VisualBasic.Left(tmpDate, 6)
         ' yyyyMM strings are fixed width, so string comparison orders months correctly. If the
         ' start month is after the end month, nothing is inserted.
-        Do While Trim(tmpMonth) <= Left(ichEndymd, 6)
-            Dim tmpYear As Integer = CInt(Left(tmpMonth, 4))
+        Do While Trim(tmpMonth) <= Microsoft.VisualBasic.Left(ichEndymd, 6)
+            Dim tmpYear As Integer = CInt(Microsoft.VisualBasic.Left(tmpMonth, 4))
             Dim tmpMonthValue As Integer = CInt(Mid(tmpMonth, 5, 2))
 
             Dim chStartymd As String
@@ -41,9 +41,9 @@ Partial Public Class frmOtherType8
             ' The first month keeps the real start day. Middle months span from the 1st to the day
             ' from NalsuGaesan2 with gubun "1". Only the last month takes its end and gubun from
             ' itR, or gubun "0" with a blank end when itR.Teymd is blank.
-            If Trim(tmpMonth) = Left(tmpDate, 6) Then
+            If Trim(tmpMonth) = Microsoft.VisualBasic.Left(tmpDate, 6) Then
                 chStartymd = tmpDate
-                If Trim(tmpMonth) = Left(ichEndymd, 6) Then
+                If Trim(tmpMonth) = Microsoft.VisualBasic.Left(ichEndymd, 6) Then
                     If Trim(itR.Teymd) = "" Then
                         chGubun = "0"
                         chEndymd = ""
@@ -55,7 +55,7 @@ Partial Public Class frmOtherType8
                     chEndymd = tmpMonth & NalsuGaesan2(tmpYear, tmpMonthValue)
                     chGubun = "1"
                 End If
-            ElseIf Trim(tmpMonth) = Left(ichEndymd, 6) Then
+            ElseIf Trim(tmpMonth) = Microsoft.VisualBasic.Left(ichEndymd, 6) Then
                 chStartymd = tmpMonth & "01"
                 If Trim(itR.Teymd) = "" Then
                     chGubun = "0"
@@ -139,7 +139,7 @@ Partial Public Class frmOtherType8
         Dim chAutoValue As Double = 0
         Dim tmpQuery As String
 
-        Dim uplymd As String = NalsuGaesan2(CInt(Val(Left(oichR.Startymd, 4))), CInt(Val(Mid(oichR.Startymd, 5, 2))))
+        Dim uplymd As String = NalsuGaesan2(CInt(Val(Microsoft.VisualBasic.Left(oichR.Startymd, 4))), CInt(Val(Mid(oichR.Startymd, 5, 2))))
 
         ' A period not starting on the 1st closes the nearest earlier period one day before it.
         ' Example: Startymd 20240315 sets that row to 20240314 with gubun '1'. Day parts compare
@@ -163,10 +163,10 @@ Partial Public Class frmOtherType8
             ' 20240331.
             If Mid(oichR.Endymd, 7, 2) < uplymd Then
                 chStartymd = Format(DateAdd("d", 1, Format(Val(oichR.Endymd), "0000-00-00")), "yyyyMMdd")
-                chEndymd = Left(oichR.Startymd, 6) & uplymd
+                chEndymd = Microsoft.VisualBasic.Left(oichR.Startymd, 6) & uplymd
                 ' No filler is made when the discharge date falls in the filler's month and the
                 ' filler would start after it.
-                If (Trim(itR.Teymd) <> "") And (Left(chEndymd, 6) = Left(itR.Teymd, 6)) And (Trim(chStartymd) > Trim(itR.Teymd)) Then
+                If (Trim(itR.Teymd) <> "") And (Microsoft.VisualBasic.Left(chEndymd, 6) = Microsoft.VisualBasic.Left(itR.Teymd, 6)) And (Trim(chStartymd) > Trim(itR.Teymd)) Then
                 Else
                     ' The exact-start lookup keeps a second run from inserting the same filler
                     ' twice.
@@ -291,7 +291,7 @@ Partial Public Class frmOtherType8
     Private Function neoHmcodeSeek(ByVal neoHmCode As String, ByVal Yakgu As String, ByVal 특정코드 As String) As String
         Dim tmpCode1 As String = ""
         Dim tmpCode2 As String = ""
-        Select Case UCase(Left(neoHmCode, 2))
+        Select Case UCase(Microsoft.VisualBasic.Left(neoHmCode, 2))
             Case "01"
                 tmpCode1 = "01"
                 Select Case Mid(neoHmCode, 3, 2)

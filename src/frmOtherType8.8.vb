@@ -382,7 +382,7 @@ hysConvert_Next:
                 .Initialize()
 
                 .saupKiho = Trim(msRow.Item("orgm_key") & "")
-                .saupMyung = SqlStr(Trim(msRow.Item("orgm_name") & ""), 0)
+                .saupMyung = modCommon.SqlStr(Trim(msRow.Item("orgm_name") & ""), 0)
                 .Yuhyung = neoYuhyungSeek(Trim(msRow.Item("orgm_part") & ""), "")
                 .Hal = ""
                 .Username = ""

@@ -278,9 +278,8 @@ Partial Module modOtherConversion
         strSQL = strSQL & " bsh_update, bsh_dcdate, bsh_inuser, bsh_upuser, bsh_dcuser, bsh_insign, bsh_upsign, bsh_dcsign, bsh_incert, bsh_upcert, bsh_dccert, bsh_etc4, bsh_etc5 )"
         strSQL = strSQL & " VALUES ( "
         strSQL = strSQL & " " & bshR.Auto & ", " & bshR.itAuto & ", '" & EscapeText(bshR.Chart) & "', '" & EscapeText(bshR.Ibymd) & "', '" & EscapeText(bshR.Ymd) & "', '" & EscapeText(bshR.bsCode) & "', '" & EscapeText(bshR.Etc1) & "', '" & EscapeText(bshR.Etc2) & "', "
-        ' bsh_time uses the client clock with "hh", which is the 12-hour hour, so 14:05 is written
-        ' as "0205". The *_indate columns use the database server clock in yyyyMMddHHmmss form.
-        strSQL = strSQL & " '" & EscapeText(bshR.Etc3) & "', '" & EscapeText(bshR.Jinchal) & "', '" & Format(Now, "hhmm") & "', '" & EscapeText(bshR.Sayu) & "', '0', DATE_FORMAT(now(),'%Y%m%d%H%i%s'), '', '', '" & EscapeText(bshR.inUser) & "', "
+        ' The *_indate columns use the database server clock in yyyyMMddHHmmss form.
+        strSQL = strSQL & " '" & EscapeText(bshR.Etc3) & "', '" & EscapeText(bshR.Jinchal) & "', '" & EscapeText(bshR.Time) & "', '" & EscapeText(bshR.Sayu) & "', '0', DATE_FORMAT(now(),'%Y%m%d%H%i%s'), '', '', '" & EscapeText(bshR.inUser) & "', "
         strSQL = strSQL & " '', '', NULL, NULL, NULL, '', '', '', '', '' ) "
 
         My_EXECUTE(myCon, strSQL, WSREC.DBDir)
@@ -295,7 +294,7 @@ Partial Module modOtherConversion
             strSQL = strSQL & " bsh_etc4, bsh_etc5 )"
             strSQL = strSQL & " VALUES ( "
             strSQL = strSQL & " NULL, DATE_FORMAT(now(),'%Y%m%d%H%i%s'), " & bshR.Auto & ", " & bshR.itAuto & ", '" & EscapeText(bshR.Chart) & "', '" & EscapeText(bshR.Ibymd) & "', '" & EscapeText(bshR.Ymd) & "', '" & EscapeText(bshR.bsCode) & "', '" & EscapeText(bshR.Etc1) & "', "
-            strSQL = strSQL & " '" & EscapeText(bshR.Etc2) & "', '" & EscapeText(bshR.Etc3) & "', '" & EscapeText(bshR.Jinchal) & "', '" & Format(Now, "hhmm") & "', '" & EscapeText(bshR.Sayu) & "', '0', DATE_FORMAT(now(),'%Y%m%d%H%i%s'), '', '', '" & EscapeText(bshR.inUser) & "', "
+            strSQL = strSQL & " '" & EscapeText(bshR.Etc2) & "', '" & EscapeText(bshR.Etc3) & "', '" & EscapeText(bshR.Jinchal) & "', '" & EscapeText(bshR.Time) & "', '" & EscapeText(bshR.Sayu) & "', '0', DATE_FORMAT(now(),'%Y%m%d%H%i%s'), '', '', '" & EscapeText(bshR.inUser) & "', "
             ' The log's bsh_etc5 column takes COMNAME.
             strSQL = strSQL & " '', '', NULL, NULL, NULL, '', '', '', '', '" & EscapeText(COMNAME) & "' ) "
 
