@@ -179,7 +179,7 @@ Partial Public Class frmOtherType1
                     If UCase(.Gu) <> "M" Then
                         If ysSeek(.ysCode, .Ymd, .Yuhyung, .hCode, .mCode, .Wecode, .Danga, .Gu) = False Then
                             Call jkAddInsert(.ysCode, .Jkymd, .yCode, .Yakgu, gbTemp, Dvs, Slv, Nur)
-                            Call ysSeek(.ysCode, .Ymd, .Yuhyung, .hCode, .mCode, .Wecode, CDec(.Danga), .Gu)
+                            Call ysSeek(.ysCode, .Ymd, .Yuhyung, .hCode, .mCode, .Wecode, .Danga, .Gu)
                         End If
                     End If
 

@@ -154,7 +154,7 @@ Partial Public Class frmOtherType1
 
         ' Visits are kept in one table per month, for example Ymd "20211009" reads jr202110. A
         ' missing month table makes the query throw, which the Catch turns into "".
-        jrTable = "jr" & Left(Ymd, 6)
+        jrTable = "jr" & Microsoft.VisualBasic.Left(Ymd, 6)
         Jinchal = ""
 
         Try
@@ -322,7 +322,7 @@ Partial Public Class frmOtherType1
 
             injukRead(ecfR.Chart, ecfR.Suname, "", wJumin, ecfR.Sex)
             ' Only the first three characters of the age text are parsed as a number.
-            ecfR.Nai = Val(Left(AgeCalculate(ecfR.Ymd, wJumin), 3))
+            ecfR.Nai = Val(Microsoft.VisualBasic.Left(AgeCalculate(ecfR.Ymd, wJumin), 3))
 
             Call formInjukRead(ecfR.Chart, ecfR.Ymd, ecfR.Saup, ecfR.Weibgu, ecfR.Yuhyung, ecfR.Jinchal, ecfR.Ibymd, ecfR.BsCode)
 
@@ -503,7 +503,7 @@ Partial Public Class frmOtherType1
             spreadToStructureNhic.Kwamok = Trim(.Cells(Row, 13).Value)
             ' Under 4 characters, "0" is put before the first character ("7" and "23" give "07"
             ' and "02"). Otherwise the first two characters are kept ("1234" gives "12").
-            spreadToStructureNhic.Kwamok = If(Len(spreadToStructureNhic.Kwamok) < 4, "0" & Left(spreadToStructureNhic.Kwamok, 1), Left(spreadToStructureNhic.Kwamok, 2))
+            spreadToStructureNhic.Kwamok = If(Len(spreadToStructureNhic.Kwamok) < 4, "0" & Microsoft.VisualBasic.Left(spreadToStructureNhic.Kwamok, 1), Microsoft.VisualBasic.Left(spreadToStructureNhic.Kwamok, 2))
 
             spreadToStructureNhic.pregKumak = 0.0 : If (IsNumeric(.Cells(Row, 14).Value)) Then spreadToStructureNhic.pregKumak = .Cells(Row, 14).Value
             spreadToStructureNhic.pregBigup = 0.0 : If (IsNumeric(.Cells(Row, 15).Value)) Then spreadToStructureNhic.pregBigup = .Cells(Row, 15).Value

@@ -92,9 +92,9 @@ Partial Public Class frmOtherType1
         ' Only the years of the range matter, because files are per whole year. Example: 20140315
         ' to 20161001 gives allCnt = 3, loads the 2014, 2015 and 2016 files, and the bar shows 33,
         ' 67, 100.
-        allCnt = Val(Left(selR.Eymd, 4)) - Val(Left(selR.Symd, 4)) + 1
+        allCnt = Val(Microsoft.VisualBasic.Left(selR.Eymd, 4)) - Val(Microsoft.VisualBasic.Left(selR.Symd, 4)) + 1
         intCnt = 0
-        For yyyy = Val(Left(selR.Symd, 4)) To Val(Left(selR.Eymd, 4))
+        For yyyy = Val(Microsoft.VisualBasic.Left(selR.Symd, 4)) To Val(Microsoft.VisualBasic.Left(selR.Eymd, 4))
             intCnt = intCnt + 1
 
             Dim tmpJs As String
@@ -284,7 +284,7 @@ Partial Public Class frmOtherType1
 
             ' Saup takes the first two characters of the combo text, which is "01" because the
             ' combo holds one locked item.
-            .Saup = Left(cmbSaup.Text, 2)
+            .Saup = Microsoft.VisualBasic.Left(cmbSaup.Text, 2)
 
             .Weibgu = "0"
             If optIb.Checked Then

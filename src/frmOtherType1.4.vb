@@ -28,6 +28,7 @@ Partial Public Class frmOtherType1
         TableExist(myCon, "", WSREC.DBDir, "bhlog", True)
         TableExist(myCon, "", WSREC.DBDir, "sw", True)
         TableExist(myCon, "", WSREC.DBDir, "piinformation", True)
+        TableExist(myCon, "", WSREC.DBDir, "jh", True)
         wjAlter()
 
         ' patientc is dropped and recreated on every run, so the rows CharChartSave writes always
@@ -282,6 +283,7 @@ nextI:
         TableExist(myCon, "", WSREC.DBDir, "ichlog", True)
         TableExist(myCon, "", WSREC.DBDir, "bsh", True)
         TableExist(myCon, "", WSREC.DBDir, "bshlog", True)
+        TableExist(myCon, "", WSREC.DBDir, "ltcdrglist", True)
 
         SqlS = " SELECT * FROM adm "
         SqlS = SqlS & " ORDER BY 필드1 ASC "

@@ -41,13 +41,13 @@ Partial Public Class frmOtherType1
         ' becomes 00000000.
         itR.Chart = Format(Val(itR.Chart), "00000000")
         itR.Ibymd = Replace(Trim(dR("필드6") & ""), "-", "")
-        itR.IbTime = Replace(Left(Trim(dR("필드7") & ""), 5), ":", "")
+        itR.IbTime = Replace(Microsoft.VisualBasic.Left(Trim(dR("필드7") & ""), 5), ":", "")
         itR.Saup = "01"
         itR.Fymd = itR.Ibymd
         itR.Jinchal = usrJinchalSeek(Jinchal, itR.Ibymd)
         itR.Chojae = Chojae
         itR.Teymd = Replace(Trim(dR("필드9") & ""), "-", "")
-        itR.TeTime = Replace(Left(Trim(dR("필드10") & ""), 5), ":", "")
+        itR.TeTime = Replace(Microsoft.VisualBasic.Left(Trim(dR("필드10") & ""), 5), ":", "")
         itR.Gubun = Trim(dR("필드16") & "")
         ' Source value "1", or any discharge date, marks the record as discharged ("2"). Otherwise
         ' it is still admitted ("0").
@@ -117,7 +117,7 @@ Partial Public Class frmOtherType1
 
         ' One period covers the whole stay when admission and discharge fall in the same month, or
         ' when hosGubun is not "2". Otherwise the stay is split by month.
-        If Left(itR.Ibymd, 6) = Left(itR.Teymd, 6) Or Trim(selR.hosGubun) <> "2" Then ''2020.01.21 변경
+        If Microsoft.VisualBasic.Left(itR.Ibymd, 6) = Microsoft.VisualBasic.Left(itR.Teymd, 6) Or Trim(selR.hosGubun) <> "2" Then ''2020.01.21 변경
             '입원기간이 한달 이내인가 ?
             '입원적용기간 테이블에 입력
             ichTableInsert(ichR)
@@ -159,11 +159,11 @@ Partial Public Class frmOtherType1
             teYM = Format(Now, "yyyyMMdd")
         End If
 
-        k = Left(ibYM, 6)
+        k = Microsoft.VisualBasic.Left(ibYM, 6)
         ' Months are compared as fixed-width yyyyMM strings, so text order matches date order. A
         ' stay with no discharge date runs through the current month.
-        Do While Trim(k) <= Left(teYM, 6)
-            rYear = Left(k, 4)
+        Do While Trim(k) <= Microsoft.VisualBasic.Left(teYM, 6)
+            rYear = Microsoft.VisualBasic.Left(k, 4)
             rMon = Mid(k, 5, 2)
 
             ' The first month starts on the admission date and later months start on the 1st.
@@ -171,9 +171,9 @@ Partial Public Class frmOtherType1
             ' "1". The last month takes the discharge date and Gubun, or is left open with Gubun
             ' "0" if the patient has not been discharged. For example, 20200115 to 20200310 gives
             ' three periods: 202001 from 20200115, 202002 from 20200201, and 20200301 to 20200310.
-            If Trim(k) = Left(ibYM, 6) Then
+            If Trim(k) = Microsoft.VisualBasic.Left(ibYM, 6) Then
                 ST1 = ibYM
-                If Trim(k) = Left(teYM, 6) Then
+                If Trim(k) = Microsoft.VisualBasic.Left(teYM, 6) Then
                     If Trim(itR.Teymd) = "" Then
                         rGB = "0"
                         ST2 = ""
@@ -186,7 +186,7 @@ Partial Public Class frmOtherType1
                     rGB = "1"
                 End If
             Else
-                If Trim(k) = Left(teYM, 6) Then
+                If Trim(k) = Microsoft.VisualBasic.Left(teYM, 6) Then
                     ST1 = k & "01"
                     If Trim(itR.Teymd) = "" Then
                         rGB = "0"
@@ -245,7 +245,7 @@ Partial Public Class frmOtherType1
         Dim qrySTR As String
         Dim testDT As DataTable
         ' The table is chosen by the year of inDate. Callers pass the admission date here.
-        Dim Table_Name As String = "jsi" & Left(inDate, 4)
+        Dim Table_Name As String = "jsi" & Microsoft.VisualBasic.Left(inDate, 4)
         qrySTR = " SELECT 필드3 FROM " & Table_Name & " "
         qrySTR += " WHERE 필드2 = " & iNumber & " "
 

@@ -439,7 +439,7 @@ Partial Public Class frmOtherType1
         strTmp = strTmp & " '" & uLDLRec.Etc4 & "', '" & uLDLRec.Etc5 & "', '" & uLDLRec.Etc6 & "', '" & uLDLRec.Etc7 & "', '" & uLDLRec.Etc8 & "', '" & uLDLRec.Etc9 & "', '" & uLDLRec.Etc10 & "', '0', '', '', NULL, NULL, NULL, "
         strTmp = strTmp & " '" & uLDLRec.inCert & "', '', '', '" & uLDLRec.Etc11 & "', '" & uLDLRec.Etc12 & "', '" & uLDLRec.Etc13 & "', '" & uLDLRec.Etc14 & "', '" & uLDLRec.Etc15 & "', '" & WSREC.Setup237 & "' ) "
 
-        dt = My_SELECT(myCon, sSql, WSREC.DBDir)
+        My_EXECUTE(myCon, strTmp, WSREC.DBDir)
         dt = Nothing
     End Sub
 End Class

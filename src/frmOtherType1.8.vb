@@ -67,7 +67,7 @@ Partial Public Class frmOtherType1
 
             ' Rows whose 필드2 starts with "?" are skipped, except those starting "?AS". Skipped
             ' rows still fall through to nextLine, so the progress bar keeps counting them.
-            If Left(Trim(myRow("필드2") & ""), 1) <> "?" OrElse Left(Trim(myRow("필드2") & ""), 3) = "?AS" Then
+            If Microsoft.VisualBasic.Left(Trim(myRow("필드2") & ""), 1) <> "?" OrElse Microsoft.VisualBasic.Left(Trim(myRow("필드2") & ""), 3) = "?AS" Then
 
                 ' All three slots are reset for every row so prices from the previous row never
                 ' carry over. Index 0 of the array is never used.
@@ -112,7 +112,7 @@ Partial Public Class frmOtherType1
                 basicGubun = Trim(myRow("필드22") & "")
                 Dim yangang As String = Trim(myRow("필드24") & "")
 
-                oldCode = Left(Trim(myRow("필드28") & ""), 5)
+                oldCode = Microsoft.VisualBasic.Left(Trim(myRow("필드28") & ""), 5)
                 kor = GetStr(Trim(myRow("필드5") & ""), 0)
                 jb = "0"
                 ' jb stays "0" only when basicGubun is "1" or "3". Every other value, including
@@ -126,7 +126,7 @@ Partial Public Class frmOtherType1
                 yakRec.Code = usrCodeSeek(newCode)
                 yakRec.hmCode = Trim(myRow("필드25") & "")
 
-                hmCodeFirst2 = Left(yakRec.hmCode, 2)
+                hmCodeFirst2 = Microsoft.VisualBasic.Left(yakRec.hmCode, 2)
                 hmCodeLast2 = Mid(yakRec.hmCode, 3, 2)
 
                 yakRec.Yakgu = Trim(myRow("필드23") & "")
@@ -196,9 +196,9 @@ Partial Public Class frmOtherType1
                 ' with xray "Y". A "3" in position 6 keeps all 8 characters and sets naeBogamYn.
                 If Trim(yakRec.Yakgu) = "1" And Len(item) = 8 Then
                     If Mid(item, 6, 3) = "000" Then
-                        item = Left(item, 5)
+                        item = Microsoft.VisualBasic.Left(item, 5)
                     ElseIf Mid(item, 6, 3) = "006" Then
-                        item = Left(item, 5)
+                        item = Microsoft.VisualBasic.Left(item, 5)
                         xray = "Y"
                     ElseIf Mid(item, 6, 1) = "3" Then
                         naeBogamYn = "Y"

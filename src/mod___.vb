@@ -1274,7 +1274,7 @@ Module mod의사랑
         Col = EscapeCols(Col)
         SQL = " REPLACE INTO " & uTable & " VALUES ( "
         SQL = SQL & " " & VB.Val(Col(0)) & ", '" & Col(1) & "', " & VB.Val(Col(2)) & ", " & VB.Val(Col(3)) & ", " & VB.Val(Col(4)) & ", '" & Col(5) & "', " & VB.Val(Col(6)) & ", "
-        SQL = SQL & " " & VB.Val(Col(6)) & ", '" & Col(7) & "' ) "
+        SQL = SQL & " " & VB.Val(Col(7)) & ", '" & Col(8) & "' ) "
         modCommon.My_EXECUTE(myCon, SQL, "test")
 
     End Sub
