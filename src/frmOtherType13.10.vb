@@ -27,36 +27,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class frmOtherType13
     Inherits DevComponents.DotNetBar.OfficeForm
 
-#Region "Local Variables"
-    ''' <summary>
-    ''' One item entry of a group row. Column suffix n (1 to 30) of the row maps to one record: Code
-    ''' n, nm n, Dos n, Day n, yb n, sw n and bun n fill Code, Nm, Dos, Day, Yb, Sw and Bun.
-    ''' </summary>
-    Structure nixGroupSubRecord
-        Dim Code As String
-        Dim Nm As String
-        Dim Dos As Double
-        Dim Day As Integer
-        Dim Yb As String
-        Dim Sw As Integer
-        Dim Bun As Integer
-        ''' <summary>
-        ''' Resets every field to an empty string or zero, so a record never holds Nothing in its
-        ''' string fields after this call.
-        ''' </summary>
-        Sub Initialize()
-            Code = ""
-            Nm = ""
-            Dos = 0.0#
-            Day = 0
-            Yb = ""
-            Sw = 0
-            Bun = 0
-        End Sub
-    End Structure
-
-#End Region
-
 #Region "Read Data From Record"
 
     ''' <summary>

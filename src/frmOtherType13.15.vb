@@ -113,13 +113,13 @@ Partial Public Class frmOtherType13
                     DbArr(III) = Mid(disRegPrson, 36 + ((III - 1) * 5), 5)
                 Next III
             Case "6" '고엽제대상자
-                Symd = Left(disRegPrson, 8)
+                Symd = Microsoft.VisualBasic.Left(disRegPrson, 8)
                 Eymd = "99991231"
             Case "7" '무공수훈자
-                Symd = Left(disRegPrson, 8)
+                Symd = Microsoft.VisualBasic.Left(disRegPrson, 8)
                 Eymd = Mid(disRegPrson, 9, 8)
             Case "8" '참전유공자
-                Symd = Left(disRegPrson, 8)
+                Symd = Microsoft.VisualBasic.Left(disRegPrson, 8)
                 Eymd = "99991231"
             ' Any other index stores nothing, and Symd would be unset below.
             Case Else

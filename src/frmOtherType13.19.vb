@@ -68,16 +68,16 @@ Partial Public Class frmOtherType13
                 ' Dots are removed, then one trailing side mark is split off. For example,
                 ' "M17.1-" becomes code "M171" with Part "L".
                 disNm = Replace(nDisR.ndsR(i).Code, ".", "")
-                Select Case Right(disNm, 1)
+                Select Case Microsoft.VisualBasic.Right(disNm, 1)
                     Case "-"
                         disStr = "L"
-                        disNm = Left(disNm, Len(disNm) - 1)
+                        disNm = Microsoft.VisualBasic.Left(disNm, Len(disNm) - 1)
                     Case "+"
                         disStr = "R"
-                        disNm = Left(disNm, Len(disNm) - 1)
+                        disNm = Microsoft.VisualBasic.Left(disNm, Len(disNm) - 1)
                     Case "*"
                         disStr = "B"
-                        disNm = Left(disNm, Len(disNm) - 1)
+                        disNm = Microsoft.VisualBasic.Left(disNm, Len(disNm) - 1)
                 End Select
 
                 jsR.skCode = disNm

@@ -47,9 +47,9 @@ Partial Public Class frmOtherType13
             .chartToIlyun = False : If chkIlyun.Checked = True Then .chartToIlyun = True
             ' Anything other than a leading "1", including typed text or an empty box, falls back
             ' to "0".
-            .hanGubun = Left(cmbYh.Text, 1) : If Trim(.hanGubun) <> "1" Then .hanGubun = "0"
+            .hanGubun = Microsoft.VisualBasic.Left(cmbYh.Text, 1) : If Trim(.hanGubun) <> "1" Then .hanGubun = "0"
             ' Keeps only the two-digit code, so "01 사업자" gives "01".
-            .Saup = Left(cmbSaup.Text, 2)
+            .Saup = Microsoft.VisualBasic.Left(cmbSaup.Text, 2)
             ' optIb takes precedence over optWe, and "0" means neither is checked.
             .Weibgu = "0" : If optIb.Checked = True Then .Weibgu = "1" Else If optWe.Checked = True Then .Weibgu = "2"
             ' Eight-digit yyyyMMdd strings, so text comparison orders them by date.
@@ -86,7 +86,7 @@ Partial Public Class frmOtherType13
     ''' A care type of "1" pairs with business "01", and every other choice pairs with "02".
     ''' </summary>
     Private Sub cmbYh_DropDownClosed(sender As Object, e As EventArgs) Handles cmbYh.DropDownClosed
-        If Trim(Left(cmbYh.Text, 1)) = "1" Then
+        If Trim(Microsoft.VisualBasic.Left(cmbYh.Text, 1)) = "1" Then
             cmbSaup.Text = "01 사업자"
         Else
             cmbSaup.Text = "02 사업자"

@@ -68,7 +68,7 @@ Partial Public Class frmOtherType13
                 ' are padded with six zeros, e.g. "1234567" becomes "1234567000000".
                 InjukRecord.Jumin = otherJuminSeek(tmpDasomChart)
                 If (Trim(InjukRecord.Jumin) = "") Then
-                    InjukRecord.Jumin = (Left(Trim(mRow("di_jumin") & ""), 7)) & "000000"
+                    InjukRecord.Jumin = (Microsoft.VisualBasic.Left(Trim(mRow("di_jumin") & ""), 7)) & "000000"
                 End If
                 InjukRecord.Tel = Trim(mRow("di_tel") & "")
                 InjukRecord.Post = ""
@@ -353,7 +353,7 @@ Partial Public Class frmOtherType13
 
         ' The source keeps one database and table per year, both named from the first four
         ' characters of Ymd.
-        tableNamex = "nixpen" & Left(Ymd, 4) & "..list" & Left(Ymd, 4)
+        tableNamex = "nixpen" & Microsoft.VisualBasic.Left(Ymd, 4) & "..list" & Microsoft.VisualBasic.Left(Ymd, 4)
         ' Row key is the date followed by the chart number, with no separator.
         tmpKey = Ymd & nixChart
         ' Any failure, such as a missing yearly table or a null tn1, returns "7", the same as when
@@ -381,7 +381,7 @@ NODATA:
         If Trim(Room) = "" Then
             nixRoomSeek = ""
         Else
-            nixRoomSeek = Left(Room, 1) & "00" & Format(Room, "0000") & Format(Bed, "00")
+            nixRoomSeek = Microsoft.VisualBasic.Left(Room, 1) & "00" & Format(Room, "0000") & Format(Bed, "00")
         End If
     End Function
     ''' <summary>

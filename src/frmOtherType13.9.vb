@@ -68,7 +68,7 @@ Partial Public Class frmOtherType13
                 End If
 
                 ' Other hmCode prefixes keep whatever buCode Initialize set.
-                Select Case Left(.hmCode, 2)
+                Select Case Microsoft.VisualBasic.Left(.hmCode, 2)
                     Case "03"
                         .buCode = "01"
                     Case "04"
@@ -84,7 +84,7 @@ Partial Public Class frmOtherType13
                 .skCode = ""
                 .Yewe = ""
                 ' This compares text, so Yakgu "3" to "9" match but "10" does not.
-                If Left(.hmCode, 2) = "04" And Trim(.Yakgu) >= "3" Then
+                If Microsoft.VisualBasic.Left(.hmCode, 2) = "04" And Trim(.Yakgu) >= "3" Then
                     .Yewe = "52"
                 End If
 
@@ -115,12 +115,12 @@ Partial Public Class frmOtherType13
 
                 ' This must follow the hmCode "0310" defaults above, which it overrides for "09"
                 ' items that have a Sutakgu.
-                If Left(.hmCode, 2) = "09" And Val(.Sutakgu) > 0 Then
+                If Microsoft.VisualBasic.Left(.hmCode, 2) = "09" And Val(.Sutakgu) > 0 Then
                     .Ilto = 1.1
                     .Haesu = 1
                 End If
 
-                If (Trim(Left(.hmCode, 2)) = "03" Or Trim(Left(.hmCode, 2)) = "04") And Trim(.Yakgu) = "3" Then
+                If (Trim(Microsoft.VisualBasic.Left(.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(.hmCode, 2)) = "04") And Trim(.Yakgu) = "3" Then
                     Call yakgaSeekFromYs(sSutakgu, YR.Bunryu, YR.Sungbun, YR.gmCode)
                 End If
 
@@ -135,7 +135,7 @@ Partial Public Class frmOtherType13
                     ' A jk row already exists for this code, so the item is mapped to it and no
                     ' new ys or jk rows are created.
                     If xR.Rows.Count > 0 Then
-                        If Left(.hmCode, 2) = "09" And Val(.Sutakgu) > 0 Then
+                        If Microsoft.VisualBasic.Left(.hmCode, 2) = "09" And Val(.Sutakgu) > 0 Then
                             usql = " UPDATE ys SET "
                             usql += " ys_ilto = '" & Replace(.Ilto, "'", "''") & "', "
                             usql += " ys_sutakgu = '" & Replace(.Sutakgu, "'", "''") & "', "
@@ -171,7 +171,7 @@ Partial Public Class frmOtherType13
 
                 .Jungji = ""
                 ' Each Left length equals its prefix length: 3 for "삭제-" and 4 for "(삭제)".
-                If Left(nR.nmsR(5).nmK, 3) = "삭제-" Or Left(nR.nmsR(5).nmK, 4) = "(삭제)" Then
+                If Microsoft.VisualBasic.Left(nR.nmsR(5).nmK, 3) = "삭제-" Or Microsoft.VisualBasic.Left(nR.nmsR(5).nmK, 4) = "(삭제)" Then
                     Select Case Trim(.Yakgu)
                         Case "1"
                             .Jungji = nR.nmsR(5).Jk
@@ -189,16 +189,16 @@ Partial Public Class frmOtherType13
                     ' bogasan is a String, so this stores "0". A deleted name changes it to "5"
                     ' only for Yakgu 3, 4, 5, 7 or 8.
                     bogasan = 0
-                    If Left(nR.nmsR(IKS).nmK, 3) = "삭제-" Or Left(nR.nmsR(IKS).nmK, 4) = "(삭제)" Then
+                    If Microsoft.VisualBasic.Left(nR.nmsR(IKS).nmK, 3) = "삭제-" Or Microsoft.VisualBasic.Left(nR.nmsR(IKS).nmK, 4) = "(삭제)" Then
                         Select Case Trim(.Yakgu)
                             Case "3", "4", "5"
                                 bogasan = "5"
                             Case "7", "8"
                                 bogasan = "5"
                         End Select
-                    ElseIf Left(nR.nmsR(IKS).nmK, 4) = "비급여-" Then
+                    ElseIf Microsoft.VisualBasic.Left(nR.nmsR(IKS).nmK, 4) = "비급여-" Then
                         bogasan = "3"
-                    ElseIf Left(nR.nmsR(IKS).nmK, 5) = "급여정지-" Then
+                    ElseIf Microsoft.VisualBasic.Left(nR.nmsR(IKS).nmK, 5) = "급여정지-" Then
                         bogasan = "3"
                     End If
 
@@ -232,7 +232,7 @@ Partial Public Class frmOtherType13
                     jkR.jbDanga = jkR.BoDanga
                     jkR.ilDanga = jkR.BoDanga
 
-                    If (Trim(Left(.hmCode, 2)) = "03" Or Trim(Left(.hmCode, 2)) = "04") And Trim(.Yakgu) = "3" Then
+                    If (Trim(Microsoft.VisualBasic.Left(.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(.hmCode, 2)) = "04") And Trim(.Yakgu) = "3" Then
                         Call yakgaSeekFromJk(jkR.yCode, jkR.Ymd, jkR.Tejang, "", "", "", jkR.BoKDanga)
                     End If
 
