@@ -261,7 +261,7 @@ Partial Public Class frmOtherType14
             If Trim(jrR.Weibgu) = "2" And Trim(jrR.Yuhyung) = "05" Then
                 If Trim(j진료기본R.bonGubun) <> "" Then
                     ' Only the first four characters of the patient-share code are stored.
-                    jcInsertOne(msR.jinryoDbName, msR.jcTable, jrR, jcDup, "1", "1", "MT018", Left(j진료기본R.bonGubun, 4), "", 0)
+                    jcInsertOne(msR.jinryoDbName, msR.jcTable, jrR, jcDup, "1", "1", "MT018", Microsoft.VisualBasic.Left(j진료기본R.bonGubun, 4), "", 0)
                 End If
                 If Trim(j진료기본R.admNumber) <> "" Then
                     jcInsertOne(msR.jinryoDbName, msR.jcTable, jrR, jcDup, "1", "1", "MT019", j진료기본R.admNumber, "", 0)
@@ -492,6 +492,152 @@ Partial Public Class frmOtherType14
         kbR.Chongto = 진료기본R.kbChongto
         kbTableInsert(msR.jinryoDbName, msR.kbTable, kbR)
 
+
+        Return True
+
+    End Function
+
+    ''' <summary>
+    ''' Converts the treatment lines of one visit (msR.진료치료테이블, found by 챠트번호 and 진료번호, in
+    ''' 일련번호 order) into jy rows of the month, after removing the rows an earlier run wrote for the
+    ''' visit record. Dup and jcDup continue the visit's numbering; a line's 특정내역 goes to jc as JX999.
+    ''' On an outpatient visit with a prescription slip (처방전교부번호 above 0), the drug lines (hCode 03
+    ''' or 04) are dispensed outside: they carry the slip number, and 진료기본R.gyobuExist and kbChongto
+    ''' (their longest days) are set for kbConv. Returns False when the visit has no lines.
+    ''' </summary>
+    Private Function jyConv(msCon As SqlConnection, msR As monthSelectRecord, ByRef 진료기본R As Mu진료기본Record, jrR As jrRecord,
+                            ByRef Dup As Integer, ByRef jcDup As Integer, Optional oHanbang As Boolean = False) As Boolean
+        Dim jyRs As New DataTable
+        Dim ssql As String
+        Dim jyR As jyRecord = New jyRecord
+        Dim wysR As wysRecord
+        Dim oCv As Object
+        Dim sCode As String
+        Dim onWe As Boolean
+
+        ssql = " SELECT * FROM " & msR.진료치료테이블 & " "
+        ssql = ssql & " WHERE 챠트번호 = @chart "
+        ssql = ssql & " AND 진료번호 = @number "
+        ssql = ssql & " ORDER BY 일련번호 ASC "
+        Using cmd As New SqlCommand(ssql, msCon)
+            cmd.Parameters.AddWithValue("@chart", 진료기본R.챠트번호 & "")
+            cmd.Parameters.AddWithValue("@number", 진료기본R.진료번호 & "")
+            Call New SqlDataAdapter(cmd).Fill(jyRs)
+        End Using
+
+        jyDateDelete(msR.jinryoDbName, msR.jyTable, jrR)
+
+        '퇴원약 조제료
+        If Trim(jrR.Weibgu) = "1" And jrR.teChongto > 0 Then
+            tewonTalmeroInsert(msR, jrR, Dup)
+        End If
+
+        If jyRs.Rows.Count < 1 Then
+            jyRs = Nothing
+            Return False
+        End If
+
+        oCv = DllReflection("pelnodexCalculate.dll", "clsCalculate")
+
+        For Each oRow As DataRow In jyRs.Rows
+            sCode = RTrim(oRow!수가코드 & "")
+            If Trim(sCode) = "" Then Continue For
+
+            jyR.Initialize()
+            jyR.Auto = 0
+            jyR.jrAuto = jrR.Auto
+            jyR.Saup = jrR.Saup
+            jyR.Weibgu = jrR.Weibgu
+            jyR.Chart = jrR.Chart
+            jyR.Yuhyung = jrR.Yuhyung
+            jyR.Jinchal = jrR.Jinchal
+            jyR.Ymd = jrR.Ymd
+            jyR.Dd = jrR.Dd
+
+            ' The code as yakSugaConv stored it in ys; one not there yet is converted from tb_수가 first,
+            ' as mcConvSub does.
+            jyR.ysCode = muCodeMake(sCode)
+            If oHanbang = True Then
+                wysR = oCv.ysReadFromCodeH(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, "")
+            Else
+                wysR = oCv.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, "")
+                If Trim(wysR.hCode) = "" Then
+                    yakSugaConvOne(msCon, sCode, "")
+                    wysR = oCv.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, "")
+                End If
+            End If
+            jyR.hCode = Trim(wysR.hCode)
+            jyR.mCode = Trim(wysR.mCode)
+
+            ' 자동산정수가(진찰료 01, 입원료 02) are not converted.
+            If selR.autoSugaNotInsert = True And (jyR.hCode = "01" Or jyR.hCode = "02") Then Continue For
+
+            jyR.Myung = wysR.korMyung
+            jyR.Gu = Trim(wysR.Gu)
+            If jyR.Gu = "" Then jyR.Gu = "0"
+
+            ' Blank, non-numeric or zero values count as 1.
+            jyR.Ilto = 1
+            If Val(oRow!수량 & "") > 0 Then jyR.Ilto = CDbl(oRow!수량)
+            jyR.Haesu = 1
+            If Val(oRow!Divide & "") > 0 Then jyR.Haesu = CDbl(oRow!Divide)
+            jyR.Chongto = 1
+            If Val(oRow!일수 & "") > 0 Then jyR.Chongto = CDbl(oRow!일수)
+            jyR.Htoyak = jyR.Ilto / jyR.Haesu
+            jyR.Yongbup = Trim(oRow!복약법 & "")
+
+            jyR.Danga = Val(oRow!단가 & "")
+            jyR.Jumsu = jyR.Danga
+            jyR.Kumak = jyR.Danga * jyR.Ilto * jyR.Chongto
+
+            ' Lines given in the clinic take the fee's exception code, or "*"; drug lines dispensed
+            ' outside keep "" (a 예외지역 dispenses them itself: "01").
+            onWe = Trim(jrR.Weibgu) = "2" And Val(진료기본R.처방전교부번호) > 0 And (jyR.hCode = "03" Or jyR.hCode = "04")
+            If onWe = True And selR.yeweRegion = True Then
+                jyR.Wecode = "01"
+                onWe = False
+            ElseIf onWe = True Then
+                jyR.Wecode = ""
+                jyR.Gyobu = Val(진료기본R.처방전교부번호)
+                진료기본R.gyobuExist = True
+                If jyR.Chongto > 진료기본R.kbChongto Then 진료기본R.kbChongto = CInt(jyR.Chongto)
+            ElseIf IsNumeric(Trim(wysR.Yewe)) = True Then
+                jyR.Wecode = Trim(wysR.Yewe)
+            Else
+                jyR.Wecode = "*"
+            End If
+
+            ' 위탁검사: the lab as yakSugaConv stored it in dp (gubun 01).
+            If jyR.hCode = "09" And Trim(wysR.Sutakgu) <> "" Then
+                jyR.dpGubun = "01"
+                jyR.dpCode = Trim(wysR.Sutakgu)
+            End If
+
+            jyR.Gumsaymd = jrR.Ymd
+            jyR.gsChk = "0"
+            jyR.Simya = "0"
+            jyR.Giwang = "0"
+            jyR.OrderDay = jrR.Ymd
+            jyR.OrderChongto = jyR.Chongto
+            jyR.Etc8 = jrR.Jinchal
+            jyR.Etc9 = jrR.Etc10
+            jyR.Etc10 = jrR.Etc11
+
+            Dup = Dup + 1
+            jyR.Dup = Dup
+            jyR.mIlto = Dup
+            If oHanbang = True Then
+                hjyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+            Else
+                jyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+            End If
+
+            If Trim(oRow!특정내역 & "") <> "" Then
+                jcInsertOne(msR.jinryoDbName, msR.jcTable, jrR, jcDup, "1", "1", "JX999", SqlStr(Trim(oRow!특정내역 & ""), 0), jyR.ysCode, jyR.Dup, oHanbang)
+            End If
+        Next
+        jyRs = Nothing
+        oCv = Nothing
 
         Return True
 

@@ -157,14 +157,14 @@ Partial Public Class frmOtherType14
         itR.Chart = otherChartSeek(chart, muAuto, False)
         ' "2023-05-01" becomes "20230501", and "14:30:00" becomes "1430" through Left(…, 4).
         itR.Ibymd = Replace(Trim(dR("입원일") & ""), "-", "")
-        itR.IbTime = Left(Replace(Trim(dR("입원시간") & ""), ":", ""), 4)
+        itR.IbTime = Microsoft.VisualBasic.Left(Replace(Trim(dR("입원시간") & ""), ":", ""), 4)
         itR.Fymd = Trim(itR.Ibymd)
         itR.Saup = "01"
         itR.Jinchal = Trim(dR("진료지원") & "")
         itR.Chojae = muChojaeSeek(Trim(dR("초재진구분") & ""))
 
         itR.Teymd = Replace(Trim(dR("퇴원일") & ""), "-", "")
-        itR.TeTime = Left(Replace(Trim(dR("퇴원시간") & ""), ":", ""), 4)
+        itR.TeTime = Microsoft.VisualBasic.Left(Replace(Trim(dR("퇴원시간") & ""), ":", ""), 4)
 
         If Trim(itR.Teymd) = "" Then itR.TeTime = ""
         ' An admission state of "0" means still admitted, so any discharge data in the source is
@@ -183,11 +183,11 @@ Partial Public Class frmOtherType14
 
         itR.bsCode = otherBsCodeSeek(Trim(dR("병실명") & ""), Trim(dR("침대명") & ""))
 
-        itR.doLoad = Left(Trim(dR("도착경로") & ""), 1)
+        itR.doLoad = Microsoft.VisualBasic.Left(Trim(dR("도착경로") & ""), 1)
         ' Blank arrival route defaults to "3", and blank admission route to "2".
         If Trim(itR.doLoad) = "" Then itR.doLoad = "3"
 
-        itR.ibLoad = Left(Trim(dR("입원경로") & ""), 1)
+        itR.ibLoad = Microsoft.VisualBasic.Left(Trim(dR("입원경로") & ""), 1)
         If Trim(itR.ibLoad) = "" Then itR.ibLoad = "2"
         itR.Chamgo = SqlStr(Trim(dR("입원사유") & ""), 0) _
                     & vbCrLf & Trim(dR("보증우편번호") & "") _
@@ -240,7 +240,7 @@ Partial Public Class frmOtherType14
         ichR.Kwamok = Kwamok
 
         If Trim(ichR.Kwamok) = "" Then
-            Call doctorKwamokSeek(itR.Jinchal, ichR.Ibymd)
+            ichR.Kwamok = doctorKwamokSeek(itR.Jinchal, ichR.Ibymd)
         End If
 
         ichR.ToyakIlsu = 0
@@ -261,7 +261,7 @@ Partial Public Class frmOtherType14
 
         ' An empty Endymd also differs from the start month, so open admissions are always split,
         ' even within one month.
-        If Left(ichR.Startymd, 6) <> Left(ichR.Endymd, 6) Then
+        If Microsoft.VisualBasic.Left(ichR.Startymd, 6) <> Microsoft.VisualBasic.Left(ichR.Endymd, 6) Then
             Call chSeparation(itR, ichR)
         End If
 
@@ -348,18 +348,18 @@ Partial Public Class frmOtherType14
             ichEymd = Format(Now, "yyyyMMdd")
         End If
 
-        ichSymd = Left(ichFymd, 6)
+        ichSymd = Microsoft.VisualBasic.Left(ichFymd, 6)
 
         ' The yyyyMM strings are fixed width, so comparing them as text keeps month order, e.g.
         ' "202212" < "202301".
-        Do While Trim(ichSymd) <= Left(ichEymd, 6)
-            nYear = CInt(Left(ichSymd, 4))
+        Do While Trim(ichSymd) <= Microsoft.VisualBasic.Left(ichEymd, 6)
+            nYear = CInt(Microsoft.VisualBasic.Left(ichSymd, 4))
             nMonth = CInt(Mid(ichSymd, 5, 2))
 
-            If Trim(ichSymd) = Left(ichFymd, 6) Then
+            If Trim(ichSymd) = Microsoft.VisualBasic.Left(ichFymd, 6) Then
                 iltySymd = ichFymd
 
-                If Trim(ichSymd) = Left(ichEymd, 6) Then
+                If Trim(ichSymd) = Microsoft.VisualBasic.Left(ichEymd, 6) Then
                     ' In the final month an open stay gets an empty end date and gubun "0".
                     If Trim(itR.Teymd) = "" Then
                         iltyEndymd = ""
@@ -374,7 +374,7 @@ Partial Public Class frmOtherType14
                     iltGubun = "1"
                 End If
             Else
-                If Trim(ichSymd) = Left(ichEymd, 6) Then
+                If Trim(ichSymd) = Microsoft.VisualBasic.Left(ichEymd, 6) Then
                     iltySymd = ichSymd & "01"
 
                     If Trim(itR.Teymd) = "" Then

@@ -20,7 +20,7 @@ Partial Public Class frmOtherType14
         Dim SaveTHR As Double = 0.0
         Dim query As String
 
-        Dim LastDay As String = NalsuGaesan2(Val(Left(oichR.Startymd, 4)), Val(Mid(oichR.Startymd, 5, 2)))
+        Dim LastDay As String = NalsuGaesan2(Val(Microsoft.VisualBasic.Left(oichR.Startymd, 4)), Val(Mid(oichR.Startymd, 5, 2)))
 
         If Mid(oichR.Startymd, 7, 2) > "01" Then
             SaveTHR = ichTermCheck(oichR.Chart, oichR.Ibymd, oichR.Yuhyung, oichR.Startymd, oichR.Jabo, False)
@@ -37,8 +37,8 @@ Partial Public Class frmOtherType14
         If Trim(oichR.Endymd) <> "" Then
             If Mid(oichR.Endymd, 7, 2) < LastDay Then
                 SaveSTR = Format(DateAdd("d", 1, Format(Val(oichR.Endymd), "0000-00-00")), "yyyyMMdd")
-                SaveETR = Left(oichR.Startymd, 6) & LastDay
-                If Not ((Trim(itR.Teymd) <> "" AndAlso Left(SaveETR, 6) = Left(itR.Teymd, 6)) And Trim(SaveSTR) > Trim(itR.Teymd)) Then
+                SaveETR = Microsoft.VisualBasic.Left(oichR.Startymd, 6) & LastDay
+                If Not ((Trim(itR.Teymd) <> "" AndAlso Microsoft.VisualBasic.Left(SaveETR, 6) = Microsoft.VisualBasic.Left(itR.Teymd, 6)) And Trim(SaveSTR) > Trim(itR.Teymd)) Then
                     SaveTHR = ichTermCheck(oichR.Chart, oichR.Ibymd, oichR.Yuhyung, SaveSTR, oichR.Jabo, True)
                     If SaveTHR = 0 Then
                         Rec.Initialize()

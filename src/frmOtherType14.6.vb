@@ -153,7 +153,7 @@ Partial Public Class frmOtherType14
             yRecord.Yoyangno = ""
             ' This is a string comparison, so "1" or "10" passes, and "0" or an empty value does
             ' not.
-            If (Left(yRecord.hmCode, 2) = "09") And (Trim(msRow("수탁구분") & "") >= "1") Then
+            If (Microsoft.VisualBasic.Left(yRecord.hmCode, 2) = "09") And (Trim(msRow("수탁구분") & "") >= "1") Then
                 yRecord.Yoyangno = Trim(msRow("수탁기관번호") & "")
                 yRecord.Sutakgu = If(Trim(yRecord.Yoyangno) <> "", dpCodeSeek("01", yRecord.Yoyangno, True), "")
             End If
@@ -173,7 +173,7 @@ Partial Public Class frmOtherType14
             End If
 
             ' The category prefix picks buCode. Other prefixes keep whatever Initialize set.
-            Select Case Left(yRecord.hmCode, 2)
+            Select Case Microsoft.VisualBasic.Left(yRecord.hmCode, 2)
                 Case "03"
                     yRecord.buCode = "01"
                 Case "04"
@@ -224,12 +224,12 @@ Partial Public Class frmOtherType14
 
             ' Outsourced lab items get Ilto 1.1 and force sGubun to "1". This replaces the 1/1/1
             ' defaults set above.
-            If (Left(yRecord.hmCode, 2) = "09") And (Val(yRecord.Sutakgu) > 0) Then
+            If (Microsoft.VisualBasic.Left(yRecord.hmCode, 2) = "09") And (Val(yRecord.Sutakgu) > 0) Then
                 yRecord.Ilto = 1.1
                 yRecord.Haesu = 1
                 sGubun = "1"
             End If
-            If ((Trim(Left(yRecord.hmCode, 2)) = "03") Or (Trim(Left(yRecord.hmCode, 2)) = "04")) And (Trim(yRecord.Yakgu) = "3") Then
+            If ((Trim(Microsoft.VisualBasic.Left(yRecord.hmCode, 2)) = "03") Or (Trim(Microsoft.VisualBasic.Left(yRecord.hmCode, 2)) = "04")) And (Trim(yRecord.Yakgu) = "3") Then
                 Call yakgaSeekFromYs(sIns, yRecord.Bunryu, yRecord.Sungbun, yRecord.gmCode)
             End If
             yRecord.Etc4 = "0"
@@ -299,7 +299,7 @@ Partial Public Class frmOtherType14
             jRecord.Tejang = 0
             ' Only categories 03/04 with Yakgu "3" fill BoKDanga and Tejang from an existing jk
             ' price.
-            If ((Trim(Left(yRecord.hmCode, 2)) = "03") Or (Trim(Left(yRecord.hmCode, 2)) = "04")) And (Trim(yRecord.Yakgu) = "3") Then
+            If ((Trim(Microsoft.VisualBasic.Left(yRecord.hmCode, 2)) = "03") Or (Trim(Microsoft.VisualBasic.Left(yRecord.hmCode, 2)) = "04")) And (Trim(yRecord.Yakgu) = "3") Then
                 Call yakgaSeekFromJk(jRecord.yCode, jRecord.Ymd, jRecord.Tejang, "", "", "", jRecord.BoKDanga)
             End If
 
@@ -340,7 +340,7 @@ Partial Public Class frmOtherType14
             sCode = Trim(msRow("maincd") & "")
             sName1 = Trim(msRow("unioncd") & "")
             ' Three-character codes starting with an uppercase "G" are skipped.
-            If Not (Left(sCode, 1) = "G" And Len(sCode) = 3) Then
+            If Not (Microsoft.VisualBasic.Left(sCode, 1) = "G" And Len(sCode) = 3) Then
                 ' DISTINCT pairs sorted by maincd repeat a code across consecutive rows. Tracking
                 ' the last code converts each one only once.
                 If Trim(ScanGroup) <> Trim(sCode) Then

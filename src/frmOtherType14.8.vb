@@ -83,7 +83,7 @@ Partial Public Class frmOtherType14
                 ' 20230715.
                 drlR.Eymd = Format(DateAdd("m", 6, Format(Val(drlR.Symd), "0000-00-00")), "yyyyMMdd")
                 drlR.Suname = wjSunameSeek(drlR.Chart, drlR.Sex, sSex)
-                drlR.Age = Val(Left(AgeCalculate(drlR.Symd, sSex), 3))
+                drlR.Age = Val(Microsoft.VisualBasic.Left(AgeCalculate(drlR.Symd, sSex), 3))
                 drlR.bsCode = ""
                 drlR.MMSE = Trim(dr("MMSE") & "")
                 drlR.CDR = Trim(dr("CDR") & "")
@@ -175,22 +175,22 @@ Partial Public Class frmOtherType14
         ' The month's span is clipped to the selected range. Example: for the range
         ' 20230115–20230310, month 202301 runs from 20230115, and month 202303 runs from 20230301
         ' to 20230310.
-        If Trim(Ym) = Trim(Left(selR.Symd, 6)) Then
+        If Trim(Ym) = Trim(Microsoft.VisualBasic.Left(selR.Symd, 6)) Then
             msR.Fymd = selR.Symd
-            If Trim(Ym) = Trim(Left(selR.Eymd, 6)) Then
+            If Trim(Ym) = Trim(Microsoft.VisualBasic.Left(selR.Eymd, 6)) Then
                 msR.Lymd = selR.Eymd
             Else
                 msR.Lymd = Ym & _
-                           NalsuGaesan2(Val(Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
+                           NalsuGaesan2(Val(Microsoft.VisualBasic.Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
             End If
         Else
-            If Trim(Ym) = Trim(Left(selR.Eymd, 6)) Then
+            If Trim(Ym) = Trim(Microsoft.VisualBasic.Left(selR.Eymd, 6)) Then
                 msR.Fymd = Ym & "01"
                 msR.Lymd = selR.Eymd
             Else
                 msR.Fymd = Ym & "01"
                 msR.Lymd = Ym & _
-                           NalsuGaesan2(Val(Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
+                           NalsuGaesan2(Val(Microsoft.VisualBasic.Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
             End If
         End If
 
@@ -286,10 +286,10 @@ Partial Public Class frmOtherType14
         sCount = 0
         ' Months are processed from the end month back to the start month. Example: 202303,
         ' 202302, 202301.
-        Ym = Left(selR.Eymd, 6)
-        Do While Trim(Ym) >= Trim(Left(selR.Symd, 6))
+        Ym = Microsoft.VisualBasic.Left(selR.Eymd, 6)
+        Do While Trim(Ym) >= Trim(Microsoft.VisualBasic.Left(selR.Symd, 6))
             System.Windows.Forms.Application.DoEvents()
-            sYear = Val(Left(Ym, 4))
+            sYear = Val(Microsoft.VisualBasic.Left(Ym, 4))
             sMonth = Val(Mid(Ym, 5, 2))
             If monthSelectRecordSetting(msR, Ym, selR.hanGubun) Then
                 sCount = sCount + 1

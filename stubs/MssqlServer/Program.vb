@@ -241,7 +241,9 @@ Namespace MssqlServer
             Dim count As Long = 0
             Dim results As Integer = 0
             Try
-                Using cmd As New MySqlCommand(TSql.ToMariaDb(sql), db)
+                Dim text As String = TSql.ToMariaDb(sql)
+                If text.Contains("+") Then text = TSql.Concatenations(text, TextColumns())
+                Using cmd As New MySqlCommand(text, db)
                     If parameters IsNot Nothing Then
                         For Each p As KeyValuePair(Of String, Object) In parameters
                             cmd.Parameters.AddWithValue(p.Key, p.Value)
@@ -281,6 +283,19 @@ Namespace MssqlServer
                 reply.Done(&HFD, status, count)
             End If
         End Sub
+
+        ' The names of the text columns in the database in use.
+        Private Function TextColumns() As HashSet(Of String)
+            Dim names As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+            Using cmd As New MySqlCommand("SELECT COLUMN_NAME FROM information_schema.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND DATA_TYPE IN ('char', 'varchar', 'tinytext', 'text', 'mediumtext', 'longtext')", db)
+                Using rd As MySqlDataReader = cmd.ExecuteReader()
+                    Do While rd.Read()
+                        names.Add(rd.GetString(0))
+                    Loop
+                End Using
+            End Using
+            Return names
+        End Function
 
         ''' <summary>A column of a result: Kind I integer, B bit, F float, D decimal, T datetime, S nvarchar, X varbinary.</summary>
         Private Class Column

@@ -1,6 +1,6 @@
 ' Stand-in for Microsoft SQL Server: the T-SQL that the screens send and MariaDB reads otherwise,
 ' rewritten for MariaDB. Only these: TOP n, CONVERT(VARCHAR[(n)], x[, 23]), ISNULL(a, b), LEN(x),
-' [bracketed names], db.dbo.table and db..table. Everything else goes to MariaDB as it is.
+' [bracketed names], db.dbo.table and db..table, + between text columns. Everything else goes to MariaDB as it is.
 Imports System.Text.RegularExpressions
 
 Namespace MssqlServer
@@ -149,6 +149,22 @@ Namespace MssqlServer
                 j += 1
             Loop
             Return s.Length
+        End Function
+
+        ' T-SQL joins texts with +, where MariaDB adds numbers: a chain a + b + c of names that are all
+        ' text columns of the database (texts) is written CONCAT(a, b, c); quoted strings are left alone.
+        Public Function Concatenations(sql As String, texts As ICollection(Of String)) As String
+            Dim name As String = "(`[^`]+`|[\p{L}_][\p{L}\p{N}_$#@]*)"
+            Dim chain As New Regex("(?<![\p{L}\p{N}_$#@.`])" & name & "(\s*\+\s*" & name & ")+(?![\p{L}\p{N}_$#@.`(])")
+            Dim parts As String() = Regex.Split(sql, "('(?:[^']|'')*')")
+            For i As Integer = 0 To parts.Length - 1 Step 2
+                parts(i) = chain.Replace(parts(i), Function(m As Match)
+                                                       Dim names As String() = m.Value.Split("+"c).Select(Function(n) n.Trim()).ToArray()
+                                                       If Not names.All(Function(n) texts.Contains(n.Trim("`"c))) Then Return m.Value
+                                                       Return "CONCAT(" & String.Join(", ", names) & ")"
+                                                   End Function)
+            Next
+            Return String.Join("", parts)
         End Function
 
     End Module
