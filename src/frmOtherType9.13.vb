@@ -83,7 +83,7 @@ Partial Public Class frmOtherType9
             MsgBox("시작일자가 종료일자 보다 큽니다.!!", MsgBoxStyle.Information, "누 리 정 보 (주)") : Exit Sub
         End If
 
-        If MSSQLConnection2(ssCMD, selR.Server, "dbbasic", selR.ID, selR.Password) = False Then Exit Sub
+        If SQLConnection(ssCMD, selR.Server, "dbbasic", selR.ID, selR.Password) = False Then Exit Sub
 
         ' Shared tables in DBDir are ensured once per run, before the month loop.
         Call TableExist(myCon, "", WSREC.DBDir, "it", True)

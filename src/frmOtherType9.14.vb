@@ -90,7 +90,7 @@ Partial Public Class frmOtherType9
         End If
 
         ' Weibgu "1" always gets "1200"; otherwise "09:30" becomes "0930".
-        jrR.Time = IIf(Weibgu = "1", "1200", Left(Replace(epjR.내원시각, ":", ""), 4))
+        jrR.Time = IIf(Weibgu = "1", "1200", Microsoft.VisualBasic.Left(Replace(epjR.내원시각, ":", ""), 4))
         jrR.Gyobu = 0
         jrR.Jy = ""
         jrR.Gongje = "0"
@@ -148,7 +148,7 @@ Partial Public Class frmOtherType9
 
         ' Val reads only the leading digits of the first three characters; a non-numeric start
         ' gives 0.
-        jrR.Age = CInt(Val(Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3)))
+        jrR.Age = CInt(Val(Microsoft.VisualBasic.Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3)))
 
         jrR.encType = WSREC.Setup237
 
@@ -257,8 +257,8 @@ Partial Public Class frmOtherType9
         If Trim(Endymd) = "" Then
             ' A missing end date becomes the last day of the start month, e.g. a start in a 30-day
             ' month ends on day 30 of that month.
-            Endymd = Left(getStartymd, 6) &
-                      NalsuGaesan2(CInt(Val(Left(getStartymd, 4))), CInt(Val(Mid(getStartymd, 5, 2)))) ' 월말일 구하기
+            Endymd = Microsoft.VisualBasic.Left(getStartymd, 6) &
+                      NalsuGaesan2(CInt(Val(Microsoft.VisualBasic.Left(getStartymd, 4))), CInt(Val(Mid(getStartymd, 5, 2)))) ' 월말일 구하기
         End If
 
         Jabo = Trim(dt.Rows(0)("ch_jabo") & "")

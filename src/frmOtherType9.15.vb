@@ -66,7 +66,7 @@ Partial Public Class frmOtherType9
             Return False
         Else
             '2018-10-08
-            modCommon.DllReflection("cspCalculate.dll", "clsCalculate")
+            modCommon.DllReflection("pelnodexCalculate.dll", "clsCalculate")
 
             jinryoConvStart = True
 
@@ -347,6 +347,147 @@ Partial Public Class frmOtherType9
             Return True
 
         End If
+
+    End Function
+
+    ''' <summary>
+    ''' Copies the orders of one visit, matched like its diagnoses by prescription number (연번),
+    ''' 입원연번 and 등록번호, in 순번 order. acu is the Dup counter and is ByRef, so the discharge
+    ''' medicine row and the orders number on from the caller's value. epjR is ByRef because kbConv
+    ''' reads the days of the outside prescription from kbChongto. Returns False when the visit has
+    ''' no orders.
+    ''' </summary>
+    Private Function jyConv(msCon As SqlClient.SqlConnection,
+                            msR As monthSelectRecord, ByRef epjR As emrProJinryoRecord, jrR As jrRecord, ByRef acu As Integer, Optional oHanbang As Boolean = False) As Boolean
+
+        Dim MSSQL As String
+        Dim msDataTable As DataTable
+        Dim msRow As DataRow
+        Dim jyR As jyRecord
+        Dim wysR As wysRecord
+        Dim calObj As Object
+        Dim 처방코드 As String
+
+        epjR.kbChongto = 0
+
+        '퇴원약조제료
+        If jrR.teChongto > 1 Then
+            Call tewonTalmeroInsert(msR, jrR, acu)
+        End If
+
+        MSSQL = " SELECT * FROM dbslip..처방정보 "
+        MSSQL = MSSQL + vbLf + " WHERE 처방번호 = " & epjR.연번 & " "
+        MSSQL = MSSQL + vbLf + " AND 입원연번 = " & epjR.입원연번 & " "
+        MSSQL = MSSQL + vbLf + " AND 등록번호 = '" & Replace(epjR.등록번호, "'", "''") & "' "
+        MSSQL = MSSQL + vbLf + " AND 삭제 = '' "
+        MSSQL = MSSQL + vbLf + " ORDER BY 순번 ASC "
+
+        msDataTable = modCommon.MSSQL_SELECT(msCon, MSSQL, "")
+        If msDataTable.Rows.Count < 1 Then
+            msDataTable = Nothing
+            Return False
+        End If
+
+        calObj = modCommon.DllReflection("pelnodexCalculate.dll", "clsCalculate")
+
+        For Each msRow In msDataTable.Rows
+
+            처방코드 = Trim(msRow("처방코드") & "")
+            ' A row without a code is a note and gives no order line.
+            If 처방코드 = "" Then Continue For
+
+            jyR.Initialize()
+
+            jyR.Auto = 0
+            jyR.jrAuto = jrR.Auto
+            jyR.Saup = Trim(jrR.Saup)
+            jyR.Weibgu = Trim(jrR.Weibgu)
+            jyR.Chart = Trim(jrR.Chart)
+            jyR.Yuhyung = Trim(jrR.Yuhyung)
+            jyR.Jinchal = Trim(jrR.Jinchal)
+            jyR.Dd = Trim(jrR.Dd)
+            jyR.Ymd = Trim(jrR.Ymd)
+
+            jyR.ysCode = epYscodeSeek(처방코드)
+            jyR.Gu = epGuSeek(Trim(msRow("보험적용") & ""), True)
+
+            If oHanbang = True Then
+                wysR = calObj.ysReadFromCodeH(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, jyR.Gu)
+            Else
+                wysR = calObj.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, jyR.Gu)
+                ' A code that is not in ys yet is converted from the source first, as the bundles do.
+                If Trim(wysR.hCode) = "" Then
+                    Call yakSugaConvOne(msCon, 처방코드)
+                    wysR = calObj.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, jyR.Gu)
+                End If
+            End If
+
+            jyR.Myung = GetStr(Trim(msRow("처방명칭") & ""), 0)
+            If Trim(jyR.Myung) = "" Then jyR.Myung = wysR.korMyung
+            jyR.hCode = Trim(wysR.hCode)
+            jyR.mCode = Trim(wysR.mCode)
+            jyR.Yakgu = Trim(wysR.Yakgu)
+            jyR.Sutakgu = Trim(wysR.Sutakgu)
+
+            ' Dose, times and days default to 1 when the source value is not numeric.
+            jyR.Ilto = 1
+            If IsNumeric(Trim(msRow("투여량") & "")) Then jyR.Ilto = CDbl(Trim(msRow("투여량") & ""))
+            jyR.Haesu = 1
+            If IsNumeric(Trim(msRow("횟수") & "")) Then jyR.Haesu = CDbl(Trim(msRow("횟수") & ""))
+            jyR.Chongto = 1
+            If IsNumeric(Trim(msRow("일수") & "")) Then jyR.Chongto = CDbl(Trim(msRow("일수") & ""))
+            If jyR.Haesu > 0 Then jyR.Htoyak = jyR.Ilto / jyR.Haesu
+            jyR.Yongbup = Trim(msRow("용법") & "")
+
+            ' A non-numeric exception reason is dropped. Inpatient orders without one take the
+            ' code's numeric exception reason, or "*".
+            jyR.Wecode = Trim(msRow("예외사유") & "")
+            If IsNumeric(jyR.Wecode) = False Then jyR.Wecode = ""
+            If Trim(jrR.Weibgu) = "1" And Trim(jyR.Wecode) = "" Then
+                If IsNumeric(Trim(wysR.Yewe)) = True Then
+                    jyR.Wecode = Trim(wysR.Yewe)
+                Else
+                    jyR.Wecode = "*"
+                End If
+            End If
+
+            ' Commissioned tests (Sutakgu compared as text) go to the lab of that dp code.
+            If Trim(jyR.hCode) = "09" And Trim(jyR.Sutakgu) > "00" Then
+                jyR.dpGubun = "01"
+                jyR.dpCode = Trim(jyR.Sutakgu)
+                jyR.Gumsaymd = Trim(jrR.Ymd)
+                jyR.Ilto = 1.1
+            End If
+
+            jyR.Simya = "0"
+            jyR.gsChk = "0"
+            jyR.Giwang = "0"
+            jyR.OrderDay = jrR.Ymd
+            jyR.OrderChongto = jyR.Chongto
+
+            acu = acu + 1
+            jyR.Dup = acu
+            jyR.mIlto = jyR.Dup
+            jyR.Etc8 = jrR.Jinchal
+            jyR.Etc9 = jrR.Etc10
+            jyR.Etc10 = jrR.Etc11
+
+            If oHanbang = True Then
+                Call hjyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+            Else
+                Call jyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+            End If
+
+            ' The medicine orders that kbConv gives the issue number to; the longest is the
+            ' prescription's days.
+            If (Trim(jyR.hCode) = "03" Or Trim(jyR.hCode) = "04") And Trim(jyR.Wecode) = "" Then
+                If jyR.Chongto > epjR.kbChongto Then epjR.kbChongto = jyR.Chongto
+            End If
+
+        Next
+
+        msDataTable = Nothing
+        Return True
 
     End Function
 

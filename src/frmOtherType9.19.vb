@@ -290,7 +290,7 @@ Partial Public Class frmOtherType9
             Exit Sub
         End If
         '/// ---------------------------------------------------------------------
-        If MSSQLConnection2(msCon, selR.Server, "dbbasic", selR.ID, selR.Password) Then
+        If SQLConnection(msCon, selR.Server, "dbbasic", selR.ID, selR.Password) Then
 
             '/// 서버테이블 존제유무.
             '/// ------------------------------------------------------------------------------------------------

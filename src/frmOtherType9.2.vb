@@ -49,11 +49,11 @@ Partial Public Class frmOtherType9
                 .hosGubun = "3"
             End If
             ' Any first character other than "1" is stored as "0".
-            .hanGubun = Left(cmbYh.Text, 1)
+            .hanGubun = Microsoft.VisualBasic.Left(cmbYh.Text, 1)
             If Trim(.hanGubun) <> "1" Then
                 .hanGubun = "0"
             End If
-            .Saup = Left(cmbSaup.Text, 2)
+            .Saup = Microsoft.VisualBasic.Left(cmbSaup.Text, 2)
             .Weibgu = "0"
             If optIb.Checked = True Then
                 .Weibgu = "1"
@@ -118,7 +118,7 @@ Partial Public Class frmOtherType9
     ''' Choosing 한방 data selects business "01" and anything else selects "02".
     ''' </summary>
     Private Sub cmbYh_DropDownClosed(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbYh.DropDownClosed
-        If Trim(Left(cmbYh.Text, 1)) = "1" Then
+        If Trim(Microsoft.VisualBasic.Left(cmbYh.Text, 1)) = "1" Then
             cmbSaup.Text = "01 사업자"
         Else
             cmbSaup.Text = "02 사업자"
@@ -146,7 +146,7 @@ Partial Public Class frmOtherType9
         selectRecordSetting()
 
         ' If the connection fails, the handler returns before the buttons are touched.
-        If MSSQLConnection2(msCon, selR.Server, "dbbasic", selR.ID, selR.Password) = False Then Exit Sub
+        If SQLConnection(msCon, selR.Server, "dbbasic", selR.ID, selR.Password) = False Then Exit Sub
 
         ' The whole tab is disabled while a step runs so that DoEvents inside a step cannot start
         ' a second step.

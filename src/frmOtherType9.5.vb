@@ -196,7 +196,7 @@ Partial Public Class frmOtherType9
         strXSQL = strXSQL & " AND 삭제 = '' "
         strXSQL = strXSQL & " ORDER BY 적용일 ASC, 구분 ASC"
         dTable = MSSQL_SELECT(msCon, strXSQL)
-        If dTable.Rows.Count < 0 Then
+        If dTable.Rows.Count < 1 Then
             bshR.Initialize()
             bshR.itAuto = itR.Auto
             bshR.Chart = itR.Chart

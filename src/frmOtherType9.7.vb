@@ -124,7 +124,7 @@ Partial Public Class frmOtherType9
 
             ys.Sutakgu = ""
             ys.Yoyangno = ""
-            If Left(ys.hmCode, 2) = "09" And Trim(dr("수탁의뢰") & "") = "1" Then
+            If Microsoft.VisualBasic.Left(ys.hmCode, 2) = "09" And Trim(dr("수탁의뢰") & "") = "1" Then
                 ys.Sutakgu = dpCodeSeek("01", Trim(dr("수탁의뢰기관") & ""), False)
                 ys.Yoyangno = Trim(dr("수탁의뢰기관") & "")
             End If
@@ -139,13 +139,13 @@ Partial Public Class frmOtherType9
 
             ' This is a string comparison, so any commission code sorting at or after "01" counts.
             ' Those codes get a fixed dose of 1.1 and no surcharge.
-            If Left(ys.hmCode, 2) = "09" And Trim(ys.Sutakgu) >= "01" Then
+            If Microsoft.VisualBasic.Left(ys.hmCode, 2) = "09" And Trim(ys.Sutakgu) >= "01" Then
                 ys.Ilto = 1.1
                 dpAmt = "1"
             End If
 
             ' Other prefixes keep whatever buCode Initialize set.
-            Select Case Left(ys.hmCode, 2)
+            Select Case Microsoft.VisualBasic.Left(ys.hmCode, 2)
                 Case "03"
                     ys.buCode = "01"
                 Case "04"
@@ -199,7 +199,7 @@ Partial Public Class frmOtherType9
             End If
 
             '장항용약수가 성문코드
-            If (Trim(Left(ys.hmCode, 2)) = "03" Or Trim(Left(ys.hmCode, 2)) = "04") _
+            If (Trim(Microsoft.VisualBasic.Left(ys.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(ys.hmCode, 2)) = "04") _
                 And Trim(ys.Yakgu) = "3" Then
                 yakgaSeekFromYs(mcCode, ys.Bunryu, ys.Sungbun, ys.gmCode)
             End If
@@ -325,7 +325,7 @@ Partial Public Class frmOtherType9
 
                     '장항용약수가 성문코드
 
-                    If (Trim(Left(ys.hmCode, 2)) = "03" Or Trim(Left(ys.hmCode, 2)) = "04") _
+                    If (Trim(Microsoft.VisualBasic.Left(ys.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(ys.hmCode, 2)) = "04") _
                         And Trim(ys.Yakgu) = "3" Then
                         yakgaSeekFromJk(jk.yCode, jk.Ymd, jk.Tejang,
                                         "", "", "", jk.BoKDanga)
@@ -405,7 +405,7 @@ Partial Public Class frmOtherType9
         makeCode = 묶음코드
 
         For i = Len(묶음코드) To 1 Step -1
-            makeCode = Left(묶음코드, i - 1)
+            makeCode = Microsoft.VisualBasic.Left(묶음코드, i - 1)
 
             If HLen(makeCode) <= tLen Then Exit For
         Next

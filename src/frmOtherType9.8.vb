@@ -49,7 +49,7 @@ Partial Public Class frmOtherType9
             Exit Sub
         End If
 
-        yLink = DllReflection("cspCalculate.dll", "clsCalculate")
+        yLink = DllReflection("pelnodexCalculate.dll", "clsCalculate")
 
         iRows = yak.Rows.Count
         i = 0
