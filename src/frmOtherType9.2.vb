@@ -136,7 +136,7 @@ Partial Public Class frmOtherType9
                                                                         cmdConv4.Click, cmdConv5.Click, cmdConv6.Click, _
                                                                         cmdConv7.Click, cmdConv8.Click, cmdConv9.Click, _
                                                                         cmdConv10.Click, cmdConv11.Click, cmdConv12.Click, _
-                                                                        cmdConv13.Click, cmdConv14.Click
+                                                                        cmdConv13.Click, cmdConv14.Click, cmdConv15.Click
         Dim msCon As SqlConnection
         Dim tNumber As Double
 

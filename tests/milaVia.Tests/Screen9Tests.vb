@@ -333,6 +333,17 @@ Public Class Screen9Tests
     End Sub
 
     <Fact>
+    Public Sub Basic_checks_of_a_day_merge_into_one_kc_row()
+        Patient()
+        Source("dbchart.기초검사자료", "등록번호, 순번 INT, 항목, 값, 입력일, 입력시각, 등록")
+        Run("INSERT INTO dbchart.기초검사자료 VALUES ('99090041', 1, '몸무게', '70', '2024-03-05', '09:30', '간호사1'), ('99090041', 2, '혈압', '120/80', '2024-03-05', '09:31', '간호사2'), " &
+            "('99099999', 3, '체온', '36.5', '2024-03-05', '09:32', '')")
+        Assert.Equal({"주요증상 변환이 완료되었습니다.!!"}, Click(Function(s) s.cmdConv15))
+        ' The second item of the day only fills its own column; an unknown patient is left out.
+        Assert.Equal({"99090041|20240305|0930|70|120/80|간호사1"}, Rows("SELECT kc_chart, kc_ymd, kc_kctime, kc_1, kc_3, kc_username FROM kc"))
+    End Sub
+
+    <Fact>
     Public Sub Treatment_records_of_a_month_fill_the_monthly_tables()
         Visits()
         Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"},
