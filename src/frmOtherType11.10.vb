@@ -54,13 +54,13 @@ Partial Public Class frmOtherType11
             msR.jinryoGu = "jinryo"
         End If
 
-        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.jrTable)
-        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.jcTable)
-        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.jnTable)
-        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.jsTable)
-        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.jyTable)
-        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.kbTable)
-        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.syTable)
+        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.jrTable, True)
+        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.jcTable, True)
+        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.jnTable, True)
+        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.jsTable, True)
+        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.jyTable, True)
+        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.kbTable, True)
+        TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.syTable, True)
 
         msR.mdhTTable = "mdh_treatment"
         msR.mdhDTable = "mdh_disease"
@@ -102,27 +102,27 @@ Partial Public Class frmOtherType11
 
         ' A failed connection exits here, before the buttons are disabled, so the form stays
         ' usable.
-        If MSSQLConnection2(msCon, selR.Server, "kcomdb1", selR.ID, selR.Password) = False Then
+        If modOtherConversion.SQLConnection(msCon, selR.Server, "kcomdb1", selR.ID, selR.Password) = False Then
             Exit Sub
         End If
 
-        Call TableExist(myCon, "", WSREC.DBDir, "it")
-        Call TableExist(myCon, "", WSREC.DBDir, "ich")
-        Call TableExist(myCon, "", WSREC.DBDir, "itlog")
-        Call TableExist(myCon, "", WSREC.DBDir, "ichlog")
+        Call TableExist(myCon, "", WSREC.DBDir, "it", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "ich", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "itlog", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "ichlog", True)
 
-        Call TableExist(myCon, "", WSREC.DBDir, "bsh")
-        Call TableExist(myCon, "", WSREC.DBDir, "bshlog")
-        Call TableExist(myCon, "", WSREC.DBDir, "ltcdrglist")
-        Call TableExist(myCon, "", WSREC.DBDir, "pnelist")
-        Call TableExist(myCon, "", WSREC.DBDir, "seplist")
-        Call TableExist(myCon, "", WSREC.DBDir, "ns")
-        Call TableExist(myCon, "", WSREC.DBDir, "nslogs")
+        Call TableExist(myCon, "", WSREC.DBDir, "bsh", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "bshlog", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "ltcdrglist", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "pnelist", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "seplist", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "ns", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "nslogs", True)
 
-        Call TableExist(myCon, "", WSREC.DBDir, "vs")
-        Call TableExist(myCon, "", WSREC.DBDir, "vslog")
+        Call TableExist(myCon, "", WSREC.DBDir, "vs", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "vslog", True)
 
-        Call TableExist(myCon, "", WSREC.DBDir, "progressnote")
+        Call TableExist(myCon, "", WSREC.DBDir, "progressnote", True)
 
         Call buttonEnabled(False)
 
@@ -365,7 +365,51 @@ Partial Public Class frmOtherType11
         End If
     End Function
 
+    ''' <summary>
+    ''' Fills jrR from one visit and writes it to the month's jr table (replacing the visit when it
+    ''' is there already); jrR.Auto is the stored key afterwards. The patient's name, number and
+    ''' insurance come from wj and bh; a visit whose insurance type the patient has no bh row of
+    ''' gets one (bhNewInsert). The patient's last visit and doctor go to wj (injukUpdate).
+    ''' </summary>
     Private Function jrStructureSetting(ByRef jrR As jrRecord, ByVal msR As monthSelectRecord, ByVal ktrR As kcomTreatmentRecord, ByVal drR As DataRow, ByVal Weibgu As String, Optional ByVal oHanbang As Boolean = False) As Boolean
+        jrR.Initialize()
+        jrR.Auto = 0
+        jrR.Saup = Trim(selR.Saup)
+        jrR.Weibgu = Trim(ktrR.Weibgu)
+        jrR.Chart = ktrR.Chart
+        jrR.Yuhyung = kcomYuhyungSeek(ktrR.insuranGb, jrR.SaupKiho, jrR.Jongbl, jrR.Jungno)
+        jrR.Ymd = ktrR.Ymd
+        jrR.Dd = Mid(jrR.Ymd, 7, 2)
+        ' Gwa holds the doctor's licence number.
+        jrR.Jinchal = kcomJinchalSeek(ktrR.Gwa, jrR.Ymd, jrR.Kwamok, "", jrR.docKind, jrR.docMeonheo)
+        jrR.Chojae = IIf(Trim(jrR.Weibgu) = "2", kcomChojaeSeek(ktrR.treatGb), "1")
+        jrR.Time = Microsoft.VisualBasic.Left(ktrR.jinTime, 4)
+        jrR.Gongsang = ktrR.hcChk
+        jrR.Gongje = "0"
+        jrR.Etc9 = jrR.Jinchal
+        jrR.Etc10 = jrR.docKind
+        jrR.Etc11 = jrR.docMeonheo
+        jrR.SaupKiho = ""
+        jrR.Jungno = ""
+        jrR.Piboname = ""
+        jrR.Yewe = IIf(Trim(jrR.Weibgu) = "1", "*", IIf(selR.yeweRegion, "01", ""))
+        jrR.sjGubun = "0"
+        jrR.Stat = "0"
+        jrR.Simsa = "0"
+        jrR.Gongdong = "0"
+        If InjukSeek(jrR.Chart, jrR.Yuhyung, jrR.Ymd, jrR.SaupKiho, jrR.Suname, jrR.Jumin, jrR.Jungno, jrR.Piboname, jrR.Jongbl, jrR.Sex, jrR.birthDay) = False Then
+            bhNewInsert(jrR.Chart, jrR.Ymd, jrR.Yuhyung, jrR.SaupKiho, jrR.Jungno, jrR.Jongbl, jrR.Piboname)
+            InjukSeek(jrR.Chart, jrR.Yuhyung, jrR.Ymd, jrR.SaupKiho, jrR.Suname, jrR.Jumin, jrR.Jungno, jrR.Piboname, jrR.Jongbl, jrR.Sex, jrR.birthDay)
+        End If
+        jrR.Age = Val(Microsoft.VisualBasic.Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3))
+        jrR.encType = WSREC.Setup237
+
+        jrR.Auto = jrAutoSeek(msR.jinryoDbName, msR.jrTable, jrR.Saup, jrR.Weibgu, jrR.Chart, jrR.Yuhyung, jrR.Jinchal, jrR.Ymd)
+        jrTableInsert(msR.jinryoDbName, msR.jrTable, jrR)
+        If jrR.Auto = 0 Then jrR.Auto = jrAutoSeek(msR.jinryoDbName, msR.jrTable, jrR.Saup, jrR.Weibgu, jrR.Chart, jrR.Yuhyung, jrR.Jinchal, jrR.Ymd)
+
+        Call injukUpdate(jrR)
+
         jrStructureSetting = True
     End Function
 

@@ -30,10 +30,125 @@ Partial Public Class frmOtherType11
         Return Rtn
     End Function
 
+    ''' <summary>
+    ''' Converts the month's visits (msR.mdhTTable between msR.Fymd and msR.Lymd; Weibgu "0" takes
+    ''' inpatient and outpatient alike). Each visit gives a jr and a jn row, its claim notes,
+    ''' diagnoses, the nursing notes and vital signs of an inpatient day, its condition as a
+    ''' progress note, its orders and its outside prescription. Returns False when the month has
+    ''' no visit.
+    ''' </summary>
     Private Function jinryoConvStart(msCon As SqlClient.SqlConnection, msR As monthSelectRecord, Weibgu As String, Optional oHanbang As Boolean = False) As Boolean
+        Dim ktrR As kcomTreatmentRecord = Nothing
+        Dim jrR As jrRecord = Nothing
+        Dim sql As String
+        Dim RowCnt As Integer, Dup As Integer = 0
+        Dim jcDup As Integer, jyDup As Integer
+
+        motherForm.barSub.Value = 0
+        motherForm.lblInfoSub.Text = ""
+
+        sql = " SELECT * FROM " & msR.mdhTTable & " WHERE treatdate >= @p0 AND treatdate <= @p1 "
+        If Trim(Weibgu) <> "0" Then sql &= " AND hosptialgb = @p2 "
+        sql &= " ORDER BY treatdate ASC, chartno1 ASC, chartno2 ASC, insurangb ASC, hosptialgb ASC "
+        Dim dTable As DataTable = kcomSelect(msCon, sql, msR.Fymd, msR.Lymd, Trim(Weibgu))
+        If dTable.Rows.Count < 1 Then Return False
+
+        RowCnt = dTable.Rows.Count
+        For Each dR As DataRow In dTable.Rows
+            Application.DoEvents()
+            Dup += 1
+
+            ktrR.Initialize()
+            ktrR.hosptialGb = Trim(dR("hosptialgb") & "")
+            ktrR.kChart1 = dR("chartno1")
+            ktrR.kChart2 = dR("chartno2")
+            ktrR.treatDate = Trim(dR("treatdate") & "")
+            ktrR.insuranGb = Trim(dR("insurangb") & "")
+            ktrR.treatGb = Strings.Left(Trim(dR("treatgb") & ""), 2)
+            ktrR.treatResult = Trim(dR("treatresult") & "")
+            ktrR.Condition = GetStr(Trim(dR("condition") & ""), 0)
+            ktrR.claimMemo = Trim(dR("claimmemo") & "")
+            ktrR.Gwa = Trim(dR("gwa") & "")
+            ktrR.jinTime = Trim(dR("jintime") & "")
+            ktrR.hcChk = Trim(dR("hcchk") & "")
+            ktrR.Weibgu = ktrR.hosptialGb
+            ktrR.Ymd = Replace(ktrR.treatDate, "-", "")
+            ktrR.Chart = kcomChartMake(ktrR.kChart1, ktrR.kChart2)
+
+            ' An inpatient day belongs to the stay (it) that holds it.
+            If Trim(ktrR.Weibgu) = "1" Then
+                ktrR.Ibymd = ibymdSeekFromDate(ktrR.Chart, ktrR.Ymd, ktrR.FIbymd, 0, ktrR.Teymd)
+            End If
+            jrStructureSetting(jrR, msR, ktrR, dR, Weibgu, oHanbang)
+            If Trim(ktrR.Weibgu) = "1" Then
+                ktrR.Startymd = ichStartYmdSeek(jrR.Chart, ktrR.Ibymd, jrR.Yuhyung, jrR.Ymd, ktrR.Endymd, ktrR.Jabo, oHanbang)
+                ktrR.bsCode = bsCodeSeek(myCon, jrR.Chart, ktrR.Ibymd, jrR.Ymd, "")
+            End If
+
+            jnTableInsert(msR.jinryoDbName, msR.jnTable, jnRecordSetting(jrR))
+
+            ' An outpatient visit of type 05 carries its 본인부담 kind (M2) and approval number (M4).
+            If Trim(jrR.Weibgu) = "2" And Trim(jrR.Yuhyung) = "05" Then
+                ktrR.bonGubun = kcomNhicSeek(msCon, ktrR.kChart1, ktrR.kChart2, ktrR.Ymd, "M2", "col10")
+                ktrR.admNumber = kcomNhicSeek(msCon, ktrR.kChart1, ktrR.kChart2, ktrR.Ymd, "M4", "col05")
+            End If
+
+            motherForm.lblInfoSub.Text = IIf(Trim(jrR.Weibgu) = "1", "입원", "외래") & "진료내역변환 => " & " 변환년월 : " & Format(Val(msR.Ym), "0000년 00월") &
+                                         " 차트번호:" & jrR.Chart & " 수진자명:" & jrR.Suname & " 진료일자:" & Format(Val(jrR.Ymd), "0000년 00월 00일") & " 자료 변환중..."
+
+            ' jcDup numbers the visit's claim notes, jyDup its orders.
+            jcDup = 0
+            If Trim(ktrR.claimMemo) <> "" Then jcConv(msCon, msR, ktrR, jrR, jcDup, oHanbang)
+            If Trim(jrR.Weibgu) = "2" And Trim(jrR.Yuhyung) = "05" Then
+                If Trim(ktrR.bonGubun) <> "" Then jcInsertOne(msR.jinryoDbName, msR.jcTable, jrR, jcDup, "1", "1", "MT018", Strings.Left(ktrR.bonGubun, 4), "", 0, False)
+                If Trim(ktrR.admNumber) <> "" Then jcInsertOne(msR.jinryoDbName, msR.jcTable, jrR, jcDup, "1", "1", "MT019", Mid(ktrR.admNumber, 11), "", 0, False)
+            End If
+
+            jsConv(msCon, msR, ktrR, jrR, oHanbang)
+            If Trim(jrR.Weibgu) = "1" And Trim(ktrR.Jabo) < "1" Then
+                nsConvOne(msCon, ktrR, jrR)
+                vsConvOne(msCon, ktrR, jrR)
+            End If
+            If Trim(ktrR.Condition) <> "" Then progConvOne(jrR, 1, ktrR.jinTime, ktrR.Condition, "", "", "")
+
+            jyDup = 0
+            jyConv(msCon, msR, ktrR, jrR, jyDup)
+            If oHanbang = False Then kbConv(msCon, msR, ktrR, jrR, jyDup, jcDup)
+
+            With motherForm
+                .barSub.Value = CLng(Dup / RowCnt * 100)
+                .barSub.Text = .barSub.Value & " %"
+            End With
+        Next
 
         Return True
     End Function
+
+    ''' <summary>
+    ''' Writes one progress note (Gubun "A") of the visit; inUser fills both Username and inUser.
+    ''' </summary>
+    Private Sub progConvOne(jrR As jrRecord, progDup As Integer, progTime As String, Progress As String, progressRTF As String, inUser As String, inDate As String)
+        Dim pnR As modOtherStructure.progressNoteRecord = Nothing
+
+        pnR.Initialize()
+        pnR.Auto = 0
+        pnR.Gubun = "A"
+        pnR.Saup = jrR.Saup
+        pnR.Weibgu = jrR.Weibgu
+        pnR.Chart = jrR.Chart
+        pnR.Yuhyung = jrR.Yuhyung
+        pnR.Jinchal = jrR.Jinchal
+        pnR.Ymd = jrR.Ymd
+        pnR.Dup = progDup
+        pnR.Time = progTime
+        pnR.Progess = SqlStr(Progress, 0)
+        pnR.Rtf = SqlStr(progressRTF, 0)
+        pnR.Username = inUser
+        pnR.inDate = inDate
+        pnR.inUser = inUser
+
+        progressNoteTableInsert(pnR)
+    End Sub
 
     Private Function jcConv(msCon As SqlClient.SqlConnection, msR As monthSelectRecord, ktrR As kcomTreatmentRecord, jrR As pelnodexCalculateStructure.clsCalculateStructure.jrRecord, ByRef Dup As Integer,
                             Optional oHanbang As Boolean = False) As Boolean
@@ -332,9 +447,111 @@ Partial Public Class frmOtherType11
         Return True
     End Function
 
+    ''' <summary>
+    ''' Stores one patient classification (mdh_pyung row: a_1 name, a_3 admission day, a_4 period
+    ''' start, then the answers a_5 .. k_1l) in ltcdrglist, for the admission period it names; a
+    ''' row whose admission period is not in it/ich is left out.
+    ''' </summary>
     Private Sub ltcDRGSave(dR As DataRow, Saup As String, Ym As String)
+        Dim mDRG As modOtherStructure.ltcDrgListRecord = Nothing
+        Dim i As Integer, Bet As String = ""
+        Dim abc As String = "abcdefghijklmnopqrstuvwxyz"
 
+        mDRG.Initialize()
+        mDRG.Version = ""
+        mDRG.Saup = Saup
+        mDRG.Chart = kcomChartMake(dR("chartno1"), dR("chartno2"))
+        mDRG.Yuhyung = kcomYuhyungSeek(Trim(dR("insurangb") & ""))
+        mDRG.Ibymd = Trim(dR("a_3") & "")
+        mDRG.Startymd = Trim(dR("a_4") & "")
+        mDRG.Suname = Trim(dR("a_1") & "")
+        If LDRGIbwonSeek(mDRG.Chart, mDRG.Ibymd, mDRG.Yuhyung, mDRG.Startymd, mDRG.Fibymd, mDRG.Jumin, mDRG.Sex, mDRG.Nai, mDRG.Byungsil, mDRG.Jinchal, Bet) = False Then Exit Sub
 
+        mDRG.Gubun = Trim(dR("a_5") & "")
+        mDRG.Ymd = Trim(dR("a_6") & "")
+        mDRG.Stay = Trim(dR("a_7") & "")
+        mDRG.Career = Trim(dR("a_8") & "")
+        mDRG.BPHigh = CInt(Val(Trim(dR("a_9a") & "")))
+        mDRG.BPLow = CInt(Val(Trim(dR("a_9b") & "")))
+        mDRG.B1 = CInt(Val(Trim(dR("b_1") & "")))
+        mDRG.B2 = Trim(dR("b_2") & "")
+        mDRG.C1 = Trim(dR("c_1") & "")
+        mDRG.C2 = Trim(dR("c_2") & "")
+        mDRG.C3 = Trim(dR("c_3") & "")
+        mDRG.C4 = Trim(dR("c_4") & "")
+        ' Numbered answers run on letters: C5(1) is c_5a, C5(14) is c_5n.
+        For i = 1 To 14 : mDRG.C5(i) = Trim(dR("c_5" & Mid(abc, i, 1)) & "") : Next
+        mDRG.C6_a = Trim(dR("c_6a") & "")
+        mDRG.C6_b1 = Val(dR("c_6b1") & "")
+        mDRG.C6_b2 = Trim(dR("c_6b2") & "")
+        For i = 1 To 10 : mDRG.D(i) = Val(dR("d_" & i) & "") : Next
+        mDRG.D11 = Val(dR("d_11") & "")
+        mDRG.D12_a = Val(dR("d_12a") & "")
+        mDRG.D12_b = Val(dR("d_12b") & "")
+        mDRG.D12_c = Val(dR("d_12c") & "")
+        mDRG.E1 = Val(dR("e_1") & "")
+        mDRG.E2 = Val(dR("e_2") & "")
+        For i = 1 To 8 : mDRG.E3(i) = Val(dR("e_3" & Mid(abc, i, 1)) & "") : Next
+        ' F1 runs f_1a .. f_1u, then f_1v1 and f_1v; item a has its own sub-answers.
+        For i = 1 To 21 : mDRG.F1(i) = Val(dR("f_1" & Mid(abc, i, 1)) & "") : Next
+        mDRG.F1(22) = Val(dR("f_1v1") & "")
+        mDRG.F1(23) = Val(dR("f_1v") & "")
+        mDRG.F1_a1_a = Trim(dR("f_1a1a") & "")
+        mDRG.F1_a1_b1 = Val(dR("f_1a1b1") & "")
+        mDRG.F1_a1_b2 = Val(dR("f_1a1b2") & "")
+        mDRG.F1_a2_a = Trim(dR("f_1a2a") & "")
+        mDRG.F1_a2_b1 = Val(dR("f_1a2b1") & "")
+        mDRG.F1_a2_b2 = Trim(dR("f_1a2b2") & "")
+        For i = 1 To 8 : mDRG.F2(i) = Val(dR("f_2" & Mid(abc, i, 1)) & "") : Next
+        For i = 1 To 5 : mDRG.G1(i) = Val(dR("g_1" & Mid(abc, i, 1)) & "") : Next
+        For i = 1 To 3 : mDRG.G2(i) = Val(dR("g_2" & Mid(abc, i, 1)) & "") : Next
+        mDRG.G3_a = Val(dR("g_3a") & "")
+        mDRG.G3_b = Val(dR("g_3b") & "")
+        mDRG.G4 = Val(dR("g_4") & "")
+        mDRG.H1 = Val(dR("h_1") & "")
+        mDRG.H21_a = Val(dR("h_21a") & "")
+        mDRG.H21_b1 = Val(dR("h_21b1") & "")
+        mDRG.H21_b2 = Trim(dR("h_21b2") & "")
+        mDRG.H22 = Val(dR("h_22") & "")
+        mDRG.H3_a = Val(dR("h_3a") & "")
+        mDRG.H3_b = Val(dR("h_3b") & "")
+        mDRG.H4_a = Trim(dR("h_4a") & "")
+        mDRG.H4_b = Trim(dR("h_4b") & "")
+        ' I1 pairs: i_1a1 and i_1a2 are the two answers of item a.
+        For i = 1 To 4
+            mDRG.I1_a(i) = Val(dR("i_1" & Mid(abc, i, 1) & "1") & "")
+            mDRG.I1_b(i) = Val(dR("i_1" & Mid(abc, i, 1) & "2") & "")
+        Next
+        mDRG.I2_a = Val(dR("i_2a") & "")
+        mDRG.I2_b = Trim(dR("i_2b") & "")
+        mDRG.I3 = Val(dR("i_3") & "")
+        For i = 1 To 5 : mDRG.I4(i) = Val(dR("i_4" & Mid(abc, i, 1)) & "") : Next
+        mDRG.I4_b1 = Val(dR("i_4b1") & "")
+        mDRG.I4_b2 = Val(dR("i_4b2") & "")
+        For i = 1 To 7 : mDRG.I5(i) = Val(dR("i_5" & Mid(abc, i, 1)) & "") : Next
+        mDRG.I5_d1 = Val(dR("i_5d1") & "")
+        mDRG.I5_d2 = Val(dR("i_5d2") & "")
+        mDRG.I5_e1 = Val(dR("i_5e1") & "")
+        mDRG.I5_e2 = Val(dR("i_5e2") & "")
+        mDRG.J1 = Val(dR("j_1") & "")
+        For i = 1 To 12 : mDRG.K1(i) = Val(dR("k_1" & Mid(abc, i, 1)) & "") : Next
+        mDRG.Tester = Trim(dR("jk_name") & "")
+
+        mDRG.Etc1 = "0"
+        mDRG.Etc2 = mDRG.Fibymd
+        ' A car-insurance (08) stay claims under the hospital's car-insurance number and keeps
+        ' its accident day in Etc3.
+        If Trim(mDRG.Yuhyung) = "08" Then
+            mDRG.Etc3 = SagoymdSeek("", mDRG.Chart, mDRG.Yuhyung, mDRG.Startymd)
+            mDRG.YoyangKiho = WKSREC(Saup).SYoyangNo & "0"
+        Else
+            mDRG.YoyangKiho = WKSREC(Saup).Yoyangno
+        End If
+        mDRG.Etc11 = 0
+        mDRG.encType = WSREC.Setup237
+
+        mDRG.Auto = ldlAutoSeek(mDRG.Saup, mDRG.Chart, mDRG.Yuhyung, mDRG.Ibymd, mDRG.Startymd, "0")
+        ldlTableInsert(mDRG)
     End Sub
 
 #End Region
@@ -438,10 +655,42 @@ Partial Public Class frmOtherType11
         Return chStartymdSeek
     End Function
 
+    ''' <summary>
+    ''' Converts the month's evaluations (mdh_pyungjg, chktype the kind): before 201911 kind 1 goes
+    ''' to the pneumonia table (pneSave), kind 2 to the sepsis table (SEPSave) and other kinds are
+    ''' dropped; from 201911 every kind is a version 090 row of ltcdrglist (specifySave). The
+    ''' admission period comes from mdh_ipwon (kcomIbwonSeek) and ich. Returns False when the month
+    ''' has no evaluation.
+    ''' </summary>
     Private Function specifyLIstConv(msCon As SqlClient.SqlConnection, Saup As String, Ym As String) As Boolean
+        Dim nChart As String, nIbymd As String, nYuhyung As String, nStartymd As String
+        Dim nInsurangb As String, nIpGubun As String = "", nChktype As String
+
+        Dim mR As DataTable = kcomSelect(msCon, " SELECT * FROM mdh_pyungjg WHERE chyymm = @p0 ", Ym)
+        If mR.Rows.Count < 1 Then Return False
+
+        For Each dR As DataRow In mR.Rows
+            nChktype = Trim(dR("chktype") & "")
+            nInsurangb = Trim(dR("insurangb") & "")
+            nChart = kcomChartMake(dR("chartno1"), dR("chartno2"))
+
+            ' The admission's own insurance kind (ip_gubun) wins over the row's.
+            nIbymd = kcomIbwonSeek(msCon, dR("chartno1"), dR("chartno2"), dR("chartnoseq"), nIpGubun)
+            If Trim(nIpGubun) <> "" Then nInsurangb = nIpGubun
+            nYuhyung = kcomYuhyungSeek(nInsurangb)
+            nStartymd = chStartymdSeek(nChart, nIbymd, nYuhyung, Ym)
+
+            If Trim(Ym) < "201911" Then
+                Select Case nChktype
+                    Case "1" : pneSave(dR, Saup, Ym, nChart, nIbymd, nStartymd, nYuhyung)
+                    Case "2" : SEPSave(dR, Saup, Ym, nChart, nIbymd, nStartymd, nYuhyung)
+                End Select
+            Else
+                specifySave(dR, Saup, Ym, nChart, nIbymd, nStartymd, nYuhyung, nChktype)
+            End If
+        Next
 
         Return True
-
     End Function
 
     ''' <summary>

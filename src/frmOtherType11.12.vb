@@ -186,6 +186,98 @@ Partial Public Class frmOtherType11
         dbT.Dispose() : dbT = Nothing
         Return True
     End Function
+
+    ''' <summary>
+    ''' The lines of the visit's outside prescription (mdh_prescribeout): numbered on from jyDup,
+    ''' each carrying the slip's number (kbR.Gyobu); kbR.Chongto takes the longest drug days.
+    ''' </summary>
+    Private Function kbJyConv(ByVal msCon As SqlConnection, ByVal msR As monthSelectRecord, ByVal ktrR As kcomTreatmentRecord, ByVal jrR As jrRecord, ByRef kbR As kbRecord,
+                              ByRef jyDup As Integer, ByRef jcDup As Integer) As Boolean
+        Dim jyR As jyRecord = Nothing
+        Dim dbT As DataTable = kcomSelect(msCon, " SELECT * FROM " & msR.mdhPOTable & " WHERE treatdate = @p0 AND chartno1 = @p1 AND chartno2 = @p2 AND insurangb = @p3 ORDER BY sequnccnt ASC ",
+                                          ktrR.treatDate, ktrR.kChart1, ktrR.kChart2, ktrR.insuranGb)
+        If dbT.Rows.Count < 1 Then Return False
+
+        Dim clsCalculate As Object = DllReflection("pelnodexCalculate.dll", "clsCalculate")
+        For Each dR As DataRow In dbT.Rows
+            If Not kcomJyRecordSetting(dR, jrR, clsCalculate, jyR) Then Continue For
+            jyR.Gyobu = kbR.Gyobu
+            jyDup += 1
+            jyR.Dup = jyDup
+            jyR.mIlto = jyR.Dup
+            jyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+            If (Trim(jyR.hCode) = "03" Or Trim(jyR.hCode) = "04") And jyR.Chongto > kbR.Chongto Then kbR.Chongto = jyR.Chongto
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The visit's orders (mdh_prescribe, in sequnccnt order) as jy rows numbered on from jyDup,
+    ''' then the doctor's order notes (jcJyConv).
+    ''' </summary>
+    Private Function jyConv(ByVal msCon As SqlConnection, ByVal msR As monthSelectRecord, ByVal ktrR As kcomTreatmentRecord, ByVal jrR As jrRecord, ByRef jyDup As Integer) As Boolean
+        Dim jyR As jyRecord = Nothing
+        Dim dbT As DataTable = kcomSelect(msCon, " SELECT * FROM " & msR.mdhPTable & " WHERE treatdate = @p0 AND chartno1 = @p1 AND chartno2 = @p2 AND insurangb = @p3 ORDER BY sequnccnt ASC ",
+                                          ktrR.treatDate, ktrR.kChart1, ktrR.kChart2, ktrR.insuranGb)
+        Dim clsCalculate As Object = DllReflection("pelnodexCalculate.dll", "clsCalculate")
+        For Each dR As DataRow In dbT.Rows
+            If Not kcomJyRecordSetting(dR, jrR, clsCalculate, jyR) Then Continue For
+            jyDup += 1
+            jyR.Dup = jyDup
+            jyR.mIlto = jyR.Dup
+            jyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+        Next
+        Call jcJyConv(msCon, msR, ktrR, jrR, jyDup)
+        Return dbT.Rows.Count > 0
+    End Function
+
+    ''' <summary>
+    ''' One order line (maincd, unioncd, presqty, prescnt, presday) as a jy row of the visit: the
+    ''' code as yakSugaConvOne stores it in ys, its name and claim codes from ys/jk. A line
+    ''' without a code gives False.
+    ''' </summary>
+    Private Function kcomJyRecordSetting(ByVal dR As DataRow, ByVal jrR As jrRecord, ByVal clsCalculate As Object, ByRef jyR As jyRecord) As Boolean
+        Dim wysR As wysRecord
+
+        If Trim(dR("maincd") & "") = "" Then Return False
+
+        jyR.Initialize()
+        jyR.Auto = 0
+        jyR.jrAuto = jrR.Auto
+        jyR.Saup = jrR.Saup
+        jyR.Weibgu = jrR.Weibgu
+        jyR.Chart = jrR.Chart
+        jyR.Yuhyung = jrR.Yuhyung
+        jyR.Jinchal = jrR.Jinchal
+        jyR.Ymd = jrR.Ymd
+        jyR.Dd = jrR.Dd
+        jyR.ysCode = kcomCodeSeek(Trim(dR("maincd") & ""))
+        jyR.yCode = Trim(dR("unioncd") & "")
+
+        jyR.Ilto = 1 : If IsNumeric(dR("presqty")) Then jyR.Ilto = dR("presqty")
+        jyR.Haesu = 1 : If IsNumeric(dR("prescnt")) Then jyR.Haesu = dR("prescnt")
+        jyR.Chongto = 1 : If IsNumeric(dR("presday")) Then jyR.Chongto = dR("presday")
+        If jyR.Haesu > 0 Then jyR.Htoyak = jyR.Ilto / jyR.Haesu
+
+        wysR = clsCalculate.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, "")
+        jyR.Myung = wysR.korMyung
+        jyR.hCode = wysR.hCode
+        jyR.mCode = wysR.mCode
+        jyR.Gu = wysR.Gu
+        ' An inpatient line keeps its exception code when it is a number, otherwise "*".
+        If Trim(jrR.Weibgu) = "1" Then jyR.Wecode = IIf(IsNumeric(Trim(wysR.Yewe)), Trim(wysR.Yewe), "*")
+
+        jyR.Gumsaymd = jyR.Ymd
+        jyR.gsChk = "0"
+        jyR.Giwang = "0"
+        jyR.Simya = "0"
+        jyR.OrderDay = jyR.Ymd
+        jyR.OrderChongto = jyR.Chongto
+        jyR.Etc8 = jrR.Jinchal
+        jyR.Etc9 = jrR.Etc10
+        jyR.Etc10 = jrR.Etc11
+        Return True
+    End Function
 #End Region
 #Region "간호기록"
 

@@ -32,7 +32,7 @@ Partial Public Class frmOtherType11
         End If
 
         ' A failed connection exits before any table is touched or the buttons are disabled.
-        If MSSQLConnection2(msSqlCon, selR.Server, "kcomdb1", selR.ID, selR.Password) = False Then
+        If modOtherConversion.SQLConnection(msSqlCon, selR.Server, "kcomdb1", selR.ID, selR.Password) = False Then
             Exit Sub
         End If
 

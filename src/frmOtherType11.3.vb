@@ -95,6 +95,40 @@ Partial Public Class frmOtherType11
     End Function
 
     ''' <summary>
+    ''' The treatment database (kcomdb1) names a patient by two numbers: chartno1 gives the first
+    ''' two digits and chartno2 the last six, so 11 and 900001 give "11900001", the chart that
+    ''' almChartMake makes of cust_no 11900001.
+    ''' </summary>
+    Private Function kcomChartMake(ByVal kChart1 As Integer, ByVal kChart2 As Integer) As String
+        kcomChartMake = almChartMake(Format(kChart1, "00") & Format(kChart2, "000000"))
+    End Function
+
+    ''' <summary>
+    ''' Insurance type of the treatment database (insurangb, ip_gubun): 0, 1, 9 and blank are "04",
+    ''' 2 and 3 are "05" (Jongbl 1 and 2), 7 is "07", 8 is "08", anything else "06". Only some
+    ''' codes set the ByRef outputs.
+    ''' </summary>
+    Private Function kcomYuhyungSeek(ByVal kcomYuhyung As String, Optional ByRef saupKiho As String = "",
+                                     Optional ByRef Jongbl As String = "", Optional ByRef Jungno As String = "") As String
+        Select Case Trim(kcomYuhyung)
+            Case "0", "1", "9", ""
+                kcomYuhyungSeek = "04"
+            Case "2", "3"
+                kcomYuhyungSeek = "05"
+                Jongbl = IIf(Trim(kcomYuhyung) = "2", "1", "2")
+                Jungno = ""
+            Case "7"
+                kcomYuhyungSeek = "07"
+            Case "8"
+                kcomYuhyungSeek = "08"
+            Case Else
+                kcomYuhyungSeek = "06"
+                saupKiho = "1"
+                Jungno = ""
+        End Select
+    End Function
+
+    ''' <summary>
     ''' Builds yyyyMMdd from a dash-free ID number, using its 7th character for the century.
     ''' "8501011..." gives "19850101"; a 3, 4, 7 or 8 there gives "20", and a 0 or 9 gives "18". A
     ''' blank ID returns "".

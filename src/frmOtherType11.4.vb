@@ -68,6 +68,221 @@ Partial Public Class frmOtherType11
         MsgBox("입퇴원변환이 완료되었습니다.!!!", 64, "한 결 정 보 (주)")
     End Sub
 
+    ''' <summary>
+    ''' Converts one stay: the mdh_ipwon rows of a chart pair and admission day, in ip_chnoseq
+    ''' order (one row a ward move). The first row writes the it row, the last row closes it when it
+    ''' has a discharge day; every row writes its periods (itSubConv) and a bsh row.
+    ''' </summary>
+    Private Function itConvOne(ByVal msCon As SqlConnection, ByVal kChart1 As Integer, ByVal kChart2 As Integer, ByVal inDay As String, Optional ByVal notMessage As Boolean = False) As Boolean
+        Dim itRec As itRecord = Nothing
+        Dim bshRec As bshRecord = Nothing
+        Dim ipChNoSeq As Integer, ipGubun As String, ipADRGIndex As String
+        Dim ipGwa As String, ipStart As String, Kwamok As String = ""
+        Dim lastIt As Boolean, ipCount As Integer = 0
+
+        Dim dTable As DataTable = kcomSelect(msCon, " SELECT * FROM mdh_ipwon WHERE ip_chno1 = @p0 AND ip_chno2 = @p1 AND ip_inday = @p2 ORDER BY ip_chnoseq ASC ",
+                                             kChart1, kChart2, inDay)
+        If dTable.Rows.Count < 1 Then Return False
+
+        For Each R As DataRow In dTable.Rows
+            itRec.Initialize()
+            ipCount += 1
+            lastIt = (ipCount = dTable.Rows.Count)
+            ipChNoSeq = R("ip_chnoseq")
+            ipGubun = Trim(R("ip_gubun") & "")
+            Select Case Trim(R("ip_adrggub") & "")
+                Case "1" : ipADRGIndex = "1"
+                Case "2" : ipADRGIndex = "3"
+                Case Else : ipADRGIndex = "0"
+            End Select
+
+            ipGwa = Trim(R("ip_maingwa") & "")
+            If ipGwa = "" Then ipGwa = kcomGwaSeek(msCon, "mdh_treatment", kChart1, kChart2, inDay)
+            ipStart = kcomIpChungSeek(msCon, "mdh_ipchung", kChart1, kChart2, ipChNoSeq)
+
+            itRec.Chart = kcomChartMake(kChart1, kChart2)
+            itRec.Ibymd = inDay
+            itRec.IbTime = Microsoft.VisualBasic.Left(Replace(Trim(R("ip_intimes") & ""), ":", ""), 4)
+            itRec.Fymd = Trim(itRec.Ibymd)
+            ' ip_maingwa holds the doctor's licence; with no such doctor the stay goes to doctor 03.
+            itRec.Jinchal = kcomJinchalSeek(ipGwa, itRec.Ibymd, Kwamok, itRec.Saup)
+            If Trim(itRec.Jinchal) = "" Then
+                itRec.Jinchal = "03" : Kwamok = "23" : itRec.Saup = "01"
+            End If
+
+            itRec.Gongsang = "0"
+            itRec.Chojae = kcomItChojaeSeek(msCon, "mdh_treatment", kChart1, kChart2, itRec.Ibymd, itRec.Gongsang)
+            If ipGubun = "9" Then itRec.Gongsang = "1"
+
+            ' Only the last row of the stay keeps its discharge day and closes the stay (Gubun 2).
+            itRec.Teymd = Replace(Replace(Trim(R("ip_outday") & ""), "-", ""), "_", "")
+            itRec.TeTime = Microsoft.VisualBasic.Left(Replace(Trim(R("ip_outtimes") & ""), ":", ""), 4)
+            itRec.Gubun = "0"
+            If lastIt And Trim(itRec.Teymd) <> "" Then
+                itRec.Gubun = "2"
+                If Trim(itRec.TeTime) = "" Then itRec.TeTime = "1200"
+            Else
+                itRec.Teymd = "" : itRec.TeTime = ""
+            End If
+
+            itRec.bsCode = kcomBsCodeSeek(Trim(R("ip_hosil") & ""))
+            itRec.doLoad = Trim(R("ip_pathdo") & "")
+            itRec.ibLoad = Trim(R("ip_pathip") & "")
+            itRec.Chamgo = GetStr(Trim(R("ip_bigo") & ""), 0)
+            itRec.teDaegi = "0"
+            itRec.Etc2 = IIf(ipADRGIndex >= "1", "1", "0")
+            itRec.Etc4 = "0"
+            itRec.encType = UCase(WSREC.Setup237)
+
+            Call injukRead(itRec.Chart, itRec.Suname, itRec.Jumin, itRec.birthDay, itRec.Sex)
+
+            If ipCount = 1 Then
+                Call itTableInsert(itRec)
+            Else
+                itRec.Auto = itAutoSeek(itRec.Chart, itRec.Ibymd)
+            End If
+
+            If Trim(itRec.Gubun) = "2" Then
+                Using cmd As New MySqlCommand(" UPDATE " & WSREC.DBDir & ".it SET it_gubun = @gubun, it_teymd = @teymd, it_tetime = @tetime WHERE it_auto = @auto ", myCon)
+                    cmd.Parameters.AddWithValue("@gubun", itRec.Gubun)
+                    cmd.Parameters.AddWithValue("@teymd", itRec.Teymd)
+                    cmd.Parameters.AddWithValue("@tetime", itRec.TeTime)
+                    cmd.Parameters.AddWithValue("@auto", itRec.Auto)
+                    cmd.ExecuteNonQuery()
+                End Using
+            End If
+
+            If notMessage = False Then
+                motherForm.lblInfoSub.Text = "입퇴원변환 => 차트번호:" & itRec.Chart & "  수진자명:" & itRec.Suname & "  입원일자:" & Format(Val(itRec.Ibymd), "0000년 00월 00일")
+            End If
+
+            Call itSubConv(msCon, kChart1, kChart2, ipChNoSeq, itRec, ipGubun, Kwamok, ipADRGIndex, lastIt)
+
+            ' The ward (room) of this row, from the start of its first claim period.
+            bshRec.Initialize()
+            bshRec.itAuto = itRec.Auto
+            bshRec.Chart = itRec.Chart
+            bshRec.Ibymd = itRec.Ibymd
+            bshRec.Ymd = ipStart
+            bshRec.Time = "1200"
+            bshRec.bsCode = itRec.bsCode
+            bshRec.Jinchal = itRec.Jinchal
+            bshRec.Sayu = ""
+            Call bshTableInsert(bshRec)
+        Next
+
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Writes the claim periods (ich) of one mdh_ipwon row from its mdh_ipchung rows. Without
+    ''' mdh_ipchung rows the whole stay is one period. A period holding the discharge day closes
+    ''' with Gubun 2, others with Gubun 1; the last row of a stay still open gets an open period
+    ''' from the day after its last period.
+    ''' </summary>
+    Private Function itSubConv(ByVal msCon As SqlConnection, ByVal kChart1 As Integer, ByVal kChart2 As Integer, ByVal chNOSeq As Integer, ByVal itR As itRecord,
+                               ByVal Gubun As String, ByVal Kwamok As String, ByVal ADRGIndex As String, ByVal lastIt As Boolean) As Boolean
+        Dim ichR As ichRecord = Nothing
+        Dim inDate As String, outDate As String, rePlus As String = ""
+
+        Dim dTable As DataTable = kcomSelect(msCon, " SELECT * FROM mdh_ipchung WHERE ipc_chno1 = @p0 AND ipc_chno2 = @p1 AND ipc_chnoseq = @p2 ORDER BY ipc_lincnt ASC ",
+                                             kChart1, kChart2, chNOSeq)
+        If dTable.Rows.Count < 1 Then
+            ichR = ichBaseSetting(itR, Gubun, Kwamok, ADRGIndex)
+            ichR.Startymd = Trim(itR.Ibymd)
+            ichR.Endymd = Trim(itR.Teymd)
+            If Trim(ichR.Endymd) <> "" Then
+                ichR.Gubun = "2"
+                ichR.TeTime = itR.TeTime
+                If Trim(ichR.TeTime) = "" Then ichR.TeTime = "1200"
+            End If
+            Call ichTableInsert(ichR)
+            Return True
+        End If
+
+        For Each aR As DataRow In dTable.Rows
+            inDate = Trim(aR("ipc_instart") & "")
+            outDate = Trim(aR("ipc_inend") & "")
+            If IsDate(Format(Val(outDate), "0000-00-00")) Then
+                rePlus = Format(DateAdd("d", 1, Format(Val(outDate), "0000-00-00")), "yyyyMMdd")
+            End If
+
+            ichR = ichBaseSetting(itR, Gubun, Kwamok, ADRGIndex)
+            ichR.bonKumak = Val(aR("ipc_bon") & "")
+            ' ADRG index 2 counts the period by its transfer days (ipc_tn*), the others by the stay days.
+            If Trim(ADRGIndex) = "2" Then
+                ichR.Startymd = Trim(aR("ipc_tnstart") & "") : ichR.Endymd = Trim(aR("ipc_tnend") & "")
+                If Trim(ichR.Startymd) = "" Then ichR.Startymd = inDate
+                If Trim(ichR.Endymd) = "" Then ichR.Endymd = outDate
+            Else
+                ichR.Startymd = inDate : ichR.Endymd = outDate
+                If Trim(ichR.Startymd) = "" Then ichR.Startymd = Trim(aR("ipc_tnstart") & "")
+                If Trim(ichR.Endymd) = "" Then ichR.Endymd = Trim(aR("ipc_tnend") & "")
+            End If
+
+            If Trim(itR.Teymd) >= Trim(inDate) And Trim(itR.Teymd) <= Trim(outDate) Then
+                ichR.Gubun = "2" : ichR.TeTime = itR.TeTime
+            Else
+                ichR.Gubun = "1" : ichR.TeTime = ""
+            End If
+            Call ichTableInsert(ichR)
+        Next
+
+        If lastIt And Trim(itR.Teymd) = "" And IsDate(Format(Val(rePlus), "0000-00-00")) Then
+            ichR = ichBaseSetting(itR, Gubun, Kwamok, ADRGIndex)
+            ichR.Startymd = rePlus
+            Call ichTableInsert(ichR)
+        End If
+
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' An open period (Gubun 0) of the stay with the fields every period of itSubConv shares.
+    ''' </summary>
+    Private Function ichBaseSetting(ByVal itR As itRecord, ByVal Gubun As String, ByVal Kwamok As String, ByVal ADRGIndex As String) As ichRecord
+        Dim ichR As ichRecord = Nothing
+        ichR.Initialize()
+        ichR.itAuto = itR.Auto
+        ichR.Chart = Trim(itR.Chart)
+        ichR.Ibymd = Trim(itR.Ibymd)
+        ichR.Saup = Trim(itR.Saup)
+        ichR.Etc2 = ""
+        ichR.Yuhyung = kcomYuhyungSeek(Gubun, "", ichR.Etc2, "")
+        ichR.Jabo = "0"
+        ichR.Kwamok = Kwamok
+        ichR.ToyakIlsu = 0
+        ichR.simChk = "0"
+        ichR.Etc1 = "0"
+        ichR.Sang = "0"
+        ichR.bonKumak = 0
+        ichR.Etc3 = ""
+        ichR.Etc4 = ADRGIndex
+        ichR.Etc5 = "0"
+        ichR.Endymd = ""
+        ichR.Gubun = "0"
+        ichR.TeTime = ""
+        Return ichR
+    End Function
+
+    ''' <summary>
+    ''' Runs a select on the source database whose values are the parameters @p0, @p1, ... in
+    ''' order. As MSSQL_SELECT does, a query that fails gives an empty table.
+    ''' </summary>
+    Private Shared Function kcomSelect(ByVal msCon As SqlConnection, ByVal sql As String, ByVal ParamArray values() As Object) As DataTable
+        Dim dt As New DataTable
+        Try
+            Using cmd As New SqlCommand(sql, msCon) With {.CommandTimeout = 600}
+                For i As Integer = 0 To values.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, CStr(values(i) & ""))
+                Next
+                Call New SqlDataAdapter(cmd).Fill(dt)
+            End Using
+        Catch ex As Exception
+        End Try
+        Return dt
+    End Function
+
     Private Function kcomBsCodeSeek(ByVal Hosil As String) As String
         If (Trim(Hosil) = "") Then
             kcomBsCodeSeek = ""

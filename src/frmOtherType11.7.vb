@@ -93,7 +93,7 @@ Partial Public Class frmOtherType11
             sYakGbn = Trim(dr("gubuncd") & "")
 
             ' Only the first two characters of gubuncd take part in the hmCode lookup.
-            sYakGbn = Left(sYakGbn, 2)
+            sYakGbn = Microsoft.VisualBasic.Left(sYakGbn, 2)
             sTrustGbn = Trim(dr("trustgb") & "")
             sCodeGbn = Trim(dr("codegb") & "")
             sUnit = Trim(dr("unit") & "")
@@ -107,9 +107,9 @@ Partial Public Class frmOtherType11
             sBoGbn = ""
             ' Gets "3" when the code starts with "/" or trustgb is "1", otherwise stays empty. The
             ' same value goes to all three jk category fields.
-            If Left(sCode, 1) = "/" Or Trim(sTrustGbn) = "1" Then
+            If Microsoft.VisualBasic.Left(sCode, 1) = "/" Or Trim(sTrustGbn) = "1" Then
                 sBoGbn = "3"
-            ElseIf Left(sUnionCD, 1) = "/" Then
+            ElseIf Microsoft.VisualBasic.Left(sUnionCD, 1) = "/" Then
                 sBoGbn = "3"
             End If
             sJungeGbn = "1"
@@ -140,7 +140,7 @@ Partial Public Class frmOtherType11
             End If
 
             ' Prefixes outside this list keep the buCode left by Initialize.
-            Select Case Left(YsRecord.hmCode, 2)
+            Select Case Microsoft.VisualBasic.Left(YsRecord.hmCode, 2)
                 Case "03"
                     YsRecord.buCode = "01"
                 Case "04"
@@ -186,11 +186,11 @@ Partial Public Class frmOtherType11
             YsRecord.Etc4 = ""
             YsRecord.Etc5 = ""
             YsRecord.Etc6 = ""
-            If (Trim(Left(YsRecord.hmCode, 2)) = "03" Or Trim(Left(YsRecord.hmCode, 2)) = "04") And Trim(YsRecord.Yakgu) = "3" Then
+            If (Trim(Microsoft.VisualBasic.Left(YsRecord.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(YsRecord.hmCode, 2)) = "04") And Trim(YsRecord.Yakgu) = "3" Then
                 Call modOtherConversion.yakgaSeekFromYs(sUnion, YsRecord.Bunryu, YsRecord.Sungbun, YsRecord.gmCode)
             End If
             '//////////////약수가20140901/////////////////////////////////
-            sYoyangNo = Left(sCorpName, 8)
+            sYoyangNo = Microsoft.VisualBasic.Left(sCorpName, 8)
             If Not (IsNumeric(sYoyangNo)) Then
                 sYoyangNo = ""
             End If
@@ -200,7 +200,7 @@ Partial Public Class frmOtherType11
                 ' values change nothing.
                 Select Case Trim(sJin)
                     Case "1"
-                        If Left(YsRecord.hmCode, 2) = "09" And Trim(YsRecord.Yakgu) = "1" Then
+                        If Microsoft.VisualBasic.Left(YsRecord.hmCode, 2) = "09" And Trim(YsRecord.Yakgu) = "1" Then
                             Select Case UCase(sHmCode)
                                 Case "D", "E", "F"
                                     '일반 조제약
@@ -297,7 +297,7 @@ Partial Public Class frmOtherType11
                 JkRecord.AgeDanwi = ""
                 JkRecord.Tejang = 0
 
-                If (Trim(Left(YsRecord.hmCode, 2)) = "03" Or Trim(Left(YsRecord.hmCode, 2)) = "04") And Trim(YsRecord.Yakgu) = "3" Then
+                If (Trim(Microsoft.VisualBasic.Left(YsRecord.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(YsRecord.hmCode, 2)) = "04") And Trim(YsRecord.Yakgu) = "3" Then
                     Call modOtherConversion.yakgaSeekFromJk(JkRecord.yCode, JkRecord.Ymd, JkRecord.Tejang, "", "", "", JkRecord.BoKDanga)
                 End If
 
@@ -365,7 +365,7 @@ Partial Public Class frmOtherType11
                     JkRecord.AgeDanwi = ""
                     JkRecord.Tejang = 0
 
-                    If (Trim(Left(YsRecord.hmCode, 2)) = "03" Or Trim(Left(YsRecord.hmCode, 2)) = "04") And Trim(YsRecord.Yakgu) = "3" Then
+                    If (Trim(Microsoft.VisualBasic.Left(YsRecord.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(YsRecord.hmCode, 2)) = "04") And Trim(YsRecord.Yakgu) = "3" Then
                         Call modOtherConversion.yakgaSeekFromJk(JkRecord.yCode, JkRecord.Ymd, JkRecord.Tejang, "", "", "", JkRecord.BoKDanga)
                     End If
                     Call modOtherConversion.jkTableInsert(JkRecord)
@@ -422,7 +422,7 @@ NoConversion:
 
             ' Three-character codes starting with "G" are not converted. For example, "G12" is
             ' skipped and "G123" is converted.
-            If Not (Left(sCode, 1) = "G" And Len(sCode) = 3) Then
+            If Not (Microsoft.VisualBasic.Left(sCode, 1) = "G" And Len(sCode) = 3) Then
                 Call Me.yakSugaConvOne(msCon, sCode, "")
                 ' The label is set after the code has been converted.
                 motherForm.lblInfoSub.Text = "진료내역 약수가 변환 => 약수가코드:" & sCode

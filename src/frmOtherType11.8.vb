@@ -101,7 +101,7 @@ Partial Public Class frmOtherType11
             bundCD1 = Trim(row("BundCD1") & "")
             bundCD2 = Trim(row("BundCD2") & "")
             presCNT = Val(Trim(row("PresCnt") & ""))
-            bundGubun = Left(Trim(row("BundGubun") & ""), 2)
+            bundGubun = Microsoft.VisualBasic.Left(Trim(row("BundGubun") & ""), 2)
             '-----------------------------------------------------------------------------------------------------------------------------------------
             If Trim(oldGubun) <> Trim(bundCD) Then
                 ' Bundle kinds not listed below fall back to 99.
@@ -144,12 +144,12 @@ Partial Public Class frmOtherType11
             ' For G codes the quantity is folded into the code and the per-dose amount becomes 1.
             ' A 3-character code with quantity 5 ends in "05". A 4-character code gets the
             ' quantity appended as is.
-            If Left(presCD, 1) = "G" Then
+            If Microsoft.VisualBasic.Left(presCD, 1) = "G" Then
                 If Len(presCD) = 3 Then
-                    iMcer.ysCode = Left(iMcer.ysCode, 3) & Format(presQty, "00")
+                    iMcer.ysCode = Microsoft.VisualBasic.Left(iMcer.ysCode, 3) & Format(presQty, "00")
                     presQty = 1
                 ElseIf Len(presCD) = 4 Then
-                    iMcer.ysCode = Left(iMcer.ysCode, 4) & presQty
+                    iMcer.ysCode = Microsoft.VisualBasic.Left(iMcer.ysCode, 4) & presQty
                     presQty = 1
                 End If
             End If
@@ -255,7 +255,7 @@ Partial Public Class frmOtherType11
 
                 bundCD1 = Trim(row("BundCD1") & "")
                 bundCD2 = Trim(row("BundCD2") & "")
-                bundGubun = Left(Trim(row("BundGubun") & ""), 2)
+                bundGubun = Microsoft.VisualBasic.Left(Trim(row("BundGubun") & ""), 2)
                 '---------------------------------------------------------------------------------------------------------------
                 dup = dup + 1
                 iMcer.Initialize()
@@ -381,7 +381,7 @@ Partial Public Class frmOtherType11
         iBsBaseR.Ward = ""
         ' The default ward name uses only the first character of the code. For example, "3A" gives
         ' "3병동". A non-blank dongName replaces it.
-        iBsBaseR.stationName = Left(Dong, 1) & "병동"
+        iBsBaseR.stationName = Microsoft.VisualBasic.Left(Dong, 1) & "병동"
         If Trim(dongName) <> "" Then
             iBsBaseR.stationName = dongName
         End If
