@@ -10,6 +10,7 @@ Public Class Screen11Tests
     Private Const Jinryo As String = "s11jinryo01"
     Private ReadOnly saved As pelnodexVarSetup.clsVarSetup.SuRec
     Private ReadOnly made As New List(Of String)
+    Private ReadOnly madeKcom As Boolean
     Private ReadOnly used As New List(Of String)
     Private ReadOnly main As frmOtherConversion
     Private ReadOnly screen As frmOtherType11
@@ -22,6 +23,7 @@ Public Class Screen11Tests
             Exec("DROP DATABASE IF EXISTS " & db, "test")
             Exec("CREATE DATABASE " & db, "test")
         Next
+        madeKcom = Rows("SELECT 1 FROM information_schema.SCHEMATA WHERE SCHEMA_NAME = 'kcomdb1'", "test").Length = 0
         Exec("CREATE DATABASE IF NOT EXISTS kcomdb1", "test")
         WSREC.DBDir = Target
         WSREC.JinryoDir = "s11jinryo"
@@ -52,6 +54,9 @@ Public Class Screen11Tests
         For Each db In {Target, Jinryo, "almighty"}
             Exec("DROP DATABASE IF EXISTS " & db, "test")
         Next
+        If madeKcom AndAlso Rows("SELECT 1 FROM information_schema.TABLES WHERE TABLE_SCHEMA = 'kcomdb1'", "test").Length = 0 Then
+            Exec("DROP DATABASE kcomdb1", "test")
+        End If
     End Sub
 
     Private Shared Sub Exec(sql As String, db As String)
