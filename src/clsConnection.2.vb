@@ -497,6 +497,8 @@ Partial Public Class clsConnection '테이블 생성 파일
                     OdrCreate(oConn, DataBasNm, TableName)
                 Case "progressnote"
                     ProgressNoteCreate(oConn, DataBasNm, TableName)
+                Case "input"
+                    InputCreate(oConn, DataBasNm, TableName)
                 Case "ingchart"
                     IngChartCreate(oConn, DataBasNm, TableName)
                 Case "ttsorder"
@@ -1408,6 +1410,9 @@ Partial Public Class clsConnection '테이블 생성 파일
                 Case "silver_special_info"
                     SilverSpecialInfoCreate(oConn, DataBasNm, TableName)
             End Select
+        ElseIf LCase(Trim(DataDir)) = "cap" Then
+            ' Captures: the header table "ca" and the yearly image tables "cap" plus the year.
+            If TableName = "ca" Then CaptureCreate(oConn, DataBasNm, TableName) Else CaptureImageCreate(oConn, DataBasNm, TableName)
         ElseIf LCase(Trim(DataDir)) = "pham" Then
             ' "pham" and "phamchart" must match exactly. Only "phamsub" is matched as a prefix.
             If LCase(TableName) = "pham" Then

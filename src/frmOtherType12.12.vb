@@ -41,7 +41,7 @@ Partial Public Class frmOtherType12
                 Dim mCHARTCODE As String = GetStr(Trim(mdR("ordername") & ""), 0)
                 Dim Stration As String = Trim(mdR("BundCD1") & "")
                 Dim Ward As String = Trim(mdR("BundCD2") & "")
-                Dim bundgbn As String = Left(Trim(mdR("BundGubun") & ""), 2)
+                Dim bundgbn As String = Microsoft.VisualBasic.Left(Trim(mdR("BundGubun") & ""), 2)
 
                 nCnt += 1
                 mceR.Initialize()
@@ -136,7 +136,7 @@ Partial Public Class frmOtherType12
         bsBaseR.Ward = ""
         ' The default ward name is the first character of the ward code plus 병동. A non-blank
         ' dongName overrides it.
-        bsBaseR.stationName = Left(Dong, 1) & "병동"
+        bsBaseR.stationName = Microsoft.VisualBasic.Left(Dong, 1) & "병동"
         If Trim(dongName) <> "" Then
             bsBaseR.stationName = dongName
         End If
@@ -193,12 +193,12 @@ Partial Public Class frmOtherType12
 
             ' The ward is the first character of the room plus 00, so room 305 gives ward 300. A
             ' non-digit first character gives 000.
-            bsR.Dong = Val(Left(Sil, 1)) & "00"
+            bsR.Dong = Val(Microsoft.VisualBasic.Left(Sil, 1)) & "00"
 
             ' A ward header is added only when the ward changes. This relies on the room sort
             ' keeping same-ward rooms together, otherwise the header is added again.
             If Trim(dong) <> Trim(bsR.Dong) Then
-                DongName = Left(bsR.Dong, 1) & "병동"
+                DongName = Microsoft.VisualBasic.Left(bsR.Dong, 1) & "병동"
                 Call bsBaseAdd(bsR.Dong, DongName)
 
                 dong = bsR.Dong

@@ -91,15 +91,15 @@ Partial Public Class frmOtherType12
                     Next
 
                 Case "6"
-                    tmpSymd = Left(disRegPrson, 8)
+                    tmpSymd = Microsoft.VisualBasic.Left(disRegPrson, 8)
                     tmpEymd = "99991231"
 
                 Case "7"
-                    tmpSymd = Left(disRegPrson, 8)
+                    tmpSymd = Microsoft.VisualBasic.Left(disRegPrson, 8)
                     tmpEymd = Mid(disRegPrson, 9, 8)
 
                 Case "8"
-                    tmpSymd = Left(disRegPrson, 8)
+                    tmpSymd = Microsoft.VisualBasic.Left(disRegPrson, 8)
                     tmpEymd = "99991231"
 
                 Case Else
@@ -232,7 +232,7 @@ Partial Public Class frmOtherType12
         motherForm.barsub.value = 0
         motherForm.lblinfomain.text = ""
         motherForm.lblinfosub.text = ""
-        Call TableExist(myCon, "", WSREC.DBDir, "sjc", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "cc", True)
 
         mssql = " SELECT * FROM select_pre "
         cctable = MSSQL_SELECT(msCon, mssql)

@@ -18,21 +18,21 @@ Partial Public Class frmOtherType12
         msR.Ym = Ym
         '년월에 대한 시작일자와 종료일자 설정
         '선택년월과 선택시작년월이 같은 경우
-        If Trim(Ym) = Trim(Left(selR.Symd, 6)) Then
+        If Trim(Ym) = Trim(Microsoft.VisualBasic.Left(selR.Symd, 6)) Then
             msR.Fymd = selR.Symd
             '선택년월과 선택종료년월이 같은 경우
-            If Trim(Ym) = Trim(Left(selR.Eymd, 6)) Then
+            If Trim(Ym) = Trim(Microsoft.VisualBasic.Left(selR.Eymd, 6)) Then
                 msR.Lymd = selR.Eymd
             Else
-                msR.Lymd = Ym & NalsuGaesan2(Val(Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
+                msR.Lymd = Ym & NalsuGaesan2(Val(Microsoft.VisualBasic.Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
             End If
             '선택년월과 선택종료년월이 같은 경우
-        ElseIf Trim(Ym) = Trim(Left(selR.Eymd, 6)) Then
+        ElseIf Trim(Ym) = Trim(Microsoft.VisualBasic.Left(selR.Eymd, 6)) Then
             msR.Fymd = Ym & "01"
             msR.Lymd = selR.Eymd
         Else
             msR.Fymd = Ym & "01"
-            msR.Lymd = Ym & NalsuGaesan2(Val(Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
+            msR.Lymd = Ym & NalsuGaesan2(Val(Microsoft.VisualBasic.Left(Ym, 4)), Val(Mid(Ym, 5, 2)))
         End If
         '테이블명 설정
         msR.jrTable = "jr" & Ym
@@ -60,21 +60,21 @@ Partial Public Class frmOtherType12
         TableExist(myCon, msR.jinryoGu, msR.jinryoDbName, msR.syTable, True)
 
         'nix 년도
-        msR.nixJDbName = "nix" & Left(Ym, 4)
-        msR.nixLstTbl = "list" & Left(Ym, 4)
-        msR.nixChHedTbl = "ch_head" & Left(Ym, 4)
-        msR.nixChLicTbl = "ch_license" & Left(Ym, 4)
-        msR.nixChMemTbl = "ch_slipmemo" & Left(Ym, 4)
+        msR.nixJDbName = "nix" & Microsoft.VisualBasic.Left(Ym, 4)
+        msR.nixLstTbl = "list" & Microsoft.VisualBasic.Left(Ym, 4)
+        msR.nixChHedTbl = "ch_head" & Microsoft.VisualBasic.Left(Ym, 4)
+        msR.nixChLicTbl = "ch_license" & Microsoft.VisualBasic.Left(Ym, 4)
+        msR.nixChMemTbl = "ch_slipmemo" & Microsoft.VisualBasic.Left(Ym, 4)
         ' These yearly-split source tables take a yymm suffix from Mid(Ym, 3, 4), e.g. 202403
         ' gives ch_slip2403, while the others above take the four-digit year.
         msR.nixChSlpTbl = "ch_slip" & Mid(Ym, 3, 4)
         msR.nixChDisTbl = "ch_dis" & Mid(Ym, 3, 4)
         msR.nixChDdyTbl = "ch_disday" & Mid(Ym, 3, 4)
         msR.nixChPreTbl = "ch_present" & Mid(Ym, 3, 4)
-        msR.nixPsMemTbl = "ps_slipmemo" & Left(Ym, 4)
+        msR.nixPsMemTbl = "ps_slipmemo" & Microsoft.VisualBasic.Left(Ym, 4)
         msR.nixPsHedTbl = "ps_head" & Mid(Ym, 3, 4)
         msR.nixPsSlpTbl = "ps_slip" & Mid(Ym, 3, 4)
-        msR.nixLabEtcTbl = "labetc" & Left(Ym, 4)
+        msR.nixLabEtcTbl = "labetc" & Microsoft.VisualBasic.Left(Ym, 4)
 
         Return True
     End Function
@@ -143,10 +143,10 @@ Partial Public Class frmOtherType12
         '******************************************************************************************************************
         '년월별 변환
         '******************************************************************************************************************
-        Ym = Left(selR.Eymd, 6)
-        Do While Trim(Ym) >= Trim(Left(selR.Symd, 6))
+        Ym = Microsoft.VisualBasic.Left(selR.Eymd, 6)
+        Do While Trim(Ym) >= Trim(Microsoft.VisualBasic.Left(selR.Symd, 6))
             Application.DoEvents()
-            Year = Val(Left(Ym, 4))
+            Year = Val(Microsoft.VisualBasic.Left(Ym, 4))
             myMonth = Val(Mid(Ym, 5, 2))
             If monthSelectRecordSetting(msR, Ym, selR.hanGubun) Then
                 workMonth = workMonth + 1

@@ -55,16 +55,16 @@ Partial Public Class frmOtherType12
                 ' A trailing "-", "+" or "*" marks left, right or both sides and is cut off after
                 ' the dots are removed. For example, "M17.1+" stores code "M171" with part "R".
                 ' Unmarked codes keep an empty part.
-                Select Case Right(fromCode, 1)
+                Select Case Microsoft.VisualBasic.Right(fromCode, 1)
                     Case "-"
                         fromPart = "L"
-                        fromCode = Left(fromCode, Len(fromCode) - 1)
+                        fromCode = Microsoft.VisualBasic.Left(fromCode, Len(fromCode) - 1)
                     Case "+"
                         fromPart = "R"
-                        fromCode = Left(fromCode, Len(fromCode) - 1)
+                        fromCode = Microsoft.VisualBasic.Left(fromCode, Len(fromCode) - 1)
                     Case "*"
                         fromPart = "B"
-                        fromCode = Left(fromCode, Len(fromCode) - 1)
+                        fromCode = Microsoft.VisualBasic.Left(fromCode, Len(fromCode) - 1)
                 End Select
                 jsR.skCode = fromCode
                 jsR.Symd = disR.ndsR(ni).Day

@@ -270,6 +270,129 @@ Partial Public Class frmOtherType12
         sDt = Nothing
         kbConv = True
     End Function
+    ''' <summary>
+    ''' Writes the visit's order lines into jy. Every filled item (code1 to code30) of the visit's
+    ''' ch_slip rows becomes one row, numbered on from Dup in key and no order; the code goes through
+    ''' test.tempcode (약수가등록), and a code with no fee yet is converted from talmero first, as
+    ''' mcConv does. An item coded "M" is free text and becomes a jc note. An outpatient line takes its
+    ''' prescription number, doses a day and dose from the prescription slip, and every line takes the
+    ''' slip memos of its column. On an inpatient's discharge day, medicines (03) given for more than
+    ''' one day are discharge medicines, and the discharge fee follows the lines. Returns False when the
+    ''' visit has no slip row.
+    ''' </summary>
+    Private Function jyConv(msCon As SqlConnection,
+                            msR As monthSelectRecord,
+                            nlR As nixListRecord,
+                            jrR As jrRecord,
+                            ByRef Dup As Integer,
+                            ByRef jcDup As Integer,
+                            Optional oHanbang As Boolean = False) As Boolean
+        Dim qStr As String
+        Dim sDt As DataTable
+        Dim nsR As nixSlipRecord
+        Dim jyR As New jyRecord
+        Dim wysR As wysRecord
+        Dim calObj As Object
+        Dim tewon As Boolean
+
+        qStr = " SELECT * FROM " & msR.nixJDbName & ".." & msR.nixChSlpTbl & " "
+        qStr = qStr & " WHERE [key] = '" & Replace(nlR.Key, "'", "''") & "' "
+        qStr = qStr & " ORDER BY [key] ASC, no ASC "
+        sDt = MSSQL_SELECT(msCon, qStr, "")
+        If sDt.Rows.Count < 1 Then
+            sDt = Nothing
+            Return False
+        End If
+
+        ' A visit converted again gets its lines anew.
+        jyDateDelete(msR.jinryoDbName, msR.jyTable, jrR)
+        calObj = DllReflection("pelnodexCalculate.dll", "clsCalculate")
+        tewon = Trim(jrR.Weibgu) = "1" And Trim(nlR.Teymd) = Trim(jrR.Ymd)
+        jrR.teChongto = 0
+
+        For Each sDr As DataRow In sDt.Rows
+            nsR = nixSlipReadFromDr(sDr)
+            For ii As Integer = 1 To 30
+                With nsR.nssR(ii)
+                    If Trim(.Code) = "" Then Continue For
+                    If UCase(Trim(.Code)) = "M" Then
+                        jcInsertOne(msR.jinryoDbName, msR.jcTable, jrR, jcDup, "3", "", "", SqlStr(.Nm, 0), "", 0, oHanbang)
+                        Continue For
+                    End If
+
+                    jyR.Initialize()
+                    jyR.Auto = 0
+                    jyR.jrAuto = jrR.Auto
+                    jyR.Saup = jrR.Saup
+                    jyR.Weibgu = jrR.Weibgu
+                    jyR.Chart = jrR.Chart
+                    jyR.Yuhyung = jrR.Yuhyung
+                    jyR.Jinchal = jrR.Jinchal
+                    jyR.Dd = Trim(jrR.Dd)
+                    jyR.Ymd = Trim(jrR.Ymd)
+
+                    jyR.ysCode = tempCodeSeek(.Code)
+                    wysR = calObj.ysReadFromCode(jyR.ysCode, jyR.Ymd, jyR.Yuhyung, "")
+                    If Trim(wysR.hCode) = "" Then
+                        yakSugaConvOne(msCon, .Code)
+                        jyR.ysCode = tempCodeSeek(.Code)
+                        wysR = calObj.ysReadFromCode(jyR.ysCode, jyR.Ymd, jyR.Yuhyung, "")
+                    End If
+                    jyR.Myung = wysR.korMyung
+                    If Trim(jyR.Myung) = "" Then jyR.Myung = .Nm
+                    jyR.hCode = wysR.hCode
+                    jyR.mCode = wysR.mCode
+                    jyR.Gu = wysR.Gu
+                    jyR.Yakgu = wysR.Yakgu
+                    jyR.Sutakgu = wysR.Sutakgu
+
+                    ' A zero dose or day count counts as 1; a medicine of Yakgu 3 is taken three times a
+                    ' day, as in the bundles.
+                    jyR.Ilto = .Dos
+                    If jyR.Ilto = 0 Then jyR.Ilto = 1
+                    jyR.Chongto = .Day
+                    If jyR.Chongto = 0 Then jyR.Chongto = 1
+                    jyR.Haesu = If(Trim(jyR.hCode) = "03" And Trim(jyR.Yakgu) = "3", 3, 1)
+                    jyR.Htoyak = jyR.Ilto / jyR.Haesu
+                    If Trim(.Yb) <> "" Then jyR.Yongbup = IIf(Trim(jrR.Weibgu) = "1", "04", "13") & Trim(.Yb)
+
+                    If Trim(jrR.Weibgu) = "1" Then
+                        jyR.Wecode = IIf(IsNumeric(Trim(wysR.Yewe)), Trim(wysR.Yewe), "*")
+                    End If
+                    ' An outside test (09 with a lab) goes to that lab, counted 1.1.
+                    If Trim(jyR.hCode) = "09" And Trim(jyR.Sutakgu) > "00" Then
+                        jyR.dpGubun = "01"
+                        jyR.dpCode = Format(Val(jyR.Sutakgu), "00")
+                        jyR.Ilto = 1.1
+                    End If
+
+                    Dup = Dup + 1
+                    jyR.Dup = Dup
+                    jyR.mIlto = Dup
+                    If Trim(jrR.Weibgu) <> "1" Then nixPsSlipSeek(msCon, msR, nlR, nsR.nssR(ii), jrR, jyR, jcDup)
+
+                    jyR.OrderDay = jyR.Ymd
+                    jyR.OrderChongto = jyR.Chongto
+                    If tewon And Trim(jyR.hCode) = "03" And jyR.Chongto > 1 Then
+                        jyR.TewonYak = "1"
+                        If jyR.Chongto > jrR.teChongto Then jrR.teChongto = jyR.Chongto
+                    End If
+                    jyR.Etc8 = jrR.Etc9
+                    jyR.Etc9 = jrR.Etc10
+                    jyR.Etc10 = jrR.Etc11
+
+                    jyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+                    nixChSlipMemoConv(msCon, msR, nlR, jrR, jyR, ii, jcDup)
+                End With
+            Next ii
+        Next
+        sDt.Dispose()
+        sDt = Nothing
+
+        If jrR.teChongto > 0 Then tewonTalmeroInsert(msR, jrR, Dup)
+
+        Return True
+    End Function
     Private Function nixEyeLabConv(msCon As SqlConnection,
                                msR As monthSelectRecord,
                                nlR As nixListRecord,

@@ -83,7 +83,7 @@ Partial Public Class frmOtherType12
             If Trim(doctor.Etc2) <> "" Then
                 ' Keeps only the first 7 characters and pads with six zeros, e.g. "8001011234567"
                 ' becomes "8001011000000".
-                doctor.Etc2 = Left(doctor.Etc2, 7) & "000000"
+                doctor.Etc2 = Microsoft.VisualBasic.Left(doctor.Etc2, 7) & "000000"
             End If
             doctor.Etc3 = "0"
             doctor.User = ""

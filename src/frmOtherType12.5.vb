@@ -47,7 +47,7 @@ Partial Public Class frmOtherType12
     Private Function nixIbwonChojaeSeek(ByVal msCon As SqlClient.SqlConnection, ByVal nixChart As String, ByVal Ymd As String) As String
         ' The source holds one database and table per year. For Ymd "20190315" this reads
         ' nixpen2019..list2019, with a key of "20190315" followed by the chart code.
-        Dim cTable As String = "nixpen" & Left(Ymd, 4) & "..list" & Left(Ymd, 4)
+        Dim cTable As String = "nixpen" & Microsoft.VisualBasic.Left(Ymd, 4) & "..list" & Microsoft.VisualBasic.Left(Ymd, 4)
         Dim cKey As String = Ymd & nixChart
         Dim mainTN As Integer
         Dim mainChojae As String = ""
@@ -83,7 +83,7 @@ ErrorHandle:
             Exit Function
         End If
 
-        nixRoomSeek = Left(Room, 1) & "00" & Format(Room, "0000") & Format(Bed, "00")
+        nixRoomSeek = Microsoft.VisualBasic.Left(Room, 1) & "00" & Format(Val(Room), "0000") & Format(Val(Bed), "00")
     End Function
 
     Private Sub itConv(ByVal msCon As SqlClient.SqlConnection)
@@ -166,12 +166,12 @@ ErrorHandle:
         itR.Chart = otherChartSeek(nixCode, nixJaboAuto, True)
         itR.Ibymd = Ibymd
         ' "09:30:00" becomes "0930".
-        itR.IbTime = Left(Replace(Trim(dR.Item("intime") & ""), ":", ""), 4)
+        itR.IbTime = Microsoft.VisualBasic.Left(Replace(Trim(dR.Item("intime") & ""), ":", ""), 4)
         itR.Fymd = Trim(itR.Ibymd)
         itR.Saup = "01" : itR.Jinchal = "01"
         itR.Chojae = nixIbwonChojaeSeek(msCon, nixCode, itR.Ibymd)
         itR.Teymd = Teymd
-        itR.TeTime = Left(Replace(Trim(dR.Item("outtime") & ""), ":", ""), 4)
+        itR.TeTime = Microsoft.VisualBasic.Left(Replace(Trim(dR.Item("outtime") & ""), ":", ""), 4)
         ' Without a discharge date, the time is cleared and Gubun stays "0". With one, Gubun
         ' becomes "2" and a missing time defaults to "1200".
         If Trim(itR.Teymd) = "" Then itR.TeTime = ""
@@ -349,7 +349,7 @@ ErrorHandle:
         ' The leading-zero test runs first, so "0123" becomes "/123" and is never padded. Other
         ' numeric codes are padded to eight digits, so "123" becomes "00000123". An empty code
         ' comes back empty.
-        If Left(nixCode, 1) = "0" Then
+        If Microsoft.VisualBasic.Left(nixCode, 1) = "0" Then
             nixCodeMake = "/" & Trim(Mid(nixCode, 2))
         ElseIf IsNumeric(nixCode) = True Then
             nixCodeMake = Format(Val(nixCode), "00000000")

@@ -85,7 +85,7 @@ Partial Public Class frmOtherType12
             End If
 
             ' Any other prefix leaves buCode as Initialize set it.
-            Select Case Left(mYsRec.hmCode, 2)
+            Select Case Microsoft.VisualBasic.Left(mYsRec.hmCode, 2)
                 Case "03" : mYsRec.buCode = "01"
                 Case "04" : mYsRec.buCode = "02"
                 Case "06" : mYsRec.buCode = "04"
@@ -97,7 +97,7 @@ Partial Public Class frmOtherType12
             mYsRec.Yewe = ""
 
             ' This is a string comparison, so "10" sorts below "3" and would not get Yewe 52.
-            If Left(mYsRec.hmCode, 2) = "04" And Trim(mYsRec.Yakgu) >= "3" Then
+            If Microsoft.VisualBasic.Left(mYsRec.hmCode, 2) = "04" And Trim(mYsRec.Yakgu) >= "3" Then
                 mYsRec.Yewe = "52"
             End If
 
@@ -132,12 +132,12 @@ Partial Public Class frmOtherType12
 
             ' This overrides the daily amount set above for 09-prefixed items that have a Sutakgu
             ' code.
-            If Left(mYsRec.hmCode, 2) = "09" And Val(mYsRec.Sutakgu) > 0 Then
+            If Microsoft.VisualBasic.Left(mYsRec.hmCode, 2) = "09" And Val(mYsRec.Sutakgu) > 0 Then
                 mYsRec.Ilto = 1.1
                 mYsRec.Haesu = 1
             End If
 
-            If (Trim(Left(mYsRec.hmCode, 2)) = "03" Or Trim(Left(mYsRec.hmCode, 2)) = "04") And Trim(mYsRec.Yakgu) = "3" Then
+            If (Trim(Microsoft.VisualBasic.Left(mYsRec.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(mYsRec.hmCode, 2)) = "04") And Trim(mYsRec.Yakgu) = "3" Then
                 yakgaSeekFromYs(mYScode, mYsRec.Bunryu, mYsRec.Sungbun, mYsRec.gmCode)
             End If
 
@@ -150,7 +150,7 @@ Partial Public Class frmOtherType12
                 SqlJk &= " WHERE jk_ycode = '" & mySqlLiteral(mYScode) & "'"
                 AdoD2 = My_SELECT(myCon, SqlJk, WSREC.DBDir)
                 If AdoD2.Rows.Count > 0 Then
-                    If Left(mYsRec.hmCode, 2) = "09" And Val(mYsRec.Sutakgu) > 0 Then
+                    If Microsoft.VisualBasic.Left(mYsRec.hmCode, 2) = "09" And Val(mYsRec.Sutakgu) > 0 Then
                         My_SQL = " UPDATE ys SET "
                         My_SQL &= " ys_ilto = '" & mYsRec.Ilto & "', "
                         My_SQL &= " ys_sutakgu = '" & mySqlLiteral(mYsRec.Sutakgu) & "', "
@@ -188,7 +188,7 @@ Partial Public Class frmOtherType12
 
             ' Only slot 5's name is checked for the deleted prefixes, and only Yakgu 1 gets a stop
             ' date, taken from slot 5.
-            If Left(mDrRec.nmsR(5).nmK, 3) = "삭제-" Or Left(mDrRec.nmsR(5).nmK, 4) = "(삭제)" Then
+            If Microsoft.VisualBasic.Left(mDrRec.nmsR(5).nmK, 3) = "삭제-" Or Microsoft.VisualBasic.Left(mDrRec.nmsR(5).nmK, 4) = "(삭제)" Then
                 Select Case Trim(mYsRec.Yakgu)
                     Case "1"
                         mYsRec.Jungji = mDrRec.nmsR(5).Jk
@@ -206,14 +206,14 @@ Partial Public Class frmOtherType12
                 ' and 8 keep "0".
                 mRemark = 0
 
-                If Left(mDrRec.nmsR(i).nmK, 3) = "삭제-" Or Left(mDrRec.nmsR(i).nmK, 4) = "(삭제)" Then
+                If Microsoft.VisualBasic.Left(mDrRec.nmsR(i).nmK, 3) = "삭제-" Or Microsoft.VisualBasic.Left(mDrRec.nmsR(i).nmK, 4) = "(삭제)" Then
                     Select Case Trim(mYsRec.Yakgu)
                         Case "3", "4", "5" : mRemark = "5"
                         Case "7", "8" : mRemark = "5"
                     End Select
-                ElseIf Left(mDrRec.nmsR(i).nmK, 4) = "비급여-" Then
+                ElseIf Microsoft.VisualBasic.Left(mDrRec.nmsR(i).nmK, 4) = "비급여-" Then
                     mRemark = "3"
-                ElseIf Left(mDrRec.nmsR(i).nmK, 5) = "급여정지-" Then
+                ElseIf Microsoft.VisualBasic.Left(mDrRec.nmsR(i).nmK, 5) = "급여정지-" Then
                     mRemark = "3"
                 End If
 
@@ -248,7 +248,7 @@ Partial Public Class frmOtherType12
                 mJkRec.jbDanga = mJkRec.BoDanga
                 mJkRec.ilDanga = mJkRec.BoDanga
 
-                If (Trim(Left(mYsRec.hmCode, 2)) = "03" Or Trim(Left(mYsRec.hmCode, 2)) = "04") And Trim(mYsRec.Yakgu) = "3" Then
+                If (Trim(Microsoft.VisualBasic.Left(mYsRec.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(mYsRec.hmCode, 2)) = "04") And Trim(mYsRec.Yakgu) = "3" Then
                     yakgaSeekFromJk(mJkRec.yCode, mJkRec.Ymd, mJkRec.Tejang, "", "", "", mJkRec.BoKDanga)
                 End If
 
