@@ -138,7 +138,7 @@ Partial Public Class frmOtherType10
         Else
             jrR.Chojae = "1"
         End If
-        jrR.Time = Left(ktrR.jinTime, 4)
+        jrR.Time = Microsoft.VisualBasic.Left(ktrR.jinTime, 4)
         jrR.Gongsang = ktrR.hcChk
         jrR.Gyobu = 0
         jrR.Jy = ""
@@ -175,7 +175,7 @@ Partial Public Class frmOtherType10
             bhNewInsert(jrR.Chart, jrR.Ymd, jrR.Yuhyung, jrR.SaupKiho, jrR.Jungno, jrR.Jongbl, jrR.Piboname)
             InjukSeek(jrR.Chart, jrR.Yuhyung, jrR.Ymd, jrR.SaupKiho, jrR.Suname, jrR.Jumin, jrR.Jungno, jrR.Piboname, jrR.Jongbl, jrR.Sex, jrR.birthDay)
         End If
-        jrR.Age = Val(Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3))
+        jrR.Age = Val(Microsoft.VisualBasic.Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3))
         jrR.encType = WSREC.Setup237
         jrR.Auto = jrAutoSeek(msR.jinryoDbName, msR.jrTable, jrR.Saup, jrR.Weibgu, jrR.Chart, jrR.Yuhyung, jrR.Jinchal, jrR.Ymd)
         jrTableInsert(msR.jinryoDbName, msR.jrTable, jrR)
@@ -250,7 +250,7 @@ Partial Public Class frmOtherType10
         Else
             startymd = Trim(mytable.Rows.Item(0).Item("ch_startymd") & "")
             Endymd = Trim(mytable.Rows.Item(0).Item("ch_endymd") & "")
-            If Trim(Endymd) = "" Then Endymd = Left(startymd, 6) & NalsuGaesan2(Val(Left(startymd, 4)), Val(Mid(startymd, 5, 2)))
+            If Trim(Endymd) = "" Then Endymd = Microsoft.VisualBasic.Left(startymd, 6) & NalsuGaesan2(Val(Microsoft.VisualBasic.Left(startymd, 4)), Val(Mid(startymd, 5, 2)))
             Jabo = Trim(mytable.Rows.Item(0).Item("ch_jabo") & "")
             ichStartYmdSeek = startymd
         End If

@@ -78,7 +78,7 @@ Partial Public Class frmOtherType10
                 mdhTR.kChart2 = msTRdr("ChartNO2")
                 mdhTR.treatDate = Trim(msTRdr("treatDate") & "")
                 mdhTR.insuranGb = Trim(msTRdr("Insurangb") & "")      '// 보햠구분
-                mdhTR.treatGb = Left(Trim(msTRdr("treatGb") & ""), 2)    '// 진료구분
+                mdhTR.treatGb = Microsoft.VisualBasic.Left(Trim(msTRdr("treatGb") & ""), 2)    '// 진료구분
                 mdhTR.treatResult = Trim(msTRdr("TreatResult") & "")    '// 진료결과
                 mdhTR.Condition = GetStr(Trim(msTRdr("Condition") & ""), 0)
                 If Trim(mdhTR.Condition) = "" Then mdhTR.Condition = ""
@@ -142,7 +142,7 @@ Partial Public Class frmOtherType10
                                     "1",
                                     "1",
                                     "MT018",
-                                    Left(mdhTR.bonGubun, 4),
+                                    Microsoft.VisualBasic.Left(mdhTR.bonGubun, 4),
                                     "",
                                     0,
                                     False)
@@ -288,7 +288,7 @@ Partial Public Class frmOtherType10
                 ' The first two characters of disName become Kwamok, and the rest from the third
                 ' character goes to Etc4. For example, "ABxyz" gives "AB" and "xyz". A blank
                 ' prefix falls back to jrR.Kwamok.
-                jsR.Kwamok = Left(disName, 2)  ''  진료과목
+                jsR.Kwamok = Microsoft.VisualBasic.Left(disName, 2)  ''  진료과목
                 If Trim(jsR.Kwamok) = "" Then jsR.Kwamok = jrR.Kwamok
                 jsR.Sanghae = ""                  '' 상해내역
                 jsR.SpecialCode = Trim(msTDr("SpecialMark") & "")
@@ -439,6 +439,136 @@ Partial Public Class frmOtherType10
 
         Return True
 
+    End Function
+
+    ''' <summary>
+    ''' Converts the orders of one visit into jy rows: first this visit's earlier jy rows are
+    ''' removed (a second run replaces them), then the prescriptions of mdh_prescribe, matched on
+    ''' date, both chart parts and insurance type in sequnccnt order, then the doctor orders of
+    ''' REC_DOCORDER. jyDup numbers the rows and goes on in kbConv; jcDup is the claim-note counter
+    ''' that the visit shares. Returns False when the visit has no prescription.
+    ''' </summary>
+    Private Function jyConv(msCon As SqlConnection, msR As monthSelectRecord, ktrR As kcomTreatmentRecord,
+                            jrR As clsCalculateStructure.jrRecord, ByRef jyDup As Integer, ByRef jcDup As Integer,
+                            Optional oHanbang As Boolean = False) As Boolean
+        jyDateDelete(msR.jinryoDbName, msR.jyTable, jrR)
+
+        Dim Rtn As Boolean = prescribeJyConv(msCon, msR, msR.mdhPTable, ktrR, jrR, 0, jyDup)
+
+        jcJyConv(msCon, msR, ktrR, jrR, jyDup, oHanbang)
+
+        Return Rtn
+    End Function
+
+    ''' <summary>
+    ''' One jy row per prescription row of prTable for the visit (mdh_prescribe, or
+    ''' mdh_prescribeout for the prescriptions handed out with issue number Gyobu). maincd and
+    ''' unioncd give the ys code as the fee conversion made it (ys_etc15); a code with no fee yet
+    ''' is converted first from bs_prescribe, as mcConv does. presqty, prescnt and presday are the
+    ''' dose, the times a day and the days; uses is the usage code, which yongbupConv stores as
+    ''' "13" and the code. maxDay returns the most days of the rows.
+    ''' </summary>
+    Private Function prescribeJyConv(msCon As SqlConnection, msR As monthSelectRecord, prTable As String,
+                                     ktrR As kcomTreatmentRecord, jrR As clsCalculateStructure.jrRecord,
+                                     Gyobu As Double, ByRef jyDup As Integer, Optional ByRef maxDay As Double = 0) As Boolean
+        Dim sqlTxt As String
+        Dim rsPres As DataTable
+        Dim jyR As New clsCalculateStructure.jyRecord
+        Dim wysR As clsCalculateStructure.wysRecord
+        Dim mainCD As String, unionCD As String, Uses As String
+
+        sqlTxt = " SELECT * FROM " & prTable & " "
+        sqlTxt = sqlTxt & " WHERE treatdate = '" & Replace(ktrR.treatDate, "'", "''") & "' "
+        sqlTxt = sqlTxt & " AND chartno1 = " & ktrR.kChart1 & " "
+        sqlTxt = sqlTxt & " AND chartno2 = " & ktrR.kChart2 & " "
+        sqlTxt = sqlTxt & " AND insurangb = '" & Replace(ktrR.insuranGb, "'", "''") & "' "
+        sqlTxt = sqlTxt & " ORDER BY sequnccnt ASC "
+        rsPres = MSSQL_SELECT(msCon, sqlTxt, "")
+
+        maxDay = 0
+        If rsPres.Rows.Count < 1 Then
+            rsPres.Dispose()
+            rsPres = Nothing
+            Return False
+        End If
+
+        Dim objCal = DllReflection("pelnodexCalculate.dll", "clsCalculate")
+
+        For Each msPdr As DataRow In rsPres.Rows
+            mainCD = Trim(msPdr("maincd") & "")
+            unionCD = Trim(msPdr("unioncd") & "")
+            Uses = Trim(msPdr("uses") & "")
+
+            jyR.Initialize()
+            jyR.ysCode = kcomCodeSeek(mainCD, unionCD)
+            wysR = objCal.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, "")
+            If Trim(wysR.hCode) = "" Then
+                yakSugaConvOne(msCon, mainCD, "")
+                jyR.ysCode = kcomCodeSeek(mainCD, unionCD)
+                wysR = objCal.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, "")
+            End If
+
+            jyR.Auto = 0
+            jyR.jrAuto = jrR.Auto
+            jyR.Saup = jrR.Saup
+            jyR.Weibgu = jrR.Weibgu
+            jyR.Chart = jrR.Chart
+            jyR.Yuhyung = jrR.Yuhyung
+            jyR.Jinchal = jrR.Jinchal
+            jyR.Dd = Trim(jrR.Dd)
+            jyR.Ymd = Trim(jrR.Ymd)
+            jyR.yCode = unionCD
+            jyR.Myung = wysR.korMyung
+            jyR.hCode = wysR.hCode
+            jyR.mCode = wysR.mCode
+            jyR.Yakgu = wysR.Yakgu
+            jyR.Gu = wysR.Gu
+            jyR.Sutakgu = wysR.Sutakgu
+            ' An inpatient row takes "*" unless the code names a numeric exception region.
+            jyR.Wecode = wysR.Yewe
+            If Trim(jyR.Weibgu) = "1" And Not IsNumeric(wysR.Yewe) Then jyR.Wecode = "*"
+
+            ' A blank or zero dose, count or day count is taken as 1.
+            jyR.Ilto = Val(Trim(msPdr("presqty") & ""))
+            jyR.Haesu = Val(Trim(msPdr("prescnt") & ""))
+            jyR.Chongto = Val(Trim(msPdr("presday") & ""))
+            If jyR.Ilto = 0 Then jyR.Ilto = 1
+            If jyR.Haesu = 0 Then jyR.Haesu = 1
+            If jyR.Chongto = 0 Then jyR.Chongto = 1
+            jyR.Htoyak = jyR.Ilto
+            If Uses <> "" Then jyR.Yongbup = "13" & Uses
+            jyR.Simya = "0"
+            jyR.Gyobu = Gyobu
+
+            ' A test sent out (hCode 09 with a trust code above "00") is written as in mcConv.
+            If Trim(jyR.hCode) = "09" And Trim(jyR.Sutakgu) > "00" Then
+                jyR.dpGubun = "01"
+                jyR.dpCode = Format(Val(jyR.Sutakgu), "00")
+                jyR.Gumsaymd = jyR.Ymd
+                jyR.Ilto = 1.1
+            End If
+            ' The test results that mdh_imbec holds for the code in this month.
+            jyR.Chamgo = kcomImBecSeek(msCon, msR, ktrR.kChart1, ktrR.kChart2, unionCD)
+
+            jyDup = jyDup + 1
+            jyR.Dup = jyDup
+            jyR.mIlto = jyR.Dup
+            jyR.OrderDay = jyR.Ymd
+            jyR.OrderChongto = jyR.Chongto
+            jyR.Etc8 = jrR.Jinchal
+            jyR.Etc9 = jrR.Etc10
+            jyR.Etc10 = jrR.Etc11
+
+            jyTableInsert(msR.jinryoDbName, msR.jyTable, jyR)
+
+            If jyR.Chongto > maxDay Then maxDay = jyR.Chongto
+        Next
+
+        rsPres.Dispose()
+        rsPres = Nothing
+        objCal = Nothing
+
+        Return True
     End Function
 
     ''' <summary>

@@ -243,4 +243,154 @@ Partial Public Class frmOtherType10
         ldlTableInsert(mDRG)
     End Sub
 
+    ''' <summary>
+    ''' The same for a row of mdh_pyungga, the sheet of 20191101 (version "090"). Its columns are
+    ''' named as in mdh_pyung: the section letter, "_", the item number and the sub-item (a_10a,
+    ''' c_7b1, f_1a2b2); the 28 items of F1 run f_1a to f_1z, then f_1aa and f_1ab. Blank numbers
+    ''' give 0. The row is only stored when the matching admission is found.
+    ''' </summary>
+    Private Sub ltcDRGSave090(ByVal dR As DataRow, ByVal Saup As String, ByVal Ym As String)
+        Dim mDRG As modOtherStructure.ltcDrgListRecord : mDRG.Initialize()
+        Dim i As Integer
+        ' Item letters a, b, c ... z, aa, ab ...
+        Dim Sub1 = Function(n As Integer) If(n <= 26, ChrW(96 + n), "a" & ChrW(70 + n))
+        Dim Txt = Function(col As String) Trim(dR.Item(col) & "")
+        Dim Num = Function(col As String) Val(Trim(dR.Item(col) & ""))
+
+        mDRG.Version = "090"
+        mDRG.Saup = Saup
+        mDRG.Chart = kcomChartMake(dR.Item("chartno1"), dR.Item("chartno2"))
+
+        Dim sYuhyung As String = "", Ja As String = "", Grp As String = "", Bet As String = ""
+        mDRG.Yuhyung = kcomYuhyungSeek(Txt("insurangb"), sYuhyung, Ja, Grp)
+        mDRG.Ibymd = Txt("a_3")
+        mDRG.Startymd = Txt("a_4")
+        mDRG.Suname = Txt("a_1")
+
+        If LDRGIbwonSeek(mDRG.Chart, mDRG.Ibymd, mDRG.Yuhyung, mDRG.Startymd, mDRG.Fibymd, mDRG.Jumin, mDRG.Sex, mDRG.Nai, mDRG.Byungsil, mDRG.Jinchal, Bet) = False Then
+            Exit Sub
+        End If
+
+        mDRG.Gubun = Txt("a_5")
+        mDRG.Ymd = Txt("a_6")
+        mDRG.Stay = Txt("a_7")
+        mDRG.Career = Txt("a_8")
+        mDRG.BPHigh = CInt(Num("a_9a"))
+        mDRG.BPLow = CInt(Num("a_9b"))
+        For i = 1 To 4 : mDRG.A10(i) = Num("a_10" & Sub1(i)) : Next
+        mDRG.A11 = Num("a_11")
+        mDRG.A12_a = Num("a_12a")
+        For i = 1 To 8 : mDRG.A12_b(i) = Num("a_12b" & i) : Next
+        mDRG.A13 = Num("a_13")
+        For i = 1 To 7 : mDRG.A14(i) = Num("a_14" & Sub1(i)) : Next
+
+        mDRG.B1 = CInt(Num("b_1"))
+        mDRG.B2 = Txt("b_2")
+
+        mDRG.C1 = Txt("c_1")
+        mDRG.C2 = Txt("c_2")
+        mDRG.C3 = Txt("c_3")
+        mDRG.C4 = Txt("c_4")
+        For i = 1 To 14 : mDRG.C5(i) = Txt("c_5" & Sub1(i)) : Next
+        mDRG.C6_a = Txt("c_6a")
+        mDRG.C6_b1 = Num("c_6b1")
+        mDRG.C6_b2 = Txt("c_6b2")
+        mDRG.C7_a = Num("c_7a")
+        mDRG.C7_b1 = sosuCalculate(Txt("c_7b1"), 1)
+        mDRG.C7_b2 = Txt("c_7b2")
+        mDRG.C7_c = Num("c_7c")
+        mDRG.C7_d1 = Num("c_7d1")
+        mDRG.C7_d2 = Txt("c_7d2")
+
+        For i = 1 To 10 : mDRG.D(i) = Num("d_" & i) : Next
+        mDRG.D11 = Num("d_11")
+
+        mDRG.E1 = Num("e_1")
+        mDRG.E2 = Num("e_2")
+        For i = 1 To 8 : mDRG.E3(i) = Num("e_3" & Sub1(i)) : Next
+        mDRG.E3_g1 = Txt("e_3g1")
+        mDRG.E4 = Num("e_4")
+
+        For i = 1 To 28 : mDRG.F1(i) = Num("f_1" & Sub1(i)) : Next
+        mDRG.F1_a1_a = Txt("f_1a1a")
+        mDRG.F1_a1_b1 = Num("f_1a1b1")
+        mDRG.F1_a1_b2 = Num("f_1a1b2")
+        mDRG.F1_a2_a = Txt("f_1a2a")
+        mDRG.F1_a2_b1 = sosuCalculate(Txt("f_1a2b1"), 1)
+        mDRG.F1_a2_b2 = Txt("f_1a2b2")
+        For i = 1 To 8 : mDRG.F2(i) = Num("f_2" & Sub1(i)) : Next
+
+        For i = 1 To 7 : mDRG.G1(i) = Num("g_1" & Sub1(i)) : Next
+        mDRG.G1_a1 = sosuCalculate(Txt("g_1a1"), 1)
+        mDRG.G1_a2 = Num("g_1a2")
+        mDRG.G2_a = Num("g_2a")
+        mDRG.G2_b1 = Num("g_2b1")
+        mDRG.G2_b2 = Num("g_2b2")
+        mDRG.G2_b3 = Num("g_2b3")
+        mDRG.G2_c = Num("g_2c")
+        mDRG.G3_a = Num("g_3a")
+        mDRG.G3_b = Num("g_3b")
+        mDRG.G4 = Num("g_4")
+
+        mDRG.H1 = Num("h_1")
+        mDRG.H21_a = Num("h_21a")
+        mDRG.H21_b1 = sosuCalculate(Txt("h_21b1"), 1)
+        mDRG.H21_b2 = Txt("h_21b2")
+        mDRG.H22 = Num("h_22")
+        mDRG.H23_a = Num("h_23a")
+        mDRG.H23_b1 = sosuCalculate(Txt("h_23b1"), 1)
+        mDRG.H23_b2 = Txt("h_23b2")
+        mDRG.H3_a = Num("h_3a")
+        mDRG.H3_b = Num("h_3b")
+        mDRG.H4_a = Txt("h_4a")
+        mDRG.H4_b = Txt("h_4b")
+
+        For i = 1 To 4
+            mDRG.I1_a(i) = Num("i_1" & Sub1(i) & "1")
+            mDRG.I1_b(i) = Num("i_1" & Sub1(i) & "2")
+        Next
+        mDRG.I2_a = Num("i_2a")
+        mDRG.I2_b = Txt("i_2b")
+        mDRG.I3 = Num("i_3")
+        For i = 1 To 5 : mDRG.I4(i) = Num("i_4" & Sub1(i)) : Next
+        For i = 1 To 7 : mDRG.I5(i) = Num("i_5" & Sub1(i)) : Next
+        mDRG.I5_d1 = Num("i_5d1")
+        mDRG.I5_d2 = Num("i_5d2")
+        mDRG.I5_e1 = Num("i_5e1")
+        mDRG.I5_e2 = Num("i_5e2")
+
+        mDRG.J1 = Num("j_1")
+        mDRG.J2 = Num("j_2")
+        mDRG.J3 = Num("j_3")
+        mDRG.J4 = Num("j_4")
+
+        For i = 1 To 12 : mDRG.K1(i) = Num("k_1" & Sub1(i)) : Next
+        mDRG.K1_e1 = sosuCalculate(Txt("k_1e1"), 1)
+        mDRG.K1_e2 = Num("k_1e2")
+        mDRG.K1_j1 = Num("k_1j1")
+        mDRG.K1_j2 = Num("k_1j2")
+        mDRG.K2 = Num("k_2")
+
+        mDRG.Tester = Txt("jk_name")
+        mDRG.doctorName = doctorNameSeek(mDRG.Jinchal, mDRG.Startymd, "")
+
+        mDRG.Etc1 = "0"
+        mDRG.Etc2 = mDRG.Fibymd
+        Dim sM As String = "", sY As String = ""
+        If Trim(mDRG.Yuhyung) = "08" Then
+            sM = SagoymdSeek(sY, mDRG.Chart, mDRG.Yuhyung, mDRG.Startymd)
+            mDRG.YoyangKiho = WKSREC(Saup).SYoyangNo & "0"
+        Else
+            mDRG.YoyangKiho = WKSREC(Saup).Yoyangno
+        End If
+        mDRG.Etc3 = sM
+        mDRG.Etc4 = ""
+        mDRG.Etc5 = ""
+        mDRG.Etc11 = 0
+        mDRG.encType = WSREC.Setup237
+
+        mDRG.Auto = ldlAutoSeek(mDRG.Saup, mDRG.Chart, mDRG.Yuhyung, mDRG.Ibymd, mDRG.Startymd, "0")
+        ldlTableInsert(mDRG)
+    End Sub
+
 End Class

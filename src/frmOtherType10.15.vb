@@ -410,6 +410,16 @@ Partial Public Class frmOtherType10
 
     End Function
 
+    ''' <summary>
+    ''' The prescriptions handed out with issue kbR.Gyobu (mdh_prescribeout) become jy rows that
+    ''' carry the issue number; kbR.Chongto takes their most days. jyDup goes on from the visit's
+    ''' own orders.
+    ''' </summary>
+    Private Sub kbJyConv(msCon As SqlConnection, msR As monthSelectRecord, ktrR As kcomTreatmentRecord, jrR As jrRecord,
+                         ByRef kbR As kbRecord, ByRef jyDup As Integer, ByRef jcDup As Integer)
+        prescribeJyConv(msCon, msR, msR.mdhPOTable, ktrR, jrR, kbR.Gyobu, jyDup, kbR.Chongto)
+    End Sub
+
     Private Sub nsConvFromDr(dR As DataRow, ktrR As kcomTreatmentRecord, jrR As jrRecord, Nurse As String, ByRef nsDup As Integer)
 
         Dim nsR As nsRecord

@@ -90,11 +90,11 @@ Partial Public Class frmOtherType10
                 ' "250" gives 0431 and a blank Unit gives 0 and 0430. A value from 501 to 999 or a
                 ' negative one such as "-50" falls through to 0450. The 4-character test must stay
                 ' first: for "1000", Left(Unit, 3) is "100", which would wrongly match 0431.
-                If Val(Left(Unit, 4)) >= 1000 Then
+                If Val(Microsoft.VisualBasic.Left(Unit, 4)) >= 1000 Then
                     tempHmcode = "0432"
-                ElseIf Val(Left(Unit, 3)) >= 100 And Val(Left(Unit, 3)) <= 500 Then
+                ElseIf Val(Microsoft.VisualBasic.Left(Unit, 3)) >= 100 And Val(Microsoft.VisualBasic.Left(Unit, 3)) <= 500 Then
                     tempHmcode = "0431"
-                ElseIf Val(Left(Unit, 3)) >= 0 And Val(Left(Unit, 3)) < 100 Then
+                ElseIf Val(Microsoft.VisualBasic.Left(Unit, 3)) >= 0 And Val(Microsoft.VisualBasic.Left(Unit, 3)) < 100 Then
                     tempHmcode = "0430"
                 Else
                     tempHmcode = "0450"
@@ -131,7 +131,7 @@ Partial Public Class frmOtherType10
             Case "14"
                 ' Only the first character of mainCD1 is checked. If mainCD1 is empty or Nothing,
                 ' Left returns "", so the item stays non-surcharge 0510.
-                Mdivide = Left(mainCD1, 1)
+                Mdivide = Microsoft.VisualBasic.Left(mainCD1, 1)
                 If Mdivide = "L" Then
                     ' Surcharge variants default an invalid condition to 1, not the 3 used by the
                     ' plain 0510.
@@ -155,7 +155,7 @@ Partial Public Class frmOtherType10
             Case "15"
                 ' A two-character prefix of "MM" marks the surcharge item 0611. Any other value,
                 ' including a one-character one, gives 0610.
-                mainCD = Left(mainCD1, 2)
+                mainCD = Microsoft.VisualBasic.Left(mainCD1, 2)
                 If mainCD = "MM" Then
                     Gasan = "2"
                     tempHmcode = "0611"

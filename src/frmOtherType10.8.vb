@@ -44,7 +44,7 @@ Partial Public Class frmOtherType10
             Vals = Trim(tmpROW("maincd") & "")
             Dim ucode = Trim(tmpROW("unioncd") & "")
             ' 3-character codes starting with "G" are skipped.
-            If Not (Left(Vals, 1) = "G" And Len(Vals) = 3) Then
+            If Not (Microsoft.VisualBasic.Left(Vals, 1) = "G" And Len(Vals) = 3) Then
                 If Trim(prevMain) <> Trim(Vals) Then
                     prevMain = Trim(Vals)
                     Call yakSugaConvOne(msCon, Vals, "")
@@ -175,7 +175,7 @@ Partial Public Class frmOtherType10
             coding1 = Trim(tmprow("BundCD1") & "")
             coding2 = Trim(tmprow("BundCD2") & "")
             Cnts = Val(Trim(tmprow("PresCnt") & ""))
-            GG = Left(Trim(tmprow("BundGubun") & ""), 2)
+            GG = Microsoft.VisualBasic.Left(Trim(tmprow("BundGubun") & ""), 2)
 
             ' A header is written only when the bundle code changes. This relies on the query
             ' sorting by bundcd.
@@ -222,12 +222,12 @@ Partial Public Class frmOtherType10
             ' For 3-character G codes the quantity is appended as two digits, so a quantity of 5
             ' adds "05". For 4-character G codes it is appended as is. The quantity is then reset
             ' to 1 because it now lives in the code.
-            If Left(presCD, 1) = "G" Then
+            If Microsoft.VisualBasic.Left(presCD, 1) = "G" Then
                 If Len(presCD) = 3 Then
-                    mceR.ysCode = Left(mceR.ysCode, 3) & Format(ipsu, "00")
+                    mceR.ysCode = Microsoft.VisualBasic.Left(mceR.ysCode, 3) & Format(ipsu, "00")
                     ipsu = 1
                 ElseIf Len(presCD) = 4 Then
-                    mceR.ysCode = Left(mceR.ysCode, 4) & CStr(ipsu)
+                    mceR.ysCode = Microsoft.VisualBasic.Left(mceR.ysCode, 4) & CStr(ipsu)
                     ipsu = 1
                 End If
             End If
@@ -317,7 +317,7 @@ Partial Public Class frmOtherType10
                 Dim chamgo As String = GetStr(Trim(tmpROW("ordername") & ""), 0)
                 Dim coding1 = Trim(tmpROW("BundCD1") & "")
                 Dim coding2 = Trim(tmpROW("BundCD2") & "")
-                Dim Gubun = Left(Trim(tmpROW("BundGubun") & ""), 2)
+                Dim Gubun = Microsoft.VisualBasic.Left(Trim(tmpROW("BundGubun") & ""), 2)
 
                 cnt = cnt + 1
 

@@ -141,7 +141,7 @@ Partial Public Class frmOtherType10
         bsBase_rec.Station = Dong
         bsBase_rec.Dup = 0
         bsBase_rec.Ward = ""
-        bsBase_rec.stationName = Left(Dong, 1) & "병동"
+        bsBase_rec.stationName = Microsoft.VisualBasic.Left(Dong, 1) & "병동"
         If Trim(dongName) <> "" Then bsBase_rec.stationName = dongName
         bsBase_rec.wardName = ""
         bsBase_rec.Etc1 = ""
@@ -196,11 +196,11 @@ Partial Public Class frmOtherType10
             bs_rec.Initialize()
             ' The ward comes from the first character of the room name, so "305" becomes "300". A
             ' non-digit first character gives Val 0, so the ward is "000".
-            bs_rec.Dong = Val(Left(sSilMyung, 1)) & "00"
+            bs_rec.Dong = Val(Microsoft.VisualBasic.Left(sSilMyung, 1)) & "00"
             ' A bsbase row is added only when the ward differs from the previous row. This relies
             ' on the bs_name ordering keeping each ward's rooms adjacent.
             If Trim(sDong) <> Trim(bs_rec.Dong) Then
-                sDongName = Left(bs_rec.Dong, 1) & "병동"
+                sDongName = Microsoft.VisualBasic.Left(bs_rec.Dong, 1) & "병동"
                 Call bsBaseAdd(bs_rec.Dong, sDongName)
                 sDong = bs_rec.Dong
             End If

@@ -1,3 +1,4 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmOtherType10
     Inherits DevComponents.DotNetBar.OfficeForm
 
