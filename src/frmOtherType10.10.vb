@@ -313,7 +313,7 @@ Partial Public Class frmOtherType10
                 If selR.hosGubun = "2" And Microsoft.VisualBasic.Left(msR.Ym, 6) >= "200801" And Trim(selR.Weibgu) <> "2" And selR.onlyJinryo = False Then
                     '요양병원 : 장기요양DRG 자료, 세부인정 자료 구축
 
-                    If Trim(msR.Ym) <= "201911" Then
+                    If Trim(msR.Ym) < "201911" Then
                         LDRGListConv(msCon, selR.Saup, msR.Ym)
                     Else
                         LDRGListConv090(msCon, selR.Saup, msR.Ym)

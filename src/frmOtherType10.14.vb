@@ -296,7 +296,7 @@ Partial Public Class frmOtherType10
         mDRG.C6_b1 = Num("c_6b1")
         mDRG.C6_b2 = Txt("c_6b2")
         mDRG.C7_a = Num("c_7a")
-        mDRG.C7_b1 = sosuCalculate(Txt("c_7b1"), 1)
+        mDRG.C7_b1 = Num("c_7b1")
         mDRG.C7_b2 = Txt("c_7b2")
         mDRG.C7_c = Num("c_7c")
         mDRG.C7_d1 = Num("c_7d1")
@@ -316,12 +316,12 @@ Partial Public Class frmOtherType10
         mDRG.F1_a1_b1 = Num("f_1a1b1")
         mDRG.F1_a1_b2 = Num("f_1a1b2")
         mDRG.F1_a2_a = Txt("f_1a2a")
-        mDRG.F1_a2_b1 = sosuCalculate(Txt("f_1a2b1"), 1)
+        mDRG.F1_a2_b1 = Num("f_1a2b1")
         mDRG.F1_a2_b2 = Txt("f_1a2b2")
         For i = 1 To 8 : mDRG.F2(i) = Num("f_2" & Sub1(i)) : Next
 
         For i = 1 To 7 : mDRG.G1(i) = Num("g_1" & Sub1(i)) : Next
-        mDRG.G1_a1 = sosuCalculate(Txt("g_1a1"), 1)
+        mDRG.G1_a1 = Num("g_1a1")
         mDRG.G1_a2 = Num("g_1a2")
         mDRG.G2_a = Num("g_2a")
         mDRG.G2_b1 = Num("g_2b1")
@@ -334,11 +334,11 @@ Partial Public Class frmOtherType10
 
         mDRG.H1 = Num("h_1")
         mDRG.H21_a = Num("h_21a")
-        mDRG.H21_b1 = sosuCalculate(Txt("h_21b1"), 1)
+        mDRG.H21_b1 = Num("h_21b1")
         mDRG.H21_b2 = Txt("h_21b2")
         mDRG.H22 = Num("h_22")
         mDRG.H23_a = Num("h_23a")
-        mDRG.H23_b1 = sosuCalculate(Txt("h_23b1"), 1)
+        mDRG.H23_b1 = Num("h_23b1")
         mDRG.H23_b2 = Txt("h_23b2")
         mDRG.H3_a = Num("h_3a")
         mDRG.H3_b = Num("h_3b")
@@ -365,14 +365,13 @@ Partial Public Class frmOtherType10
         mDRG.J4 = Num("j_4")
 
         For i = 1 To 12 : mDRG.K1(i) = Num("k_1" & Sub1(i)) : Next
-        mDRG.K1_e1 = sosuCalculate(Txt("k_1e1"), 1)
+        mDRG.K1_e1 = Num("k_1e1")
         mDRG.K1_e2 = Num("k_1e2")
         mDRG.K1_j1 = Num("k_1j1")
         mDRG.K1_j2 = Num("k_1j2")
         mDRG.K2 = Num("k_2")
 
         mDRG.Tester = Txt("jk_name")
-        mDRG.doctorName = doctorNameSeek(mDRG.Jinchal, mDRG.Startymd, "")
 
         mDRG.Etc1 = "0"
         mDRG.Etc2 = mDRG.Fibymd
