@@ -292,11 +292,11 @@ Public Class Screen10Tests
 
     ' A stay of chart 10900001 admitted 2109-03-01 by doctor K1001 to room 901, discharged
     ' 2109-03-10, with one period in mdh_ipchung.
-    Private Sub Stay(Optional adrg As String = "1")
+    Private Sub Stay(Optional adrg As String = "1", Optional inDay As String = "21090301", Optional outDay As String = "21090310")
         Source("mdh_ipwon", "ip_chno1 INT, ip_chno2 INT, ip_inday, ip_chnoseq INT, ip_gubun, ip_adrggub, ip_maingwa, ip_intimes, ip_outday, ip_outtimes, ip_hosil, ip_pathdo, ip_pathip, ip_bigo",
-               "10, 900001, '21090301', 1, '0', '" & adrg & "', 'K1001', '09:30', '2109-03-10', '11:00', '901', '1', '2', '입원 메모'")
+               "10, 900001, '" & inDay & "', 1, '0', '" & adrg & "', 'K1001', '09:30', '" & Format(Val(outDay), "0000-00-00") & "', '11:00', '901', '1', '2', '입원 메모'")
         Source("mdh_ipchung", "ipc_chno1 INT, ipc_chno2 INT, ipc_chnoseq INT, ipc_lincnt INT, ipc_chym, ipc_instart, ipc_inend, ipc_tnstart, ipc_tnend, ipc_chweek, ipc_bon",
-               "10, 900001, 1, 1, '210903', '21090301', '21090310', '', '', '', '1000'")
+               "10, 900001, 1, 1, '', '" & inDay & "', '" & outDay & "', '', '', '', '1000'")
     End Sub
 
     Private Shared Sub DeleteStay()
@@ -466,6 +466,32 @@ Public Class Screen10Tests
             Assert.Equal(100, main.barMain.Value)
         Finally
             DeleteTreatments("210903")
+        End Try
+    End Sub
+
+    ' Before 201911 the older sheet, mdh_pyung, gives a row without a version.
+    <Fact>
+    Public Sub Assessments_before_201911_take_the_older_sheet()
+        Stay("1", "20191001", "20191020")
+        Dim sheet = "chyymm, chartno1 INT, chartno2 INT, insurangb, a_1, a_3, a_4, a_5, a_6, a_7, a_8, a_9a, a_9b, b_1, b_2, c_1, c_2, c_3, c_4, " & Items("c_5", 14) &
+                    ", c_6a, c_6b1, c_6b2, " & String.Join(", ", Enumerable.Range(1, 11).Select(Function(i) "d_" & i)) & ", d_12a, d_12b, d_12c, e_1, e_2, " & Items("e_3", 8) & ", " &
+                    Items("f_1", 21) & ", f_1v1, f_1v, f_1a1a, f_1a1b1, f_1a1b2, f_1a2a, f_1a2b1, f_1a2b2, " & Items("f_2", 8) & ", " & Items("g_1", 5) & ", " & Items("g_2", 3) &
+                    ", g_3a, g_3b, g_4, h_1, h_21a, h_21b1, h_21b2, h_22, h_3a, h_3b, h_4a, h_4b, " & Items("i_1", 4, "1") & ", " & Items("i_1", 4, "2") & ", i_2a, i_2b, i_3, " &
+                    Items("i_4", 5) & ", i_4b1, i_4b2, " & Items("i_5", 7) & ", i_5d1, i_5d2, i_5e1, i_5e2, j_1, " & Items("k_1", 12) & ", jk_name"
+        Source("mdh_pyung", String.Join(", ", sheet.Split(","c).Select(Function(c) If(c.Trim().Contains(" "), c, c.Trim() & " VARCHAR(8) DEFAULT '0'"))))
+        Exec("INSERT INTO mdh_pyung (chyymm, chartno1, chartno2, insurangb, a_1, a_3, a_4, a_5, a_6, a_9a, d_12a, f_1v1, jk_name) " &
+             "VALUES ('201910', 10, 900001, '0', '일공입원', '20191001', '20191001', '2', '20191002', '125', '4', '1', '박평가')", "kcomdb1")
+        Try
+            Doctors()
+            Assert.Equal({"입퇴원변환이 완료되었습니다.!!!"}, Click(screen.cmdConv7))
+            Period(#10/1/2019#, #10/31/2019#)
+            Assert.Equal({"환자평가표 변환 작업이 완료되었습니다.!!"}, Click(screen.cmdLDRG))
+            Assert.Equal({"0||10900001|04|20191001|20191001|일공입원|2|20191002|125|4|1|박평가"},
+                         Rows("SELECT ldl_index, ldl_version, ldl_chart, ldl_yuhyung, ldl_ibymd, ldl_startymd, ldl_suname, ldl_gubun, ldl_ymd, ldl_bphigh, ldl_d12_a, ldl_f1_v, ldl_tester FROM ltcdrglist WHERE ldl_chart LIKE '109%'"))
+        Finally
+            My_EXECUTE(myCon, "DELETE FROM ltcdrglist WHERE ldl_chart LIKE '109%'", "milavia")
+            DeleteStay()
+            DeleteDoctors()
         End Try
     End Sub
 
