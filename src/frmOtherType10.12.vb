@@ -535,7 +535,6 @@ Partial Public Class frmOtherType10
             If jyR.Ilto = 0 Then jyR.Ilto = 1
             If jyR.Haesu = 0 Then jyR.Haesu = 1
             If jyR.Chongto = 0 Then jyR.Chongto = 1
-            jyR.Htoyak = jyR.Ilto
             If Uses <> "" Then jyR.Yongbup = "13" & Uses
             jyR.Simya = "0"
             jyR.Gyobu = Gyobu
