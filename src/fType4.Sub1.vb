@@ -135,14 +135,14 @@ Partial Public Class frmOtherType4
                     ' After the step above, Sutakgu is either empty or two digits, so this holds
                     ' only for a set value; it also forces sjIScode to "1" for every jk row of
                     ' this item.
-                    If Left(.hmCode, 2) = "09" And Trim(.Sutakgu) >= "01" Then     'svc제공유형
+                    If Microsoft.VisualBasic.Left(.hmCode, 2) = "09" And Trim(.Sutakgu) >= "01" Then     'svc제공유형
                         .Yoyangno = dpYoyangkihoSeek("01", .Sutakgu)                   '수탁기관(장기요양기관기호)
                         .Ilto = 1.1
                         sjIScode = "1"
 
                     End If
 
-                    If Left(.hmCode, 2) = "04" Then     'svc제공유형
+                    If Microsoft.VisualBasic.Left(.hmCode, 2) = "04" Then     'svc제공유형
                         Select Case UCase(KOutCode)
                             ' Each remapped code still starts with "04", so the buCode chosen
                             ' below is unchanged.
@@ -157,7 +157,7 @@ Partial Public Class frmOtherType4
                     End If
 
                     ' Prefixes not listed keep the buCode set by Initialize.
-                    Select Case Left(.hmCode, 2)
+                    Select Case Microsoft.VisualBasic.Left(.hmCode, 2)
 
                         Case "03" : .buCode = "01"     '장기요양보험청구서(재가)
                         Case "04" : .buCode = "02"     '명세서
@@ -214,14 +214,14 @@ Partial Public Class frmOtherType4
                         Case "1"
                             ogGasan = "3"
                         Case "2"
-                            If Left(.hmCode, 2) = "02" And Mid(.hmCode, 3, 2) = "91" Then
+                            If Microsoft.VisualBasic.Left(.hmCode, 2) = "02" And Mid(.hmCode, 3, 2) = "91" Then
                                 ogGasan = "3"
                             Else
                                 ogGasan = "4"
                             End If
                     End Select
 
-                    If (Trim(Left(.hmCode, 2)) = "03" Or Trim(Left(.hmCode, 2)) = "04") And Trim(.Yakgu) = "3" Then      '약가를 보완관리에서 찾아서 처방전 DB 수가/규격 수정 2021-02-08
+                    If (Trim(Microsoft.VisualBasic.Left(.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(.hmCode, 2)) = "04") And Trim(.Yakgu) = "3" Then      '약가를 보완관리에서 찾아서 처방전 DB 수가/규격 수정 2021-02-08
                         Call yakgaSeekFromYs(yakCode, .Bunryu, .Sungbun, .gmCode)
                     End If
 
@@ -348,7 +348,7 @@ Partial Public Class frmOtherType4
                                 .AgeDanwi = ""
                                 .Tejang = 0
 
-                                If (Trim(Left(YS.hmCode, 2)) = "03" Or Trim(Left(YS.hmCode, 2)) = "04") And Trim(YS.Yakgu) = "3" Then      '약가를 보완관리에서 찾아서 처방전 DB 수가/규격 수정 2021-02-08
+                                If (Trim(Microsoft.VisualBasic.Left(YS.hmCode, 2)) = "03" Or Trim(Microsoft.VisualBasic.Left(YS.hmCode, 2)) = "04") And Trim(YS.Yakgu) = "3" Then      '약가를 보완관리에서 찾아서 처방전 DB 수가/규격 수정 2021-02-08
                                     ' Fills Tejang and BoKDanga for prescription and statement
                                     ' items of type '3'.
                                     Call yakgaSeekFromJk(.yCode, .Ymd, .Tejang, "", "", "", .BoKDanga)

@@ -89,8 +89,8 @@ Partial Public Class frmOtherType4
             MsgBox("시작일자가 종료일자 보다 큽니다.!!", MsgBoxStyle.Information, "새 벽 정 보 (주)")
             Exit Sub
         End If
-        If MSSQLConnection2(MSSQLConn, selR.Server, "brWonmu", selR.ID, selR.Password) = False Then Exit Sub
-        If MSSQLConnection2(MSSQLConn2, selR.Server, "brocs", selR.ID, selR.Password) = False Then
+        If SQLConnection(MSSQLConn, selR.Server, "brWonmu", selR.ID, selR.Password) = False Then Exit Sub
+        If SQLConnection(MSSQLConn2, selR.Server, "brocs", selR.ID, selR.Password) = False Then
             Exit Sub
         End If
         TableExist(myCon, "", WSREC.DBDir, "it", True)

@@ -95,7 +95,7 @@ Partial Public Class frmOtherType4
         docMeonheoSeek(jrR.Jinchal, jrR.Ymd, jrR.Etc10, jrR.Etc11)
         ' Only the first three characters are read, and Val stops at the first non-digit, so a
         ' result beginning "7 y" gives 7.
-        jrR.Age = Val(Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3))
+        jrR.Age = Val(Microsoft.VisualBasic.Left(AgeCalculate(jrR.Ymd, jrR.birthDay), 3))
 
         jrR.encType = WSREC.Setup237
         ' When an existing row is found, its key is kept. When it is 0, the key is read again
@@ -185,7 +185,7 @@ Partial Public Class frmOtherType4
             ' An empty end date means the stay is still open; the end is built from the start's
             ' yyyymm plus the day part NalsuGaesan2 returns for that year and month.
             If Trim(Endymd) = "" Then    '//재원중
-                Endymd = Left(Startymd, 6) & NalsuGaesan2(Val(Left(Startymd, 4)), Val(Mid(Startymd, 5, 2)))
+                Endymd = Microsoft.VisualBasic.Left(Startymd, 6) & NalsuGaesan2(Val(Microsoft.VisualBasic.Left(Startymd, 4)), Val(Mid(Startymd, 5, 2)))
             End If
             ichStartYmdSeek = Startymd
         End If
@@ -398,7 +398,7 @@ Partial Public Class frmOtherType4
                 ' no "^". For example, "ABC^xyz" gives "ABC".
                 sPos = InStr(Disease, "^")
                 If sPos = 0 Then sPos = InStr(Disease, "_")
-                If sPos > 0 Then .skCode = Left(Disease, sPos - 1) Else .skCode = Disease
+                If sPos > 0 Then .skCode = Microsoft.VisualBasic.Left(Disease, sPos - 1) Else .skCode = Disease
                 .Symd = .Ymd
 
                 .Kwamok = jrR.Kwamok

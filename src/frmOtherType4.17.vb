@@ -183,7 +183,7 @@ Partial Public Class frmOtherType4
             Exit Function
         End If
 
-        DllReflection("cspCalculate.dll", "clsCalculate")
+        DllReflection("pelnodexCalculate.dll", "clsCalculate")
         ibwonStartEMR = True
         mQty = DataTable.Rows.Count : mCnt = 0
 
@@ -260,7 +260,7 @@ Partial Public Class frmOtherType4
                 & " 자료 변환중..."
 
             If ldrgConv = False Then
-                ibwonJyConvEMR(msCon, ocsCon, msR, brainJR, jrR, oHanbang, False)
+                ibwonJyConvEMR(msCon, ocsCon, msR, brainJR, jrR, iClass, oHanbang)
                 If oHanbang = False And iClass > 0 Then kbConv(msCon, msR, brainJR, jrR, iClass)
             End If
 

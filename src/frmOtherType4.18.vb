@@ -498,7 +498,7 @@ Partial Public Class frmOtherType4
             jyMaxil = 0
             wereJyConv(msCon, msR, bjR, jrR, jyDup, jyMaxil, oHanbang)
             If Not oHanbang Then
-                kbConv(msCon, msR, bjR, jrR, jyDup)
+                kbConv(msCon, msR, bjR, jrR, jyMaxil)
             End If
 
             With motherForm.barSub

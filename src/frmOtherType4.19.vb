@@ -370,7 +370,7 @@ Partial Public Class frmOtherType4
             MsgBox("시작일자가 종료일자 보다 큽니다.!!", MsgBoxStyle.Information, "새 솔 정 보 (주)")
             Exit Sub
         End If
-        If modCommon.MSSQLConnection2(ocsCon, selR.Server, "brocs", selR.ID, selR.Password) = False Then Exit Sub
+        If SQLConnection(ocsCon, selR.Server, "brocs", selR.ID, selR.Password) = False Then Exit Sub
 
         modCommon.TableExist(myCon, "", WSREC.DBDir, "ns", True)
         modCommon.TableExist(myCon, "", WSREC.DBDir, "nslogs", True)

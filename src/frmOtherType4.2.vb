@@ -201,7 +201,7 @@ Partial Public Class frmOtherType4
         selectRecordSetting()
         ' If the connection fails, the handler exits before the tab is disabled, so nothing needs
         ' to be restored.
-        If MSSQLConnection2(msCon, selR.Server, "brwonmu", selR.ID, selR.Password) = False Then
+        If SQLConnection(msCon, selR.Server, "brwonmu", selR.ID, selR.Password) = False Then
             Exit Sub
         End If
 
@@ -246,12 +246,13 @@ Partial Public Class frmOtherType4
                 Call TableExist(myCon, "", WSREC.DBDir, "hmc", True)
                 Call TableExist(myCon, "", WSREC.DBDir, "hmcc", True)
                 Call TableExist(myCon, "", WSREC.DBDir, "hmce", True)
+                Call TableExist(myCon, "", WSREC.DBDir, "groupbase", True)
 
                 mcConv(msCon)
 
                 ' The lab and x-ray bundles come from a second database, "brocs", so they need a
                 ' separate connection.
-                If MSSQLConnection2(subCon, selR.Server, "brocs", selR.ID, selR.Password) = False Then
+                If SQLConnection(subCon, selR.Server, "brocs", selR.ID, selR.Password) = False Then
                     subCon = Nothing
                     ' Exit Sub skips the shared cleanup at the end, so this path must re-enable
                     ' the tab and close msCon itself.

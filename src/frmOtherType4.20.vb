@@ -383,8 +383,8 @@ skipProg1:
             Exit Sub
         End If
 
-        If MSSQLConnection2(myC1, selR.Server, "brWonmu", selR.ID, selR.Password) = False Then Exit Sub
-        If MSSQLConnection2(myC2, selR.Server, "brocs", selR.ID, selR.Password) = False Then Exit Sub
+        If SQLConnection(myC1, selR.Server, "brWonmu", selR.ID, selR.Password) = False Then Exit Sub
+        If SQLConnection(myC2, selR.Server, "brocs", selR.ID, selR.Password) = False Then Exit Sub
 
 
         ' 환자목록/수가종료코드

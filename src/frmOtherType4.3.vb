@@ -318,7 +318,7 @@ Partial Public Class frmOtherType4
         ' its last 8 characters.
         If stNum > 8 Then
             If Mid(bChart, 3, 1) = "-" Then
-                outChar = Left(bChart, 2) + Format(Val(Right(bChart, 6)), "000000")
+                outChar = Microsoft.VisualBasic.Left(bChart, 2) + Format(Val(Microsoft.VisualBasic.Right(bChart, 6)), "000000")
             Else
                 outChar = Mid(bChart, stNum - 8 + 1, 8)
             End If
