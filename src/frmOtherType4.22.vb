@@ -37,10 +37,10 @@ Partial Public Class frmOtherType4
             newjyR.Myung = ijR.ysMyung
             newjyR.mcCode = newjyR.ysCode
         Else
-            wysR = ysReadFromCode(clsCalculate, newjyR.ysCode, jrR, oHanbang)
+            wysR = ysRead(clsCalculate, newjyR.ysCode, jrR, oHanbang)
             If Trim(wysR.hCode) = "" Then
                 newjyR.ysCode = brainYscodeSeek(newjyR.ysCode)
-                wysR = ysReadFromCode(clsCalculate, newjyR.ysCode, jrR, oHanbang)
+                wysR = ysRead(clsCalculate, newjyR.ysCode, jrR, oHanbang)
             End If
             newjyR.Myung = wysR.korMyung
             newjyR.hCode = wysR.hCode
@@ -49,7 +49,8 @@ Partial Public Class frmOtherType4
             newjyR.Yakgu = wysR.Yakgu
             newjyR.Wecode = wysR.Yewe
         End If
-        ' No ward code of its own: inpatient lines are "*", outpatient lines stay in-house ("").
+        ' A line without an exception code of its own: inpatient "*", outpatient "" (kbConv gives
+        ' the outpatient drugs their prescription number).
         If Trim(newjyR.Wecode) = "" Or Trim(newjyR.Wecode) = "00" Then
             newjyR.Wecode = IIf(Trim(jrR.Weibgu) = "1", "*", "")
         End If
@@ -86,7 +87,8 @@ Partial Public Class frmOtherType4
         jyR(nextSlot) = newjyR
     End Sub
 
-    Private Function ysReadFromCode(ByVal clsCalculate As Object, ByVal ysCode As String, ByVal jrR As jrRecord, ByVal oHanbang As Boolean) As wysRecord
+    ''' <summary>The ys (hanbang: hys) code with its price row in force on the visit day, through clsCalculate.</summary>
+    Private Function ysRead(ByVal clsCalculate As Object, ByVal ysCode As String, ByVal jrR As jrRecord, ByVal oHanbang As Boolean) As wysRecord
         If oHanbang Then
             Return clsCalculate.ysReadFromCodeH(ysCode, jrR.Ymd, jrR.Yuhyung, "")
         End If
@@ -96,8 +98,8 @@ Partial Public Class frmOtherType4
     ''' <summary>
     ''' Converts one inpatient day's order lines of widam (brwonmu) into jy. The day's lines are
     ''' removed first, so a rerun replaces them; a discharge dispensing fee comes first when the
-    ''' stay has discharge days. Dup counts the stored lines and Maxil returns the longest day
-    ''' count (0 when the day has no lines).
+    ''' stay has discharge days. Dup counts the stored lines and Maxil returns the longest days of
+    ''' a drug line (hCode 03, 04), which kbConv stores; 0 when there is none.
     ''' </summary>
     Private Function ibwonJyConv(ByVal msCon As SqlConnection, ByVal msR As monthSelectRecord, ByVal bjR As brainJinryoRecord, ByVal jrR As jrRecord,
                                  ByRef Dup As Integer, ByRef Maxil As Integer, Optional ByVal oHanbang As Boolean = False) As Boolean
@@ -106,28 +108,32 @@ Partial Public Class frmOtherType4
         If jrR.teChongto > 0 Then
             tewonTalmeroInsert(msR, jrR, Dup)
         End If
-        Return damJyConv(msCon, msR, bjR, jrR, tblR.idamTbl, "idam", Dup, Maxil, oHanbang)
+        Return damJyConv(msCon, msR, bjR, jrR, tblR.idamTbl, "idam", bjR.Ibymd, Dup, Maxil, oHanbang)
     End Function
 
     ''' <summary>
     ''' Converts one outpatient visit's order lines of wodam (brwonmu) into jy, replacing the
-    ''' visit's earlier lines. Dup counts the stored lines and Maxil returns the longest day count.
+    ''' visit's earlier lines. Dup counts the stored lines and Maxil returns the longest days of a
+    ''' drug line, as ibwonJyConv.
     ''' </summary>
     Private Function wereJyConv(ByVal msCon As SqlConnection, ByVal msR As monthSelectRecord, ByVal bjR As brainJinryoRecord, ByVal jrR As jrRecord,
                                 ByRef Dup As Integer, ByRef Maxil As Integer, Optional ByVal oHanbang As Boolean = False) As Boolean
         Dup = 0
         Maxil = 0
         jyDateDelete(msR.jinryoDbName, msR.jyTable, jrR)
-        Return damJyConv(msCon, msR, bjR, jrR, tblR.odamTbl, "odam", Dup, Maxil, oHanbang)
+        Return damJyConv(msCon, msR, bjR, jrR, tblR.odamTbl, "odam", "", Dup, Maxil, oHanbang)
     End Function
 
     ''' <summary>
-    ''' Reads the order lines of one patient, date and doctor from a brain order table (columns
-    ''' named prefix_...), sets them up through jyRecordSetting (bundles, Gubun 3-5, through their
-    ''' mce components) and stores them numbered after Dup. Returns False when there are none.
+    ''' Reads the order lines of one visit (patient, admission date for inpatients, date, part,
+    ''' doctor) from a brain order table laid out as screen 3's (columns prefix_cham, _in_date,
+    ''' _date, _tprt, _dctr, _cnt, _gubun, _code, _dosage, _times, _day, _bigub, _usag, _remark),
+    ''' sets them up through jyRecordSetting (bundles, Gubun 3-5, through their mce components) and
+    ''' stores them numbered after Dup. Returns False when there are none.
     ''' </summary>
     Private Function damJyConv(ByVal msCon As SqlConnection, ByVal msR As monthSelectRecord, ByVal bjR As brainJinryoRecord, ByVal jrR As jrRecord,
-                               ByVal damTbl As String, ByVal prefix As String, ByRef Dup As Integer, ByRef Maxil As Integer, ByVal oHanbang As Boolean) As Boolean
+                               ByVal damTbl As String, ByVal prefix As String, ByVal inDate As String,
+                               ByRef Dup As Integer, ByRef Maxil As Integer, ByVal oHanbang As Boolean) As Boolean
         Dim dt As DataTable
         Dim sqlstr As String
         Dim jyR() As jyRecord = Nothing
@@ -138,8 +144,10 @@ Partial Public Class frmOtherType4
         sqlstr += vbLf & " WHERE " & prefix & "_cham = @p0 "
         sqlstr += vbLf & " AND " & prefix & "_date = @p1 "
         sqlstr += vbLf & " AND " & prefix & "_dctr = @p2 "
+        sqlstr += vbLf & " AND " & prefix & "_tprt = @p3 "
+        If inDate <> "" Then sqlstr += vbLf & " AND " & prefix & "_in_date = @p4 "
         sqlstr += vbLf & " ORDER BY " & prefix & "_cnt ASC "
-        dt = msSelect(msCon, sqlstr, bjR.Cham, bjR.Yymmdd, bjR.ID)
+        dt = msSelect(msCon, sqlstr, bjR.Cham, bjR.Yymmdd, bjR.ID, bjR.Part, inDate)
         If dt.Rows.Count < 1 Then
             dt = Nothing
             Return False
@@ -153,11 +161,15 @@ Partial Public Class frmOtherType4
             ijR.nDate = bjR.Yymmdd
             ijR.Dctr = bjR.ID
             ijR.Gubun = Trim(dRow.Item(prefix & "_gubun") & "")
-            ijR.Code = Trim(dRow.Item(prefix & "_momm") & "")
+            ijR.Code = Trim(dRow.Item(prefix & "_code") & "")
             ijR.Dosaage = Val(dRow.Item(prefix & "_dosage") & "")
             ijR.Times = Val(dRow.Item(prefix & "_times") & "")
             ijR.Day = Val(dRow.Item(prefix & "_day") & "")
-            ijR.Bigub = Trim(dRow.Item(prefix & "_bigub") & "")
+            ' The pay class as the bundle conversions store it: bigub 1 => 2, 2 => 3.
+            Select Case Trim(dRow.Item(prefix & "_bigub") & "")
+                Case "1" : ijR.Bigub = "2"
+                Case "2" : ijR.Bigub = "3"
+            End Select
             ijR.Usag = Trim(dRow.Item(prefix & "_usag") & "")
             ijR.Remark = Trim(dRow.Item(prefix & "_remark") & "")
             Select Case ijR.Gubun
@@ -174,7 +186,7 @@ Partial Public Class frmOtherType4
             Dup = Dup + 1
             jyR(i).Dup = Dup
             jyR(i).mIlto = Dup
-            If jyR(i).Chongto > Maxil Then Maxil = jyR(i).Chongto
+            If (Trim(jyR(i).hCode) = "03" Or Trim(jyR(i).hCode) = "04") And jyR(i).Chongto > Maxil Then Maxil = jyR(i).Chongto
             If Not oHanbang Then
                 jyTableInsert(msR.jinryoDbName, msR.jyTable, jyR(i))
             Else

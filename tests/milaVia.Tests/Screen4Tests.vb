@@ -82,15 +82,17 @@ Public Class Screen4Source
         Table(W, "wijub", ijub, ibwon)
         Table(W, "wichb", "ichb_cham ichb_in_date ichb_tprt ichb_hy_gubun ichb_ref1", {"4901", "20240301", "0", "1", "입원 경과 양호"})
         Table(W, "widis", "idis_cham idis_in_date idis_s_date idis_e_date idis_cnt idis_dism", {"4901", "20240301", "20240301", "", "1", "J189^폐렴"})
-        Const dam As String = "_cham _date _dctr _cnt _gubun _momm _dosage _times _day _bigub _usag _remark"
-        Table(W, "widam", dam.Replace("_", "idam_"), {"4901", "20240301", "1", "1", "1", "123", "1", "3", "3", "", "1", ""},
-              {"4901", "20240301", "1", "2", "3", "SET1", "1", "1", "1", "", "", ""}, {"4901", "20240301", "1", "3", "8", "", "", "", "", "", "", "2시간마다 관찰"})
+        ' The order lines, laid out as screen 3's aspidam/aspodam (the inpatient ones also by admission date).
+        Const dam As String = "_cham _date _tprt _dctr _cnt _gubun _code _dosage _times _day _bigub _usag _remark"
+        Table(W, "widam", dam.Replace("_", "idam_") & " idam_in_date", {"4901", "20240301", "0", "1", "1", "1", "123", "1", "3", "3", "", "1", "", "20240301"},
+              {"4901", "20240301", "0", "1", "2", "3", "SET1", "1", "1", "1", "", "", "", "20240301"},
+              {"4901", "20240301", "0", "1", "3", "8", "", "", "", "", "", "", "2시간마다 관찰", "20240301"})
         Table(W, "wcbang", "cbang_cham cbang_date cbang_dctr cbang_inout_gubun cbang_no cbang_validay", {"4901", "20240301", "1", "0", "7", "3"}, {"4902", "20240305", "1", "1", "8", "3"})
         Table(W, "wojub", "ojub_cham ojub_date ojub_dctr ojub_orgm ojub_jeung ojub_dae ojub_tprt ojub_Bohoja ojub_chojae ojub_Juya ojub_time ojub_exce ojub_Mcode ojub_Preg",
               {"4902", "20240305", "1", "1234567", "22222222222", "0", "0", "", "2", "0", "1000", "0", "", ""})
         Table(W, "wochb", "ochb_cham ochb_yymm ochb_tprt ochb_hy_gubun ochb_ref1", {"4902", "20240305", "0", "1", "외래 메모"})
         Table(W, "wodis", "odis_cham odis_date odis_dctr odis_cnt odis_dism", {"4902", "20240305", "1", "1", "J00^감기"})
-        Table(W, "wodam", dam.Replace("_", "odam_"), {"4902", "20240305", "1", "1", "1", "123", "1", "3", "3", "", "1", ""})
+        Table(W, "wodam", dam.Replace("_", "odam_"), {"4902", "20240305", "0", "1", "1", "1", "123", "1", "3", "3", "", "1", ""})
         Table(W, "wself", "self_cham self_in_date self_s_date self_e_date self_cnt self_name self_dosage self_times self_usag", {"4901", "20240301", "20240301", "20240310", "1", "지참 혈압약", "1", "1", "아침"})
         Table(W, "wmomm", "momm_key momm_momn momm_hang momm_mok momm_hy_gubun momm_suor_key:0 momm_connect momm_i_ii_gubun momm_dism momm_usag momm_e_date",
               {"123", "M123", "3", "1", "1"}, {"124", "M124", "1", "1", "0"}, {"H01", "MH01", "4", "1", "2"})
@@ -99,7 +101,7 @@ Public Class Screen4Source
         Table(W, "wdanb", "danb_momn danb_date danb_danga danb_point", {"M123", "20200101", "100", "50"}, {"M124", "20200101", "2000", "1000"}, {"MH01", "20200101", "3000", "3000"})
         Table(W, "wdanj", "danj_momn danj_date danj_danga danj_point")
         Table(W, "wdani", "dani_momn dani_date dani_danga dani_point dani_h_danga")
-        Table(W, "wsuor", "suor_key suor_group suor_id suor_name", {"7", "L", "11359999", "검사센터"}, {"120", "T", "12500001", "위탁병원"}, {"3", "X", "", "기타"})
+        Table(W, "wsuor", "suor_key suor_group suor_id suor_name", {"7", "L", "11359999", "검사센터"}, {"12", "T", "12500001", "위탁병원"}, {"3", "X", "", "기타"})
         Table(W, "wusag", "usag_key usag_io_gubun usag_connect usag_name", {"1", "1", "", "1일3회"}, {"2", "2", "", "입원 1일2회"}, {"3", "3", "KK020", "주사"}, {"9", "9", "", "없음"})
         Table(W, "wdemen", "demen_cham demen_date demen_gubun demen_result demen_user demen_mdt",
               {"4901", "20240310", "1", "24", "간호사", "20240310"}, {"4901", "20240310", "2", "0.5", "간호사", "20240310"}, {"4901", "20240311", "7", "1", "", ""})
@@ -131,11 +133,17 @@ Public Class Screen4Source
 End Class
 
 Public Class Screen4Tests
-    Implements IClassFixture(Of Screen4Source)
+    Implements IClassFixture(Of Screen4Source), IDisposable
+
+    Private main As frmOtherConversion
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If main IsNot Nothing Then main.Close() : main.Dispose()
+    End Sub
 
     ''' <summary>The screen as the main window's subFormLoad opens it.</summary>
     Private Function Open() As frmOtherType4
-        Dim main As New frmOtherConversion
+        main = New frmOtherConversion
         main.Show()
         Dim screen As New frmOtherType4
         screen.TopLevel = False
@@ -160,7 +168,7 @@ Public Class Screen4Tests
         Return Dialogs.Answer(Sub() button.PerformClick())
     End Function
 
-    ''' <summary>The 진료 tab with March 2024 and the given 입원/외래/전체 option.</summary>
+    ''' <summary>The 진료 tab, from symd (1 March 2024 when not given) to 31 March 2024.</summary>
     Private Function OpenJinryo(Optional symd As Date = Nothing) As frmOtherType4
         Dim screen = Open()
         screen.tabConv.SelectedTabIndex = 1
@@ -169,10 +177,10 @@ Public Class Screen4Tests
         Return screen
     End Function
 
-    ''' <summary>What the treatment conversion reads from the target: doctors, patients, stays, fee codes and bundles.</summary>
+    ''' <summary>What the treatment conversion reads from the target: hospital, doctors, patients, stays, fee codes and bundles.</summary>
     Private Sub ConvertMasters(screen As frmOtherType4)
+        screen.tabConv.SelectedTabIndex = 0
         For Each b As Button In {screen.cmdConv1, screen.cmdConv2, screen.cmdConv6, screen.cmdConv7, screen.cmdConv9, screen.cmdConv10}
-            screen.tabConv.SelectedTabIndex = 0
             Click(b)
         Next
         screen.tabConv.SelectedTabIndex = 1
@@ -210,14 +218,13 @@ Public Class Screen4Tests
         Assert.Equal({"1234567|밀라상사|04", "88|기타검진|06"}, Values(Rows("SELECT jh_saupkiho, jh_saupmyung, jh_yuhyung FROM jh ORDER BY jh_saupkiho")))
     End Sub
 
-    ''' <summary>Runs action while a timer answers the open-file dialog (Open, or Cancel) with the name set in it.</summary>
+    ''' <summary>Runs action while a timer closes the open-file dialog (OK, or Cancel); it keeps the name set in it.</summary>
     Private Shared Sub WithFileDialog(action As Action, Optional open As Boolean = True)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       If f.GetType().Name = "DialogForm" Then
-                                           If open Then f.AcceptButton.PerformClick() Else f.CancelButton.PerformClick()
-                                       End If
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(d) d.GetType().Name = "DialogForm").ToList()
+                                       f.DialogResult = If(open, DialogResult.OK, DialogResult.Cancel)
+                                       f.Close()
                                    Next
                                End Sub
             t.Start()
@@ -276,7 +283,7 @@ Public Class Screen4Tests
     Public Sub Commissioned_labs_go_to_dp_by_group()
         Dim screen = Open()
         Assert.Equal({"위탁검사요양기관 변환이 완료되었습니다.!!!"}, Click(screen.cmdConv8))
-        Assert.Equal({"01|07|11359999|검사센터|00", "04|120|12500001|위탁병원|0000000000"},
+        Assert.Equal({"01|07|11359999|검사센터|00", "04|12|12500001|위탁병원|0000000000"},
                      Values(Rows("SELECT dp_gubun, dp_code, dp_yoyangkiho, dp_myung, dp_chamgo FROM dp ORDER BY dp_gubun, dp_code")))
     End Sub
 
@@ -357,7 +364,6 @@ Public Class Screen4Tests
         Dim screen = OpenJinryo()
         ConvertMasters(screen)
         Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(screen.cmdJinryoConv))
-        Dim main = screen.motherForm
         Assert.Equal(100, main.barMain.Value)
         Assert.Equal({"00004901|1|20240301|01|04|1", "00004902|2|20240305|01|04|2"},
                      Values(Rows("SELECT jr_chart, jr_weibgu, jr_ymd, jr_jinchal, jr_yuhyung, jr_chojae FROM jr202403 ORDER BY jr_chart", Screen4Source.Jinryo)))
@@ -406,7 +412,7 @@ Public Class Screen4Tests
         screen.dtpSymd.Value = New Date(2024, 3, 1)
         screen.cmbSaup.Text = ""
         Assert.Equal({"사업자를 선택하세요.!!"}, Click(screen.cmdJinryoConv))
-        Assert.Equal("", screen.motherForm.lblInfoMain.Text)
+        Assert.Equal("", main.lblInfoMain.Text)
     End Sub
 
     <Fact>
