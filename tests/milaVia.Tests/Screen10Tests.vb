@@ -31,7 +31,7 @@ Public Class Screen10Tests
         For Each t In made.Distinct()
             Exec("DROP TABLE IF EXISTS " & t, "kcomdb1")
         Next
-        main.Dispose()
+        Release(main)
     End Sub
 
     Private Shared Sub Exec(sql As String, db As String)

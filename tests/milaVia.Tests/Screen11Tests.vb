@@ -43,7 +43,7 @@ Public Class Screen11Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        main.Dispose()
+        Release(main)
         WSREC = saved
         For Each t In made
             Exec("DROP TABLE IF EXISTS " & t, "kcomdb1")

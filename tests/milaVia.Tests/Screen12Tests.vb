@@ -66,8 +66,7 @@ Public Class Screen12Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        main.Close()
-        main.Dispose()
+        Release(main)
         WSREC.DBDir = saved(0) : WSREC.JinryoDir = saved(1) : WSREC.MisDir = saved(2)
     End Sub
 

@@ -45,7 +45,7 @@ Public Class Screen13Tests
         For Each f In made
             File.Delete(f)
         Next
-        main.Dispose()
+        Release(main)
         WSREC = saved
     End Sub
 

@@ -68,8 +68,7 @@ Public Class Screen14Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        main.Close()
-        main.Dispose()
+        Release(main)
         WSREC = saved
     End Sub
 

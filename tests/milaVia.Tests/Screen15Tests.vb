@@ -33,8 +33,7 @@ Public Class Screen15Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        main.Close()
-        main.Dispose()
+        Release(main)
         RemoveSource()
         My_EXECUTE(myCon, "DROP DATABASE IF EXISTS " & Target, "test")
         WSREC = saved

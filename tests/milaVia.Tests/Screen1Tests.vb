@@ -59,7 +59,7 @@ Public Class Screen1Tests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If screen IsNot Nothing Then screen.Dispose()
-        If main IsNot Nothing Then main.Dispose()
+        If main IsNot Nothing Then Release(main)
         Connect()
         WSREC.DBDir = saved(0) : WSREC.JinryoDir = saved(1) : WSREC.MisDir = saved(2)
         Directory.Delete(dataDir, True)

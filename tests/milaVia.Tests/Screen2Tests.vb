@@ -68,8 +68,7 @@ Public Class Screen2Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        main.Close()
-        main.Dispose()
+        Release(main)
         WSREC.DBDir = saved(0) : WSREC.JinryoDir = saved(1) : WSREC.MisDir = saved(2)
     End Sub
 

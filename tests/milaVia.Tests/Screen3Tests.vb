@@ -30,7 +30,7 @@ Public Class Screen3Tests
         For Each t In made
             Exec("DROP TABLE IF EXISTS " & t, "asp")
         Next
-        main.Dispose()
+        Release(main)
     End Sub
 
     Private Shared Sub Exec(sql As String, db As String)

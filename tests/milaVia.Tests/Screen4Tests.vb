@@ -138,7 +138,7 @@ Public Class Screen4Tests
     Private main As frmOtherConversion
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If main IsNot Nothing Then main.Close() : main.Dispose()
+        If main IsNot Nothing Then Release(main)
     End Sub
 
     ''' <summary>The screen as the main window's subFormLoad opens it.</summary>

@@ -62,8 +62,7 @@ Public Class Screen5Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        main.Close()
-        main.Dispose()
+        Release(main)
         WSREC = saved
     End Sub
 

@@ -85,6 +85,7 @@ Public Class Screen6Tests
             Dim shown = Answer(Sub() screen.cmdConv1.PerformClick())
             Assert.Equal({"병원정보 변환이 완료되었습니다.!!"}, shown)
         End Using
+        Reopen()
         Assert.Equal({"00|003|Y,Y,Y", "00|111|", "00|171|Y",
                       "01|001|69060001", "01|003|육공재단", "01|005|육공재단", "01|006|육공한방병원", "01|007|6906000001", "01|008|02-690-6000",
                       "01|009|02-690-6001", "01|011|06906", "01|012|서울시 육공로 6", "01|013|병원", "01|014|2", "01|015|김원장", "01|016|6906",
@@ -103,6 +104,7 @@ Public Class Screen6Tests
             Assert.Equal(100, main.barSub.Value)
             Assert.True(screen.tabConv.Enabled)
         End Using
+        Reopen()
         ' Part 1 is 04, part 6 is 05 with seven-character codes only, other parts are left out; companies are 07.
         Assert.Equal({"69060011|육공조합|04", "69060015|육공보험|07", "6906012|육공보호|05"},
                      Rows("SELECT jh_saupkiho, jh_saupmyung, jh_yuhyung FROM jh WHERE jh_saupkiho LIKE '6906%' ORDER BY jh_saupkiho"))
@@ -124,6 +126,7 @@ Public Class Screen6Tests
             Assert.Equal("인적사항변환(2/3) => 차트번호:69060022  수진자명:이육공", main.lblInfoSub.Text)
             Assert.Equal(100, main.barSub.Value)
         End Using
+        Reopen()
         ' The full resident number comes from BogamSum.PatReturn when its first seven characters agree;
         ' a chart that is not a number is skipped; a first date of 0 falls back to 19950101.
         Assert.Equal({"69060021|김육공|6906011234567|026906021|서울시 육공로 21|20150307|20240105|69060021|메모 21|kim@6906|010-6906-0021|85",
@@ -146,6 +149,7 @@ Public Class Screen6Tests
             Run("UPDATE BogamDB.custmast SET cm_custname = '최육공2'")
             Answer(Sub() screen.cmdConv11.PerformClick())
         End Using
+        Reopen()
         Assert.Equal({"69060031|최육공2|1"}, Rows("SELECT wj_chart, wj_suname, COUNT(*) FROM wj WHERE wj_chart LIKE '6906%' GROUP BY wj_chart, wj_suname"))
         Assert.Equal({"69060031|1"}, Rows("SELECT bh_chart, COUNT(*) FROM bh WHERE bh_chart LIKE '6906%' GROUP BY bh_chart"))
     End Sub
@@ -159,6 +163,7 @@ Public Class Screen6Tests
             Assert.Equal({"데이터베이스연결을 확인하세요.!!"}, Answer(Sub() screen.cmdConv4.PerformClick()))
             Assert.True(screen.tabConv.Enabled)
         End Using
+        Reopen()
         Assert.Empty(Rows("SELECT jh_saupkiho FROM jh WHERE jh_saupkiho LIKE '6906%'"))
     End Sub
 
@@ -170,6 +175,7 @@ Public Class Screen6Tests
             Assert.Equal({"변환할 인적사항이 없습니다.!!"}, Answer(Sub() screen.cmdConv11.PerformClick()))
             Assert.True(screen.tabConv.Enabled)
         End Using
+        Reopen()
         Assert.Empty(Rows("SELECT jh_saupkiho FROM jh WHERE jh_saupkiho LIKE '6906%'"))
         Assert.Empty(Rows("SELECT wj_chart FROM wj WHERE wj_chart LIKE '6906%'"))
     End Sub

@@ -66,6 +66,7 @@ Public Class Screen7OleDbTests
             Assert.Equal("System.Data.OleDb.OleDbException", ex.GetType().FullName)
             Assert.Equal("Could not find file '" & dataDir & "\환경\공용환경.mdb'.", ex.Message)
         End Using
+        Reopen()
     End Sub
 
 End Class

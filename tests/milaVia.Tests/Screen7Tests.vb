@@ -32,7 +32,7 @@ Public Class Screen7Tests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Cleanup()
-        main.Dispose()
+        Release(main)
         Directory.Delete(dataDir, True)
     End Sub
 

@@ -65,8 +65,7 @@ Public Class Screen8Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        main.Close()
-        main.Dispose()
+        Release(main)
         WSREC = saved
     End Sub
 

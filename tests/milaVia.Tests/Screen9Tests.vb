@@ -112,8 +112,9 @@ Public Class Screen9Tests
             closer.Start()
             Dim shown = Answer(Sub() b.PerformClick())
             If check IsNot Nothing Then check(main)
-            Return shown
+            Click = shown
         End Using
+        Reopen()
     End Function
 
     Private Sub Outpatients(s As frmOtherType9, symd As Date, eymd As Date)

@@ -13,9 +13,41 @@ Public Module TestDb
 
     ''' <summary>Opens the program's connection as its start does, once per test run.</summary>
     Public Sub Connect()
+        If Not handlesPaintFailures Then
+            handlesPaintFailures = True
+            AddHandler Application.ThreadException, AddressOf PaintFailure
+        End If
         If myCon IsNot Nothing AndAlso myCon.State = ConnectionState.Open Then Return
         BasePath = AppDir
         Assert.True(DbConLoad(False), "MariaDB must be running (scripts/services.sh)")
+    End Sub
+
+    ''' <summary>
+    ''' Closes a main window. Closing it releases the program's connection (frmOtherConversion_Disposed),
+    ''' as the program ends there; a test goes on, so the connection is opened again, keeping the
+    ''' databases that the test pointed WSREC at.
+    ''' </summary>
+    Public Sub Release(main As Form)
+        main.Close()
+        main.Dispose()
+        Reopen()
+    End Sub
+
+    ''' <summary>Opens the connection again after a main window released it.</summary>
+    Public Sub Reopen()
+        If myCon IsNot Nothing Then Return
+        Dim kept = WSREC
+        Connect()
+        WSREC = kept
+    End Sub
+
+    Private handlesPaintFailures As Boolean
+
+    ' Under Xvfb, Mono's drawing now and then fails to paint a dialog's file list (GDI+ GenericError).
+    ' Unhandled, such a failure makes Mono close every window, the main window's connection with them;
+    ' it is passed over, and any other error goes on to the test.
+    Private Sub PaintFailure(sender As Object, e As Threading.ThreadExceptionEventArgs)
+        If Not e.Exception.Message.Contains("GDI+") Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(e.Exception).Throw()
     End Sub
 
 End Module
