@@ -583,8 +583,131 @@ Partial Public Class frmOtherType11
 
         Return True
     End Function
+    ''' <summary>
+    ''' The same for a row of mdh_pyungga, the sheet of 20191101 (version "090"), its columns named as
+    ''' in mdh_pyung (a_10a, c_7b1, f_1a2b2); F1 runs f_1a .. f_1z, then f_1aa and f_1ab.
+    ''' </summary>
     Private Sub ltcDRGSave090(dR As DataRow, Saup As String, Ym As String)
+        Dim mDRG As modOtherStructure.ltcDrgListRecord = Nothing
+        Dim i As Integer, Bet As String = ""
+        Dim abc As String = "abcdefghijklmnopqrstuvwxyz"
 
+        mDRG.Initialize()
+        mDRG.Version = "090"
+        mDRG.Saup = Saup
+        mDRG.Chart = kcomChartMake(dR("chartno1"), dR("chartno2"))
+        mDRG.Yuhyung = kcomYuhyungSeek(Trim(dR("insurangb") & ""))
+        mDRG.Ibymd = Trim(dR("a_3") & "")
+        mDRG.Startymd = Trim(dR("a_4") & "")
+        mDRG.Suname = Trim(dR("a_1") & "")
+        If LDRGIbwonSeek(mDRG.Chart, mDRG.Ibymd, mDRG.Yuhyung, mDRG.Startymd, mDRG.Fibymd, mDRG.Jumin, mDRG.Sex, mDRG.Nai, mDRG.Byungsil, mDRG.Jinchal, Bet) = False Then Exit Sub
+
+        mDRG.Gubun = Trim(dR("a_5") & "")
+        mDRG.Ymd = Trim(dR("a_6") & "")
+        mDRG.Stay = Trim(dR("a_7") & "")
+        mDRG.Career = Trim(dR("a_8") & "")
+        mDRG.BPHigh = CInt(Val(Trim(dR("a_9a") & "")))
+        mDRG.BPLow = CInt(Val(Trim(dR("a_9b") & "")))
+        For i = 1 To 4 : mDRG.A10(i) = Val(dR("a_10" & Mid(abc, i, 1)) & "") : Next
+        mDRG.A11 = Val(dR("a_11") & "")
+        mDRG.A12_a = Val(dR("a_12a") & "")
+        For i = 1 To 8 : mDRG.A12_b(i) = Val(dR("a_12b" & i) & "") : Next
+        mDRG.A13 = Val(dR("a_13") & "")
+        For i = 1 To 7 : mDRG.A14(i) = Val(dR("a_14" & Mid(abc, i, 1)) & "") : Next
+        mDRG.B1 = CInt(Val(Trim(dR("b_1") & "")))
+        mDRG.B2 = Trim(dR("b_2") & "")
+        mDRG.C1 = Trim(dR("c_1") & "")
+        mDRG.C2 = Trim(dR("c_2") & "")
+        mDRG.C3 = Trim(dR("c_3") & "")
+        mDRG.C4 = Trim(dR("c_4") & "")
+        For i = 1 To 14 : mDRG.C5(i) = Trim(dR("c_5" & Mid(abc, i, 1)) & "") : Next
+        mDRG.C6_a = Trim(dR("c_6a") & "")
+        mDRG.C6_b1 = Val(dR("c_6b1") & "")
+        mDRG.C6_b2 = Trim(dR("c_6b2") & "")
+        mDRG.C7_a = Val(dR("c_7a") & "")
+        mDRG.C7_b1 = Val(dR("c_7b1") & "")
+        mDRG.C7_b2 = Trim(dR("c_7b2") & "")
+        mDRG.C7_c = Val(dR("c_7c") & "")
+        mDRG.C7_d1 = Val(dR("c_7d1") & "")
+        mDRG.C7_d2 = Trim(dR("c_7d2") & "")
+        For i = 1 To 10 : mDRG.D(i) = Val(dR("d_" & i) & "") : Next
+        mDRG.D11 = Val(dR("d_11") & "")
+        mDRG.E1 = Val(dR("e_1") & "")
+        mDRG.E2 = Val(dR("e_2") & "")
+        For i = 1 To 8 : mDRG.E3(i) = Val(dR("e_3" & Mid(abc, i, 1)) & "") : Next
+        mDRG.E3_g1 = Trim(dR("e_3g1") & "")
+        mDRG.E4 = Val(dR("e_4") & "")
+        For i = 1 To 26 : mDRG.F1(i) = Val(dR("f_1" & Mid(abc, i, 1)) & "") : Next
+        mDRG.F1(27) = Val(dR("f_1aa") & "")
+        mDRG.F1(28) = Val(dR("f_1ab") & "")
+        mDRG.F1_a1_a = Trim(dR("f_1a1a") & "")
+        mDRG.F1_a1_b1 = Val(dR("f_1a1b1") & "")
+        mDRG.F1_a1_b2 = Val(dR("f_1a1b2") & "")
+        mDRG.F1_a2_a = Trim(dR("f_1a2a") & "")
+        mDRG.F1_a2_b1 = Val(dR("f_1a2b1") & "")
+        mDRG.F1_a2_b2 = Trim(dR("f_1a2b2") & "")
+        For i = 1 To 8 : mDRG.F2(i) = Val(dR("f_2" & Mid(abc, i, 1)) & "") : Next
+        For i = 1 To 7 : mDRG.G1(i) = Val(dR("g_1" & Mid(abc, i, 1)) & "") : Next
+        mDRG.G1_a1 = Val(dR("g_1a1") & "")
+        mDRG.G1_a2 = Val(dR("g_1a2") & "")
+        mDRG.G2_a = Val(dR("g_2a") & "")
+        mDRG.G2_b1 = Val(dR("g_2b1") & "")
+        mDRG.G2_b2 = Val(dR("g_2b2") & "")
+        mDRG.G2_b3 = Val(dR("g_2b3") & "")
+        mDRG.G2_c = Val(dR("g_2c") & "")
+        mDRG.G3_a = Val(dR("g_3a") & "")
+        mDRG.G3_b = Val(dR("g_3b") & "")
+        mDRG.G4 = Val(dR("g_4") & "")
+        mDRG.H1 = Val(dR("h_1") & "")
+        mDRG.H21_a = Val(dR("h_21a") & "")
+        mDRG.H21_b1 = Val(dR("h_21b1") & "")
+        mDRG.H21_b2 = Trim(dR("h_21b2") & "")
+        mDRG.H22 = Val(dR("h_22") & "")
+        mDRG.H23_a = Val(dR("h_23a") & "")
+        mDRG.H23_b1 = Val(dR("h_23b1") & "")
+        mDRG.H23_b2 = Trim(dR("h_23b2") & "")
+        mDRG.H3_a = Val(dR("h_3a") & "")
+        mDRG.H3_b = Val(dR("h_3b") & "")
+        mDRG.H4_a = Trim(dR("h_4a") & "")
+        mDRG.H4_b = Trim(dR("h_4b") & "")
+        For i = 1 To 4
+            mDRG.I1_a(i) = Val(dR("i_1" & Mid(abc, i, 1) & "1") & "")
+            mDRG.I1_b(i) = Val(dR("i_1" & Mid(abc, i, 1) & "2") & "")
+        Next
+        mDRG.I2_a = Val(dR("i_2a") & "")
+        mDRG.I2_b = Trim(dR("i_2b") & "")
+        mDRG.I3 = Val(dR("i_3") & "")
+        For i = 1 To 5 : mDRG.I4(i) = Val(dR("i_4" & Mid(abc, i, 1)) & "") : Next
+        For i = 1 To 7 : mDRG.I5(i) = Val(dR("i_5" & Mid(abc, i, 1)) & "") : Next
+        mDRG.I5_d1 = Val(dR("i_5d1") & "")
+        mDRG.I5_d2 = Val(dR("i_5d2") & "")
+        mDRG.I5_e1 = Val(dR("i_5e1") & "")
+        mDRG.I5_e2 = Val(dR("i_5e2") & "")
+        mDRG.J1 = Val(dR("j_1") & "")
+        mDRG.J2 = Val(dR("j_2") & "")
+        mDRG.J3 = Val(dR("j_3") & "")
+        mDRG.J4 = Val(dR("j_4") & "")
+        For i = 1 To 12 : mDRG.K1(i) = Val(dR("k_1" & Mid(abc, i, 1)) & "") : Next
+        mDRG.K1_e1 = Val(dR("k_1e1") & "")
+        mDRG.K1_e2 = Val(dR("k_1e2") & "")
+        mDRG.K1_j1 = Val(dR("k_1j1") & "")
+        mDRG.K1_j2 = Val(dR("k_1j2") & "")
+        mDRG.K2 = Val(dR("k_2") & "")
+        mDRG.Tester = Trim(dR("jk_name") & "")
+
+        mDRG.Etc1 = "0"
+        mDRG.Etc2 = mDRG.Fibymd
+        If Trim(mDRG.Yuhyung) = "08" Then
+            mDRG.Etc3 = SagoymdSeek("", mDRG.Chart, mDRG.Yuhyung, mDRG.Startymd)
+            mDRG.YoyangKiho = WKSREC(Saup).SYoyangNo & "0"
+        Else
+            mDRG.YoyangKiho = WKSREC(Saup).Yoyangno
+        End If
+        mDRG.Etc11 = 0
+        mDRG.encType = WSREC.Setup237
+
+        mDRG.Auto = ldlAutoSeek(mDRG.Saup, mDRG.Chart, mDRG.Yuhyung, mDRG.Ibymd, mDRG.Startymd, "0")
+        ldlTableInsert(mDRG)
     End Sub
 
 #End Region

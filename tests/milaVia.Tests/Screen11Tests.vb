@@ -300,6 +300,29 @@ Public Class Screen11Tests
         Assert.Equal({"20191001|20191016|0|1|0|0|1"}, Rows("SELECT sep_startymd, sep_ymd, sep_q1, sep_q21, sep_q22, sep_q23, sep_q24 FROM seplist"))
     End Sub
 
+    ' The sheet of 20191101 (mdh_pyungga): the answers of mdh_pyung and the items added since, F1 running to f_1ab.
+    Private Shared ReadOnly PyunggaColumns As String =
+        "a_3, a_4, a_5, a_6, a_7, a_8, a_9a, a_9b, " & Letters("a_10", 4) & ", a_11, a_12a, " & String.Join(", ", Enumerable.Range(1, 8).Select(Function(i) "a_12b" & i)) & ", a_13, " &
+        Letters("a_14", 7) & ", b_1, b_2, c_1, c_2, c_3, c_4, " & Letters("c_5", 14) & ", c_6a, c_6b1, c_6b2, c_7a, c_7b1, c_7b2, c_7c, c_7d1, c_7d2, " &
+        String.Join(", ", Enumerable.Range(1, 11).Select(Function(i) "d_" & i)) & ", e_1, e_2, " & Letters("e_3", 8) & ", e_3g1, e_4, " & Letters("f_1", 26) & ", f_1aa, f_1ab, " &
+        "f_1a1a, f_1a1b1, f_1a1b2, f_1a2a, f_1a2b1, f_1a2b2, " & Letters("f_2", 8) & ", " & Letters("g_1", 7) & ", g_1a1, g_1a2, g_2a, g_2b1, g_2b2, g_2b3, g_2c, g_3a, g_3b, g_4, " &
+        "h_1, h_21a, h_21b1, h_21b2, h_22, h_23a, h_23b1, h_23b2, h_3a, h_3b, h_4a, h_4b, i_1a1, i_1b1, i_1c1, i_1d1, i_1a2, i_1b2, i_1c2, i_1d2, i_2a, i_2b, i_3, " &
+        Letters("i_4", 5) & ", " & Letters("i_5", 7) & ", i_5d1, i_5d2, i_5e1, i_5e2, j_1, j_2, j_3, j_4, " & Letters("k_1", 12) & ", k_1e1, k_1e2, k_1j1, k_1j2, k_2, jk_name"
+
+    <Fact>
+    Public Sub From_201911_the_sheet_of_mdh_pyungga_goes_to_ltcdrglist_as_version_090()
+        Stay("20191101", "20191101")
+        Source("kcomdb1", "mdh_pyungga", "chyymm, chartno1 INT, chartno2 INT, insurangb, a_1, " & String.Join(", ", PyunggaColumns.Split(","c).Select(Function(c) c.Trim() & " VARCHAR(8)")))
+        Exec("INSERT INTO mdh_pyungga (chyymm, chartno1, chartno2, insurangb, a_1, a_3, a_4, a_5, a_6, a_9a, a_10a, c_7b1, f_1ab, k_2, jk_name) " &
+             "VALUES ('201911', 11, 900001, '1', '김일일', '20191101', '20191101', '1', '20191105', '130', '2', '1.25', '1', '3', '박평가')", "kcomdb1")
+        screen.optLongterm.Checked = True
+        Dates(#11/1/2019#, #11/30/2019#)
+
+        Assert.Equal({"환자평가표 변환 작업이 완료되었습니다.!!"}, Click(screen.cmdLDRG))
+        Assert.Equal({"0|090|11900001|04|20191101|김일일|1|20191105|130|2|1.25|1|3|박평가"},
+                     Rows("SELECT ldl_index, ldl_version, ldl_chart, ldl_yuhyung, ldl_startymd, ldl_suname, ldl_gubun, ldl_ymd, ldl_bphigh, ldl_a10_a, ldl_c7_b1, ldl_f1_ab, ldl_k2, ldl_tester FROM ltcdrglist"))
+    End Sub
+
     <Fact>
     Public Sub A_start_after_the_end_is_refused_before_anything_is_written()
         Source("kcomdb1", "mdh_treatment", Treatment, Visit("2", "20110905"))
