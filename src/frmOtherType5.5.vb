@@ -392,7 +392,7 @@ nextLine:
     ''' in it and ich are skipped. Items marked "Y" become 1.
     ''' </summary>
     Private Sub pneSepConv(ByVal msCon As SqlClient.SqlConnection)
-        Dim msDt As New DataTable
+        Dim msDt As DataTable
         Dim itR As New clsCalculateStructure.itRecord, ichR As New clsCalculateStructure.ichRecord
         Dim pneR As New pneRecord, sepR As New sepRecord
         Dim Q(6) As Integer, Ymd As String, Ibymd As String
@@ -404,9 +404,7 @@ nextLine:
         modCommon.TableExist(modCommon.myCon, "", modCommon.WSREC.DBDir, "pnelist", True)
         modCommon.TableExist(modCommon.myCon, "", modCommon.WSREC.DBDir, "seplist", True)
 
-        Using cmd As New SqlClient.SqlCommand(" SELECT * FROM 폐렴패혈증 ORDER BY 구분 ASC, 환자번호 ASC, 평가일 ASC ", msCon)
-            Call New SqlClient.SqlDataAdapter(cmd).Fill(msDt)
-        End Using
+        msDt = modCommon.MSSQL_SELECT(msCon, " SELECT * FROM 폐렴패혈증 ORDER BY 구분 ASC, 환자번호 ASC, 평가일 ASC ", "")
         If msDt.Rows.Count < 1 Then
             MsgBox("변환할 폐렴.패혈증이 없습니다.!!", vbInformation, "샘 플 시 스 템 (주)")
             msDt = Nothing
@@ -484,7 +482,7 @@ nextLine:
     ''' Rows whose admission is not in it and ich are skipped.
     ''' </summary>
     Private Sub ltcDrgConv(ByVal msCon As SqlClient.SqlConnection)
-        Dim msDt As New DataTable
+        Dim msDt As DataTable
         Dim itR As New clsCalculateStructure.itRecord, ichR As New clsCalculateStructure.ichRecord
         Dim ldlR As New ltcDrgListRecord
         Dim Ymd As String, Ibymd As String, i As Integer
@@ -495,9 +493,7 @@ nextLine:
 
         modCommon.TableExist(modCommon.myCon, "", modCommon.WSREC.DBDir, "ltcdrglist", True)
 
-        Using cmd As New SqlClient.SqlCommand(" SELECT * FROM 환자평가표 ORDER BY 환자번호 ASC, 평가일 ASC ", msCon)
-            Call New SqlClient.SqlDataAdapter(cmd).Fill(msDt)
-        End Using
+        msDt = modCommon.MSSQL_SELECT(msCon, " SELECT * FROM 환자평가표 ORDER BY 환자번호 ASC, 평가일 ASC ", "")
         If msDt.Rows.Count < 1 Then
             MsgBox("변환할 환자평가표가 없습니다.!!", vbInformation, "샘 플 시 스 템 (주)")
             msDt = Nothing
