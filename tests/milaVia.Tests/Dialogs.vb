@@ -23,4 +23,22 @@ Public Module Dialogs
         Return shown
     End Function
 
+    ''' <summary>
+    ''' Runs an action while a timer closes every open-file dialog that opens with reply; the dialog
+    ''' keeps the file name that was set in it before.
+    ''' </summary>
+    Public Sub WithFileDialog(action As Action, reply As DialogResult)
+        Using closer As New Timer With {.Interval = 100}
+            AddHandler closer.Tick,
+                Sub()
+                    For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(d) d.GetType().Name = "DialogForm").ToList()
+                        f.DialogResult = reply
+                        f.Close()
+                    Next
+                End Sub
+            closer.Start()
+            action()
+        End Using
+    End Sub
+
 End Module

@@ -15,15 +15,7 @@ Public Class Screen10Tests
         Exec("CREATE DATABASE IF NOT EXISTS kcomdb1", "test")
         main = New frmOtherConversion
         screen = New frmOtherType10
-        With screen
-            .TopLevel = False
-            .FormBorderStyle = FormBorderStyle.None
-            .Dock = DockStyle.Fill
-            .motherForm = main
-            .firstSetting()
-            .Show()
-        End With
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
         main.Show()
     End Sub
 
@@ -128,16 +120,9 @@ Public Class Screen10Tests
     ''' <summary>Clicks a button and answers the file dialog it opens with path.</summary>
     Private Function ClickWithFile(button As DevComponents.DotNetBar.ButtonX, path As String) As List(Of String)
         screen.fdlgConv.FileName = path
-        Using closer As New Timer With {.Interval = 100}
-            AddHandler closer.Tick, Sub()
-                                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(d) d.GetType().Name = "DialogForm").ToList()
-                                            f.DialogResult = DialogResult.OK
-                                            f.Close()
-                                        Next
-                                    End Sub
-            closer.Start()
-            Return Click(button)
-        End Using
+        Dim shown As List(Of String) = Nothing
+        WithFileDialog(Sub() shown = Click(button), DialogResult.OK)
+        Return shown
     End Function
 
     ' The sheet of resident numbers (chart, number, name under a header row) is staged in

@@ -30,15 +30,7 @@ Public Class Screen11Tests
         WSREC.MisDir = "s11hjinryo"
         main = New frmOtherConversion
         screen = New frmOtherType11
-        With screen
-            .TopLevel = False
-            .FormBorderStyle = FormBorderStyle.None
-            .Dock = DockStyle.Fill
-            .motherForm = main
-            .firstSetting()
-            .Show()
-        End With
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
         main.Show()
     End Sub
 

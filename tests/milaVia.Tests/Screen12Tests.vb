@@ -55,13 +55,7 @@ Public Class Screen12Tests
         ' As frmOtherConversion.subFormLoad opens a screen in pnlRight.
         main = New frmOtherConversion()
         screen = New frmOtherType12()
-        screen.TopLevel = False
-        screen.FormBorderStyle = FormBorderStyle.None
-        screen.Dock = DockStyle.Fill
-        screen.motherForm = main
-        screen.firstSetting()
-        screen.Show()
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
         main.Show()
     End Sub
 

@@ -25,15 +25,7 @@ Public Class Screen13Tests
         ' As frmOtherConversion.subFormLoad opens the screen.
         main = New frmOtherConversion
         screen = New frmOtherType13
-        With screen
-            .TopLevel = False
-            .FormBorderStyle = FormBorderStyle.None
-            .Dock = DockStyle.Fill
-            .motherForm = main
-            .firstSetting()
-            .Show()
-        End With
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
         main.Show()
         screen.dasomTableCreate()
         Cleanup()
@@ -67,16 +59,9 @@ Public Class Screen13Tests
     ''' <summary>Clicks a button that opens the file dialog; the dialog is answered with file (Cancel when Nothing).</summary>
     Private Function ClickWithFile(button As DevComponents.DotNetBar.ButtonX, file As String) As List(Of String)
         screen.fdlgConv.FileName = If(file, "")
-        Using closer As New Timer With {.Interval = 100}
-            AddHandler closer.Tick, Sub()
-                                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(d) d.GetType().Name = "DialogForm").ToList()
-                                            f.DialogResult = If(file Is Nothing, DialogResult.Cancel, DialogResult.OK)
-                                            f.Close()
-                                        Next
-                                    End Sub
-            closer.Start()
-            Return Answer(Sub() button.PerformClick())
-        End Using
+        Dim shown As List(Of String) = Nothing
+        WithFileDialog(Sub() shown = Answer(Sub() button.PerformClick()), If(file Is Nothing, DialogResult.Cancel, DialogResult.OK))
+        Return shown
     End Function
 
     Private Function Click(button As DevComponents.DotNetBar.ButtonX) As List(Of String)

@@ -56,13 +56,7 @@ Public Class Screen14Tests
         main = New frmOtherConversion()
         main.Show()
         screen = New frmOtherType14()
-        screen.TopLevel = False
-        screen.FormBorderStyle = FormBorderStyle.None
-        screen.Dock = DockStyle.Fill
-        screen.motherForm = main
-        screen.firstSetting()
-        screen.Show()
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
         screen.dtpSymd.Value = New Date(2024, 1, 1)
         screen.dtpEymd.Value = New Date(2024, 1, 31)
     End Sub

@@ -23,13 +23,7 @@ Public Class Screen15Tests
         main = New frmOtherConversion()
         main.Show()
         screen = New frmOtherType15()
-        screen.TopLevel = False
-        screen.FormBorderStyle = FormBorderStyle.None
-        screen.Dock = DockStyle.Fill
-        screen.motherForm = main
-        screen.firstSetting()
-        screen.Show()
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -71,16 +65,9 @@ Public Class Screen15Tests
     ''' <summary>Clicks 엑셀업로드; the file dialog keeps the name given and is closed as it opens.</summary>
     Private Function UploadFile(path As String) As List(Of String)
         screen.fdlgConv.FileName = path
-        Using closer As New Timer With {.Interval = 100}
-            AddHandler closer.Tick, Sub()
-                                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(d) d.GetType().Name = "DialogForm").ToList()
-                                            f.DialogResult = DialogResult.OK
-                                            f.Close()
-                                        Next
-                                    End Sub
-            closer.Start()
-            Return Click(screen.cmdConv0)
-        End Using
+        Dim shown As List(Of String) = Nothing
+        WithFileDialog(Sub() shown = Click(screen.cmdConv0), DialogResult.OK)
+        Return shown
     End Function
 
     <Fact>

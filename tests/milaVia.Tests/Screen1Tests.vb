@@ -69,15 +69,7 @@ Public Class Screen1Tests
     Private Sub Open()
         main = New frmOtherConversion()
         screen = New frmOtherType1()
-        With screen
-            .TopLevel = False
-            .FormBorderStyle = FormBorderStyle.None
-            .Dock = DockStyle.Fill
-            .motherForm = main
-            .firstSetting()
-            .Show()
-        End With
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
         main.Show()
         screen.txtUDir.Text = dataDir
     End Sub

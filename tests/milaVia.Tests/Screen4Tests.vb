@@ -146,13 +146,7 @@ Public Class Screen4Tests
         main = New frmOtherConversion
         main.Show()
         Dim screen As New frmOtherType4
-        screen.TopLevel = False
-        screen.FormBorderStyle = FormBorderStyle.None
-        screen.Dock = DockStyle.Fill
-        screen.motherForm = main
-        screen.firstSetting()
-        screen.Show()
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
         Return screen
     End Function
 
@@ -218,20 +212,6 @@ Public Class Screen4Tests
         Assert.Equal({"1234567|밀라상사|04", "88|기타검진|06"}, Values(Rows("SELECT jh_saupkiho, jh_saupmyung, jh_yuhyung FROM jh ORDER BY jh_saupkiho")))
     End Sub
 
-    ''' <summary>Runs action while a timer closes the open-file dialog (OK, or Cancel); it keeps the name set in it.</summary>
-    Private Shared Sub WithFileDialog(action As Action, Optional open As Boolean = True)
-        Using t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(d) d.GetType().Name = "DialogForm").ToList()
-                                       f.DialogResult = If(open, DialogResult.OK, DialogResult.Cancel)
-                                       f.Close()
-                                   Next
-                               End Sub
-            t.Start()
-            action()
-        End Using
-    End Sub
-
     <Fact>
     Public Sub Excel_upload_keeps_the_rows_that_have_a_resident_number()
         Dim screen = Open()
@@ -239,7 +219,7 @@ Public Class Screen4Tests
         IO.File.WriteAllText(file, "차트번호,성명,주민번호" & vbCrLf & "04903,최엑셀,900303-1234567" & vbCrLf & "4904,정빈칸," & vbCrLf, Text.Encoding.GetEncoding(949))
         screen.fdlgConv.FileName = file
         Dim shown As List(Of String) = Nothing
-        WithFileDialog(Sub() shown = Click(screen.cmdConv5))
+        WithFileDialog(Sub() shown = Click(screen.cmdConv5), DialogResult.OK)
         Assert.Equal({"인적사항파일 업로드가 완료되었습니다.!!"}, shown)
         Assert.Equal({"4903|최엑셀|9003031234567"}, Values(Rows("SELECT bchart, suname, " & Decryptsql("jumin") & " FROM brainwj WHERE bchart IN ('4903', '4904')", "test")))
         IO.File.Delete(file)
@@ -250,7 +230,7 @@ Public Class Screen4Tests
         Dim screen = Open()
         screen.fdlgConv.FileName = ""
         Dim shown As List(Of String) = Nothing
-        WithFileDialog(Sub() shown = Click(screen.cmdConv5), open:=False)
+        WithFileDialog(Sub() shown = Click(screen.cmdConv5), DialogResult.Cancel)
         Assert.Equal({"인적사항 엑셀파일을 선택하세요.!!"}, shown)
     End Sub
 

@@ -52,13 +52,7 @@ Public Class Screen5Tests
         main = New frmOtherConversion()
         main.Show()
         screen = New frmOtherType5()
-        screen.TopLevel = False
-        screen.FormBorderStyle = FormBorderStyle.None
-        screen.Dock = DockStyle.Fill
-        screen.motherForm = main
-        screen.firstSetting()
-        screen.Show()
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -64,15 +64,7 @@ Public Class Screen6Tests
     Private Function Open(main As frmOtherConversion) As frmOtherType6
         main.Show()
         Dim screen As New frmOtherType6
-        With screen
-            .TopLevel = False
-            .FormBorderStyle = FormBorderStyle.None
-            .Dock = DockStyle.Fill
-            .motherForm = main
-            .firstSetting()
-            .Show()
-        End With
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
         Return screen
     End Function
 

@@ -16,15 +16,7 @@ Public Class Screen7Tests
         Directory.CreateDirectory(dataDir)
         main = New frmOtherConversion
         screen = New frmOtherType7
-        With screen
-            .TopLevel = False
-            .FormBorderStyle = FormBorderStyle.None
-            .Dock = DockStyle.Fill
-            .motherForm = main
-            .firstSetting()
-            .Show()
-        End With
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
         main.Show()
         screen.txtDataDir.Text = dataDir
         Cleanup()

@@ -53,13 +53,7 @@ Public Class Screen8Tests
         main = New frmOtherConversion()
         main.Show()
         screen = New frmOtherType8()
-        screen.TopLevel = False
-        screen.FormBorderStyle = FormBorderStyle.None
-        screen.Dock = DockStyle.Fill
-        screen.motherForm = main
-        screen.firstSetting()
-        screen.Show()
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
         screen.dtpSymd.Value = New Date(2024, 1, 1)
         screen.dtpEymd.Value = New Date(2024, 1, 10)
     End Sub
@@ -115,18 +109,12 @@ Public Class Screen8Tests
         WriteXlsx(file, "yyyy-mm-dd", {New Object() {"번호", "", "차트", "이름", "주민"}, New Object() {1, "", "89080001", "박팔구", "890909-1234567"}})
         ' The screen asks for the file; the dialog is closed as it opens and keeps the name given.
         screen.fdlgConv.FileName = file
-        Dim closer As New Timer With {.Interval = 100}
-        AddHandler closer.Tick, Sub()
-                                    For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "DialogForm").ToList()
-                                        f.Close()
-                                    Next
-                                End Sub
         Try
-            closer.Start()
-            Assert.Equal({"인적사항파일 업로드가 완료되었습니다.!!"}, Click(screen.cmdConv5))
+            Dim shown As List(Of String) = Nothing
+            WithFileDialog(Sub() shown = Click(screen.cmdConv5), DialogResult.Cancel)
+            Assert.Equal({"인적사항파일 업로드가 완료되었습니다.!!"}, shown)
             Assert.Equal({"89080001|박팔구|8909091234567"}, Rows("SELECT bchart, suname, " & Decryptsql("jumin", "") & " FROM brainwj WHERE bchart = '89080001'", "test"))
         Finally
-            closer.Dispose()
             My_EXECUTE(myCon, "DELETE FROM brainwj WHERE bchart = '89080001'", "test")
             IO.File.Delete(file)
         End Try

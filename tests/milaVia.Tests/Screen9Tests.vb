@@ -82,15 +82,7 @@ Public Class Screen9Tests
     Private Function Open(main As frmOtherConversion) As frmOtherType9
         main.Show()
         Dim screen As New frmOtherType9
-        With screen
-            .TopLevel = False
-            .FormBorderStyle = FormBorderStyle.None
-            .Dock = DockStyle.Fill
-            .motherForm = main
-            .firstSetting()
-            .Show()
-        End With
-        main.pnlRight.Controls.Add(screen)
+        OpenInMainWindow(main, screen)
         Return screen
     End Function
 
@@ -98,19 +90,13 @@ Public Class Screen9Tests
     ' the messages shown; check looks at the main window afterwards. The upload's file dialog is
     ' closed as it opens, leaving the file name that setUp put in.
     Private Function Click(button As Func(Of frmOtherType9, Button), Optional setUp As Action(Of frmOtherType9) = Nothing, Optional check As Action(Of frmOtherConversion) = Nothing) As List(Of String)
-        Using main As New frmOtherConversion, closer As New Timer With {.Interval = 100}
+        Using main As New frmOtherConversion
             Dim screen = Open(main)
             If setUp IsNot Nothing Then setUp(screen)
             Dim b = button(screen)
             If screen.SuperTabControlPanel2.Contains(b) Then screen.tabConv.SelectedTab = screen.SuperTabItem2
-            AddHandler closer.Tick, Sub()
-                                        For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType().Name = "DialogForm").ToList()
-                                            f.DialogResult = DialogResult.Cancel
-                                            f.Close()
-                                        Next
-                                    End Sub
-            closer.Start()
-            Dim shown = Answer(Sub() b.PerformClick())
+            Dim shown As List(Of String) = Nothing
+            WithFileDialog(Sub() shown = Answer(Sub() b.PerformClick()), DialogResult.Cancel)
             If check IsNot Nothing Then check(main)
             Click = shown
         End Using

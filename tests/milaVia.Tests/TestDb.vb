@@ -22,6 +22,17 @@ Public Module TestDb
         Assert.True(DbConLoad(False), "MariaDB must be running (scripts/services.sh)")
     End Sub
 
+    ''' <summary>Opens a screen in the main window's right-hand panel, as the tiles' subFormLoad does.</summary>
+    Public Sub OpenInMainWindow(main As frmOtherConversion, screen As Object)
+        screen.TopLevel = False
+        screen.FormBorderStyle = FormBorderStyle.None
+        screen.Dock = DockStyle.Fill
+        screen.motherForm = main
+        screen.firstSetting()
+        screen.Show()
+        main.pnlRight.Controls.Add(screen)
+    End Sub
+
     ''' <summary>
     ''' Closes a main window. Closing it releases the program's connection (frmOtherConversion_Disposed),
     ''' as the program ends there; a test goes on, so the connection is opened again, keeping the
