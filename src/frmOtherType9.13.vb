@@ -100,6 +100,9 @@ Partial Public Class frmOtherType9
         Call TableExist(myCon, "", WSREC.DBDir, "vs", True)
         Call TableExist(myCon, "", WSREC.DBDir, "vslog", True)
         Call TableExist(myCon, "", WSREC.DBDir, "progressnote", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "ys", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "jk", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "yj", True)
 
 
         Call buttonEnabled(False)

@@ -180,6 +180,10 @@ Partial Public Class frmOtherType9
             Call TableExist(myCon, "", WSREC.DBDir, "hmcc", True)
             Call TableExist(myCon, "", WSREC.DBDir, "hmce", True)
             Call TableExist(myCon, "", WSREC.DBDir, "groupbase", True)
+            Call TableExist(myCon, "", WSREC.DBDir, "ys", True)
+            Call TableExist(myCon, "", WSREC.DBDir, "jk", True)
+            Call TableExist(myCon, "", WSREC.DBDir, "yj", True)
+            Call TableExist(myCon, "", WSREC.DBDir, "kt", True)
             mcConv(msCon)
             MsgBox("묶음코드변환이 완료되었습니다.!!!", MsgBoxStyle.Information, "예 시 회 사 (주)")
         ElseIf tNumber = 11 Then    '11.상병명변환

@@ -353,6 +353,15 @@ Public Class Screen9Tests
     End Sub
 
     <Fact>
+    Public Sub Treatment_records_on_new_databases_make_the_fee_tables_they_read()
+        Visits()
+        ' New target databases: 약수가등록 has not made ys, jk and yj.
+        Run("DROP TABLE " & Db & ".ys, " & Db & ".jk, " & Db & ".yj")
+        Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(Function(s) s.cmdJinryoConv, Sub(s) Outpatients(s, #2024-03-01#, #2024-03-31#)))
+        Assert.Equal({"1|09909001", "2|C9909"}, Jinryo("SELECT jy_dup, jy_yscode FROM jy202403 ORDER BY jy_dup"))
+    End Sub
+
+    <Fact>
     Public Sub Progress_notes_come_from_the_symptoms_of_each_visit()
         Visits()
         Assert.Equal({"경과자료변환 작업이 완료되었습니다.!!"}, Click(Function(s) s.cmdProgress, Sub(s) Outpatients(s, #2024-03-01#, #2024-03-31#), Sub(m) Assert.Equal(100, m.barMain.Value)))
