@@ -102,6 +102,11 @@ Partial Public Class frmOtherType4
         TableExist(myCon, "", WSREC.DBDir, "ltcdrglist", True)
         TableExist(myCon, "", WSREC.DBDir, "pnelist", True)
         TableExist(myCon, "", WSREC.DBDir, "seplist", True)
+        TableExist(myCon, "", WSREC.DBDir, "ns", True)
+        TableExist(myCon, "", WSREC.DBDir, "nslogs", True)
+        TableExist(myCon, "", WSREC.DBDir, "vs", True)
+        TableExist(myCon, "", WSREC.DBDir, "vslog", True)
+        TableExist(myCon, "", WSREC.DBDir, "progressnote", True)
         ' Buttons stay disabled until the loop ends. DoEvents runs inside the loop, so without
         ' this a second click could start another run.
         buttonEnabled(False)

@@ -126,6 +126,12 @@ Public Class Screen4Source
                           "ijam_remark ijam_tprt ijam_dept ijam_act ijam_act_dosage:0 ijam_act_user ijam_order_date ijam_dctr_day:0 ijam_left_day:0 ijam_sign " &
                           "ijam_time ijam_user ijam_yakjusa ijam_act_time ijam_add_dept ijam_dc:0 ijam_inout ijam_dc_remark ijam_dept_cdatetime ijam_order_cnt:0",
               {"4901", "20240301", "20240301", "1", "1", "1", "123", "1", "3", "2", "", "1", ""}, {"4901", "20240301", "20240301", "1", "2", "3", "SET1", "1", "1", "1"})
+        ' The EMR day's nursing note, vital sign and progress note (contents after a six-character prefix).
+        Table(O, "oirecord", "irecord_gubun irecord_cham irecord_in_date irecord_tprt irecord_date irecord_cnt irecord_time irecord_user irecord_contents",
+              {"1", "4901", "20240301", "0", "20240301", "1", "1000", "간호사", "000000욕창 관찰"})
+        Table(O, "obasec", "basec_cham basec_date basec_cnt basec_base basec_result basec_time basec_user", {"4901", "20240301", "1", "T", "36.5", "1000", "간호사"})
+        Table(O, "onote", "note_cham note_tprt note_in_date note_date note_gubun note_time note_cnt note_contents note_contentsrtf note_user",
+              {"4901", "0", "20240301", "20240301", "1", "1000", "1", "000000경과 양호", "", "김의사"})
 
         Exec("CREATE TABLE IF NOT EXISTS test.brainwj ( bchart VARCHAR(10) NOT NULL, suname VARCHAR(50) NOT NULL, jumin VARCHAR(48) NOT NULL, PRIMARY KEY ( bchart ))")
     End Sub
@@ -373,6 +379,20 @@ Public Class Screen4Tests
                       "00004901|20240301|3|00000124|혈액검사|2|*|01|2|1|1||0|",
                       "00004901|20240301|4||지참 혈압약|8|*||1|1|1||0|아침",
                       "00004901|20240302|1|00000123|타이레놀정||*|03|1|3|1|041|0|"}, Jy())
+    End Sub
+
+    <Fact>
+    Public Sub Treatment_from_Brain_EMR_makes_the_nursing_tables_it_writes()
+        EmptyJinryo()
+        Screen4Source.Exec("DROP TABLE IF EXISTS ns, nslogs, vs, vslog, progressnote")
+        Dim screen = OpenJinryo()
+        ConvertMasters(screen)
+        screen.chkBrainEMR.Checked = True
+        screen.optIb.Checked = True
+        Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(screen.cmdJinryoConv))
+        Assert.Equal({"00004901|20240301|1000|욕창 관찰"}, Values(Rows("SELECT ns_chart, ns_ymd, ns_time, ns_neyong1 FROM ns")))
+        Assert.Equal({"00004901|20240301|1000|36.5"}, Values(Rows("SELECT vs_chart, vs_ymd, vs_time, vs_cheon FROM vs")))
+        Assert.Equal({"00004901|20240301|1000|경과 양호"}, Values(Rows("SELECT prog_chart, prog_ymd, prog_time, prog_progress FROM progressnote")))
     End Sub
 
     <Fact>
