@@ -280,6 +280,9 @@ Partial Public Class frmOtherType10
         TableExist(myCon, "", WSREC.DBDir, "vs", True)   'V/S 체크
         TableExist(myCon, "", WSREC.DBDir, "vslog", True)   'V/S 체크 로그
         TableExist(myCon, "", WSREC.DBDir, "progressnote", True)   '간호일지
+        TableExist(myCon, "", WSREC.DBDir, "ys", True)
+        TableExist(myCon, "", WSREC.DBDir, "jk", True)
+        TableExist(myCon, "", WSREC.DBDir, "yj", True)
 
         ' Buttons stay disabled during the loop because DoEvents would otherwise let a second
         ' click start an overlapping conversion.

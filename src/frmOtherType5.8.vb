@@ -108,6 +108,9 @@ Partial Public Class frmOtherType5
         TableExist(myCon, "", WSREC.DBDir, "nslogs", True)
         TableExist(myCon, "", WSREC.DBDir, "vs", True)
         TableExist(myCon, "", WSREC.DBDir, "vslog", True)
+        TableExist(myCon, "", WSREC.DBDir, "ys", True)
+        TableExist(myCon, "", WSREC.DBDir, "jk", True)
+        TableExist(myCon, "", WSREC.DBDir, "yj", True)
 
         ' Buttons stay disabled while DoEvents runs in the loop, so the conversion cannot be
         ' started again mid-run.
