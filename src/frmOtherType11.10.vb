@@ -124,6 +124,10 @@ Partial Public Class frmOtherType11
 
         Call TableExist(myCon, "", WSREC.DBDir, "progressnote", True)
 
+        Call TableExist(myCon, "", WSREC.DBDir, "ys", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "jk", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "yj", True)
+
         Call buttonEnabled(False)
 
         ' Counts calendar months, both ends included. Example: 20230315 to 20230510 gives 2 + 1 =

@@ -200,7 +200,7 @@ Partial Public Class frmOtherType11
 
         Dim clsCalculate As Object = DllReflection("pelnodexCalculate.dll", "clsCalculate")
         For Each dR As DataRow In dbT.Rows
-            If Not kcomJyRecordSetting(dR, jrR, clsCalculate, jyR) Then Continue For
+            If Not kcomJyRecordSetting(msCon, msR, ktrR, dR, jrR, clsCalculate, jyR) Then Continue For
             jyR.Gyobu = kbR.Gyobu
             jyDup += 1
             jyR.Dup = jyDup
@@ -221,7 +221,7 @@ Partial Public Class frmOtherType11
                                           ktrR.treatDate, ktrR.kChart1, ktrR.kChart2, ktrR.insuranGb)
         Dim clsCalculate As Object = DllReflection("pelnodexCalculate.dll", "clsCalculate")
         For Each dR As DataRow In dbT.Rows
-            If Not kcomJyRecordSetting(dR, jrR, clsCalculate, jyR) Then Continue For
+            If Not kcomJyRecordSetting(msCon, msR, ktrR, dR, jrR, clsCalculate, jyR) Then Continue For
             jyDup += 1
             jyR.Dup = jyDup
             jyR.mIlto = jyR.Dup
@@ -232,11 +232,13 @@ Partial Public Class frmOtherType11
     End Function
 
     ''' <summary>
-    ''' One order line (maincd, unioncd, presqty, prescnt, presday) as a jy row of the visit: the
-    ''' code as yakSugaConvOne stores it in ys, its name and claim codes from ys/jk. A line
-    ''' without a code gives False.
+    ''' One order line (maincd, unioncd, presqty, prescnt, presday, uses) as a jy row of the visit:
+    ''' the code as yakSugaConvOne stores it in ys, its name and claim codes from ys/jk (a code not
+    ''' in ys yet is converted first), the usage "13" + uses and the month's results of mdh_imbec
+    ''' as the note. A line without a code gives False.
     ''' </summary>
-    Private Function kcomJyRecordSetting(ByVal dR As DataRow, ByVal jrR As jrRecord, ByVal clsCalculate As Object, ByRef jyR As jyRecord) As Boolean
+    Private Function kcomJyRecordSetting(ByVal msCon As SqlConnection, ByVal msR As monthSelectRecord, ByVal ktrR As kcomTreatmentRecord,
+                                         ByVal dR As DataRow, ByVal jrR As jrRecord, ByVal clsCalculate As Object, ByRef jyR As jyRecord) As Boolean
         Dim wysR As wysRecord
 
         If Trim(dR("maincd") & "") = "" Then Return False
@@ -258,8 +260,14 @@ Partial Public Class frmOtherType11
         jyR.Haesu = 1 : If IsNumeric(dR("prescnt")) Then jyR.Haesu = dR("prescnt")
         jyR.Chongto = 1 : If IsNumeric(dR("presday")) Then jyR.Chongto = dR("presday")
         If jyR.Haesu > 0 Then jyR.Htoyak = jyR.Ilto / jyR.Haesu
+        If Trim(dR("uses") & "") <> "" Then jyR.Yongbup = "13" & Trim(dR("uses") & "")
 
         wysR = clsCalculate.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, "")
+        ' A code not in ys yet is converted from bs_prescribe first and read again.
+        If Trim(wysR.hCode) = "" Then
+            yakSugaConvOne(msCon, Trim(dR("maincd") & ""), "")
+            wysR = clsCalculate.ysReadFromCode(jyR.ysCode, jrR.Ymd, jrR.Yuhyung, "")
+        End If
         jyR.Myung = wysR.korMyung
         jyR.hCode = wysR.hCode
         jyR.mCode = wysR.mCode
@@ -276,6 +284,8 @@ Partial Public Class frmOtherType11
         jyR.Etc8 = jrR.Jinchal
         jyR.Etc9 = jrR.Etc10
         jyR.Etc10 = jrR.Etc11
+        ' The test results that mdh_imbec holds for the code in this month.
+        jyR.Chamgo = kcomImBecSeek(msCon, msR, ktrR.kChart1, ktrR.kChart2, jyR.yCode)
         Return True
     End Function
 #End Region

@@ -108,12 +108,18 @@ Public Class Screen11Tests
                "'11900002', 'J', '', '20110101', '20110102', '', '', '박보호', 'UN119', '', '2', '', 'AC119', 'GU119', ''")
     End Sub
 
-    ' Doctor 11 with licence 1190001, and the drug A119 (내복약 일일정).
+    ' Doctor 11 with licence 1190001.
+    Private Sub Doctor()
+        TableExist(myCon, "", Target, "doctor", True)
+        Exec("INSERT INTO doctor (doctor_code, doctor_ymd, doctor_saup, doctor_name, doctor_meonheo, doctor_kwamok, doctor_kind, doctor_jungji) VALUES ('11', '20000101', '01', '최일일', '1190001', '01', '1', '')", Target)
+    End Sub
+
+    ' Doctor 11, and the drug A119 (내복약 일일정) already in ys and jk.
     Private Sub Codes()
-        For Each t In {"doctor", "ys", "jk"}
+        Doctor()
+        For Each t In {"ys", "jk"}
             TableExist(myCon, "", Target, t, True)
         Next
-        Exec("INSERT INTO doctor (doctor_code, doctor_ymd, doctor_saup, doctor_name, doctor_meonheo, doctor_kwamok, doctor_kind, doctor_jungji) VALUES ('11', '20000101', '01', '최일일', '1190001', '01', '1', '')", Target)
         Exec("INSERT INTO ys (ys_code, ys_hmcode, ys_yakgu, ys_yewe) VALUES ('A119', '0310', '1', '')", Target)
         Exec("INSERT INTO jk (jk_code, jk_ymd, jk_ycode, jk_kormyung, jk_bogu) VALUES ('A119', '20000101', '6411900', '일일정', '1')", Target)
     End Sub
@@ -162,16 +168,20 @@ Public Class Screen11Tests
     Public Sub Treatments_become_the_months_jr_jn_jc_js_jy_kb_and_history_rows()
         Patients()
         Click(screen.cmdConv6)
-        Codes()
+        ' No ys, jk or yj yet: the drug A119 (내복약 일일정) is only in bs_prescribe (chartno1 marks this part's rows).
+        Doctor()
+        Source("kcomdb1", "bs_prescribe", "chartno1 INT, maincd, unioncd, gubuncd, trustgb, codegb, unit, maincd1, corpname, trustjin, ordate, hanname, engname, groupcnt, eyoecd, imbec",
+               "11, 'A119', '6411900', '05', '', '1', '', '', '', '', '20000101', '일일정', '', '1', '', ''")
         Source("kcomdb1", "mdh_treatment", Treatment, Visit("2", "20110905", "두통 호소", "청구메모"))
         Source("kcomdb1", "mdh_disease", "treatdate, chartno1 INT, chartno2 INT, insurangb, sequnccnt INT, discd, discd2, disname, specialmark",
                "'20110905', 11, 900001, '1', 1, 'J00.0', '', '01감기', ''", "'20110905', 11, 900001, '1', 2, '', 'R51', '', 'V119'")
-        Source("kcomdb1", "mdh_prescribe", "treatdate, chartno1 INT, chartno2 INT, insurangb, sequnccnt INT, maincd, unioncd, presqty, prescnt, presday",
-               "'20110905', 11, 900001, '1', 1, 'A119', '6411900', '1', '3', '3'")
+        Source("kcomdb1", "mdh_prescribe", "treatdate, chartno1 INT, chartno2 INT, insurangb, sequnccnt INT, maincd, unioncd, presqty, prescnt, presday, uses",
+               "'20110905', 11, 900001, '1', 1, 'A119', '6411900', '1', '3', '3', 'U1'")
+        Source("kcomdb1", "mdh_imbec", "chgmonth, chartno1 INT, chartno2 INT, unioncd, day1, rst1, day2, rst2, day3, rst3", "'201109', 11, 900001, '6411900', '20110901', '7', '20110902', '3', '', ''")
         Source("kcomdb1", "rec_docorder", "treatdate, chno1 INT, chno2 INT, codecnt INT, ordername", "'20110905', 11, 900001, 1, '안정'")
         Source("kcomdb1", "mdh_balgup", "treatdate, chartno1 INT, chartno2 INT, insurangb, jomemo, balno INT, useday", "'20110905', 11, 900001, '1', '조제메모', 7, '3'")
-        Source("kcomdb1", "mdh_prescribeout", "treatdate, chartno1 INT, chartno2 INT, insurangb, sequnccnt INT, maincd, unioncd, presqty, prescnt, presday",
-               "'20110905', 11, 900001, '1', 1, 'A119', '6411900', '1', '2', '5'")
+        Source("kcomdb1", "mdh_prescribeout", "treatdate, chartno1 INT, chartno2 INT, insurangb, sequnccnt INT, maincd, unioncd, presqty, prescnt, presday, uses",
+               "'20110905', 11, 900001, '1', 1, 'A119', '6411900', '1', '2', '5', 'U1'")
         Dates(#9/1/2011#, #9/30/2011#)
 
         Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(screen.cmdJinryoConv))
@@ -187,9 +197,10 @@ Public Class Screen11Tests
         Assert.Equal({"1|MX999|청구메모", "2||조제메모"}, Rows("SELECT jc_dup, jc_spcode, jc_chamgo FROM jc201109 ORDER BY jc_dup", Jinryo))
         ' Dots leave the code; a missing code takes discd2, a missing name the visit's department.
         Assert.Equal({"1|J000|01|감기|", "2|R51|01||V119"}, Rows("SELECT js_dup, js_skcode, js_kwamok, js_etc4, js_specialcode FROM js201109 ORDER BY js_dup", Jinryo))
-        ' Orders, the doctor's note, then the outside prescription under its slip number.
-        Assert.Equal({"1|A119|일일정|03|10|1|3|3|0", "2||안정|||0|0|0|0", "3|A119|일일정|03|10|1|2|5|7"},
-                     Rows("SELECT jy_dup, jy_yscode, jy_myung, jy_hcode, jy_mcode, jy_ilto, jy_haesu, jy_chongto, jy_gyobu FROM jy201109 ORDER BY jy_dup", Jinryo))
+        ' Orders (A119 converted from bs_prescribe on the way; usage 13 + uses, the month's results of
+        ' mdh_imbec as the note), the doctor's note, then the outside prescription under its slip number.
+        Assert.Equal({"1|A119|일일정|03|10|1|3|3|0|13U1|07/20110901/3.0/20110902//", "2||안정|||0|0|0|0||", "3|A119|일일정|03|10|1|2|5|7|13U1|07/20110901/3.0/20110902//"},
+                     Rows("SELECT jy_dup, jy_yscode, jy_myung, jy_hcode, jy_mcode, jy_ilto, jy_haesu, jy_chongto, jy_gyobu, jy_yongbup, jy_chamgo FROM jy201109 ORDER BY jy_dup", Jinryo))
         Assert.Equal({"7|3|5"}, Rows("SELECT kb_gyobu, kb_gigan, kb_chongto FROM kb201109", Jinryo))
         Assert.Equal({"11900001|20110905|두통 호소"}, Rows("SELECT prog_chart, prog_ymd, prog_progress FROM progressnote"))
         Assert.Equal({"11900001|20110905|11"}, Rows("SELECT DISTINCT dd_chart, dd_ymd, dd_jinchal FROM dd"))
@@ -223,8 +234,8 @@ Public Class Screen11Tests
         Codes()
         Stay("20110901", "20110901")
         Source("kcomdb1", "mdh_treatment", Treatment, Visit("1", "20110906"))
-        Source("kcomdb1", "mdh_prescribe", "treatdate, chartno1 INT, chartno2 INT, insurangb, sequnccnt INT, maincd, unioncd, presqty, prescnt, presday",
-               "'20110906', 11, 900001, '1', 1, 'A119', '6411900', '1', '3', '1'")
+        Source("kcomdb1", "mdh_prescribe", "treatdate, chartno1 INT, chartno2 INT, insurangb, sequnccnt INT, maincd, unioncd, presqty, prescnt, presday, uses",
+               "'20110906', 11, 900001, '1', 1, 'A119', '6411900', '1', '3', '1', ''")
         Source("kcomdb1", "rec_nurses", "treatdate, chno1 INT, chno2 INT, time, actions, signid, sign", "'20110906', 11, 900001, '09:30', '활력징후 측정', 'n119', '간호일'")
         Source("kcomdb1", "ip_vital", "chkdate, chno1 INT, chno2 INT, chkdatetime, sign, hyulb, hyula, t, p, r, weight", "'20110906', 11, 900001, '2011090614:30:00', '간호일', '120', '80', '36.5', '72', '18', '60'")
         Source("kcomdb1", "ip_hyuldang", "chkdate, chno1 INT, chno2 INT, chkdatetime, sign, sugar", "'20110906', 11, 900001, '2011090607:00:00', '간호일', '110'")
