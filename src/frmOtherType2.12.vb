@@ -39,6 +39,12 @@ Partial Public Class frmOtherType2
         TableExist(myCon, "", WSREC.DBDir, "ichlog", True)
         TableExist(myCon, "", WSREC.DBDir, "bsh", True)
         TableExist(myCon, "", WSREC.DBDir, "bshlog", True)
+        TableExist(myCon, "", WSREC.DBDir, "ys", True)
+        TableExist(myCon, "", WSREC.DBDir, "jk", True)
+        TableExist(myCon, "", WSREC.DBDir, "yj", True)
+        TableExist(myCon, "", WSREC.DBDir, "hys", True)
+        TableExist(myCon, "", WSREC.DBDir, "hjk", True)
+        TableExist(myCon, "", WSREC.DBDir, "hyj", True)
 
         buttonEnabled(False)
 
