@@ -186,6 +186,12 @@ Partial Public Class frmOtherType3
         Call TableExist(myCon, "", WSREC.DBDir, "ichlog", True)
         Call TableExist(myCon, "", WSREC.DBDir, "bsh", True)
         Call TableExist(myCon, "", WSREC.DBDir, "bshlog", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "ys", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "jk", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "yj", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "hys", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "hjk", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "hyj", True)
 
 
         ' The buttons are re-enabled below only when the loop runs to the end.
