@@ -107,6 +107,12 @@ Partial Public Class frmOtherType4
         TableExist(myCon, "", WSREC.DBDir, "vs", True)
         TableExist(myCon, "", WSREC.DBDir, "vslog", True)
         TableExist(myCon, "", WSREC.DBDir, "progressnote", True)
+        TableExist(myCon, "", WSREC.DBDir, "ys", True)
+        TableExist(myCon, "", WSREC.DBDir, "jk", True)
+        TableExist(myCon, "", WSREC.DBDir, "yj", True)
+        TableExist(myCon, "", WSREC.DBDir, "hys", True)
+        TableExist(myCon, "", WSREC.DBDir, "hjk", True)
+        TableExist(myCon, "", WSREC.DBDir, "hyj", True)
         ' Buttons stay disabled until the loop ends. DoEvents runs inside the loop, so without
         ' this a second click could start another run.
         buttonEnabled(False)

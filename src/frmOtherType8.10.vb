@@ -48,6 +48,12 @@ Partial Public Class frmOtherType8
         TableExist(modCommon.myCon, "", WSREC.DBDir, "vs", True)
         TableExist(modCommon.myCon, "", WSREC.DBDir, "vslog", True)
         TableExist(modCommon.myCon, "", WSREC.DBDir, "progressnote", True)
+        TableExist(modCommon.myCon, "", WSREC.DBDir, "ys", True)
+        TableExist(modCommon.myCon, "", WSREC.DBDir, "jk", True)
+        TableExist(modCommon.myCon, "", WSREC.DBDir, "yj", True)
+        TableExist(modCommon.myCon, "", WSREC.DBDir, "hys", True)
+        TableExist(modCommon.myCon, "", WSREC.DBDir, "hjk", True)
+        TableExist(modCommon.myCon, "", WSREC.DBDir, "hyj", True)
 
         buttonEnabled(False)
         ' Counts the months in the range, both ends included, for the progress bar. For example,
