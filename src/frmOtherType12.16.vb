@@ -133,6 +133,10 @@ Partial Public Class frmOtherType12
         TableExist(myCon, "", WSREC.DBDir, "progressnote", True)
         '화면설정
         TableExist(myCon, "", WSREC.DBDir, "input", True)
+        '약수가
+        TableExist(myCon, "", WSREC.DBDir, "ys", True)
+        TableExist(myCon, "", WSREC.DBDir, "jk", True)
+        TableExist(myCon, "", WSREC.DBDir, "yj", True)
 
         ' Buttons stay disabled for the whole loop because Application.DoEvents inside it lets the
         ' form take clicks that could start a second run.

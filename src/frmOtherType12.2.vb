@@ -197,6 +197,9 @@ Partial Public Class frmOtherType12
                 TableExist(myCon, "", WSREC.DBDir, "hmcc", True)
                 TableExist(myCon, "", WSREC.DBDir, "hmce", True)
                 TableExist(myCon, "", WSREC.DBDir, "groupbase", True)
+                TableExist(myCon, "", WSREC.DBDir, "ys", True)
+                TableExist(myCon, "", WSREC.DBDir, "jk", True)
+                TableExist(myCon, "", WSREC.DBDir, "yj", True)
 
                 mcConv(fConnection)
                 MsgBox("묶음코드변환이 완료되었습니다.!!!", vbInformation, "예시상사 (주)")

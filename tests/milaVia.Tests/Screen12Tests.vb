@@ -301,6 +301,26 @@ Public Class Screen12Tests
         Assert.Equal(100, main.barMain.Value)
     End Sub
 
+    ' New target databases without 약수가등록 first: 묶음자료 and 진료내역변환 make ys, jk and yj themselves.
+    <Fact>
+    Public Sub Bundles_and_treatments_run_without_drug_prices_first()
+        Patients()
+        Talmero()
+        Exec("DROP TABLE IF EXISTS s12_milavia.ys, s12_milavia.jk, s12_milavia.yj")
+        Source("routine_slip", 30, "key, code, ymd, no, gb1 INT, gb2 INT, gb3 INT, gb4 INT, gb5 INT, tt1, tn2 INT, tt2, defday, Code#, nm#, Dos# DOUBLE, Day# INT, yb#, sw# INT, bun# INT",
+               "key, no, defday, Code1, Dos1, Day1 = '129', '1', '닉스묶음', 'N129A', 2, 3")
+        Assert.Equal({"묶음코드변환이 완료되었습니다.!!!"}, Click(screen.cmdConv10))
+        Assert.Equal({"GR129|N129A"}, Rows("SELECT mce_code, mce_yscode FROM mce WHERE mce_yscode LIKE 'N129%'"))
+        Exec("DROP TABLE IF EXISTS s12_milavia.ys, s12_milavia.jk, s12_milavia.yj")
+        Source("nix2039.list2039", 5, "key, code, ymd, id, nm, gb1 INT, gb2, gb3 INT, gb4 INT, gb5 INT, gb6 INT, nw INT, tme, sw# INT, Tn# INT, tt#",
+               "key, code, ymd, gb1, gb2 = 'K1', '129001', '20390310', 0, '01'")
+        Source("nix2039.ch_slip3903", 30, "key, code, ymd, no, gb1 INT, gb2 INT, gb3 INT, gb4 INT, gb5 INT, tn1 INT, tn2 INT, tt1, tt2, johap_bun INT, johap, kwange, boho_sung, " &
+               "jumin, yulyek, nm, pnm, gb6 INT, code#, nm#, dos# DOUBLE, day# INT, yb#, sw# INT, bun# INT, sw_a#", "key, no, code1, dos1, day1 = 'K1', '1', 'N129A', 1, 3")
+        Assert.Equal({"진료자료 변환 작업이 완료되었습니다.!!"}, ConvertTreatments(#3/1/2039#, #3/31/2039#))
+        Assert.Equal({"00000001|20390310"}, Rows("SELECT jr_chart, jr_ymd FROM jr203903", "s12_jinryo01"))
+        Assert.Equal({"00000001|N129A|닉스정"}, Rows("SELECT jy_chart, jy_yscode, jy_myung FROM jy203903", "s12_jinryo01"))
+    End Sub
+
     ' Two images of 129001 on 2039-03-10 in folders A and B; the third is missing, the fourth is dated
     ' after the period.
     <Fact>
