@@ -186,6 +186,9 @@ Partial Public Class frmOtherType14
                 Call TableExist(myCon, "", WSREC.DBDir, "hmcc", True)     '약사가 
                 Call TableExist(myCon, "", WSREC.DBDir, "hmce", True)     '약사가 
                 Call TableExist(myCon, "", WSREC.DBDir, "groupbase", True)     '약사가 
+                Call TableExist(myCon, "", WSREC.DBDir, "ys", True)
+                Call TableExist(myCon, "", WSREC.DBDir, "jk", True)
+                Call TableExist(myCon, "", WSREC.DBDir, "yj", True)
 
                 Call mcConv(msCon)
                 MsgBox("묶음코드변환이 완료되었습니다.!!!", vbInformation, "샘 플 회 사 (주)")

@@ -274,6 +274,9 @@ Partial Public Class frmOtherType14
         TableExist(myCon, "", WSREC.DBDir, "vs", True)
         TableExist(myCon, "", WSREC.DBDir, "vslog", True)
         TableExist(myCon, "", WSREC.DBDir, "progressnote", True)
+        TableExist(myCon, "", WSREC.DBDir, "ys", True)
+        TableExist(myCon, "", WSREC.DBDir, "jk", True)
+        TableExist(myCon, "", WSREC.DBDir, "yj", True)
 
         ' The buttons stay disabled while DoEvents runs inside the loop, so a second run cannot
         ' start.
