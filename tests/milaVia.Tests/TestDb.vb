@@ -22,15 +22,9 @@ Public Module TestDb
         Assert.True(DbConLoad(False), "MariaDB must be running (scripts/services.sh)")
     End Sub
 
-    ''' <summary>Opens a screen in the main window's right-hand panel, as the tiles' subFormLoad does.</summary>
+    ''' <summary>Opens a screen in the main window's right-hand panel through the tiles' own (Private) subFormLoad.</summary>
     Public Sub OpenInMainWindow(main As frmOtherConversion, screen As Object)
-        screen.TopLevel = False
-        screen.FormBorderStyle = FormBorderStyle.None
-        screen.Dock = DockStyle.Fill
-        screen.motherForm = main
-        screen.firstSetting()
-        screen.Show()
-        main.pnlRight.Controls.Add(screen)
+        GetType(frmOtherConversion).GetMethod("subFormLoad", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(main, {screen})
     End Sub
 
     ''' <summary>
