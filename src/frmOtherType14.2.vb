@@ -189,6 +189,7 @@ Partial Public Class frmOtherType14
                 Call TableExist(myCon, "", WSREC.DBDir, "ys", True)
                 Call TableExist(myCon, "", WSREC.DBDir, "jk", True)
                 Call TableExist(myCon, "", WSREC.DBDir, "yj", True)
+                Call TableExist(myCon, "", WSREC.DBDir, "kt", True)
 
                 Call mcConv(msCon)
                 MsgBox("묶음코드변환이 완료되었습니다.!!!", vbInformation, "샘 플 회 사 (주)")

@@ -156,10 +156,6 @@ Public Class Screen14Tests
     ' The bundles' slips and their fee codes are looked up through SqlCommand parameters (sp_executesql).
     <Fact>
     Public Sub Bundles_go_into_mc_and_mce()
-        ' The fee and code tables as the installed program has them, still empty.
-        For Each table As String In {"ys", "jk", "yj", "kt"}
-            TableExist(myCon, "", WSREC.DBDir, table, True)
-        Next
         Assert.Equal({"묶음코드변환이 완료되었습니다.!!!"}, Click(screen.cmdConv10))
         ' Slip 1 (지원코드 52) is 03; slip 5 is 35 and is added to kt.
         Assert.Equal({"GR149|03|감기묶음", "P149|35|물리묶음"}, Rows("SELECT mc_code, mc_hmcode, mc_myung FROM mc ORDER BY mc_code"))
