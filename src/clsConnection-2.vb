@@ -120,7 +120,7 @@ Partial Public Class clsConnection
          End If
          If FieldExist(dtTemp, "f0902_whankumak2") = False Then
             SQLst = " ALTER TABLE " & DbName & "." & tbName & " "
-            SQLst &= vbLf & " ADD f0902_whankumak2 DOUBLE NOT NULL "
+            SQLst &= vbLf & " ADD f0902_whankumak2 DOUBLE DEFAULT 0 "
             DB_EXECUTE(myCon, SQLst, DbName)
          End If
       Else
@@ -167,7 +167,7 @@ Partial Public Class clsConnection
          End If
          If FieldExist(dtTemp, "f0903_whankumak2") = False Then
             SQLst = " ALTER TABLE " & DbName & "." & tbName & " "
-            SQLst &= vbLf & " ADD f0903_whankumak2 DOUBLE NOT NULL "
+            SQLst &= vbLf & " ADD f0903_whankumak2 DOUBLE DEFAULT 0 "
             DB_EXECUTE(myCon, SQLst, DbName)
          End If
       Else
