@@ -280,7 +280,7 @@ Partial Public Class clsConnection
                 Sql &= " ADD sk_agemin VARCHAR(3) DEFAULT '' "
                 DB_EXECUTE(myCon, Sql, DbName)
             End If
-            If Not FieldTypeExist(dt, "sk_kormyung", "VARCHAR(200)") Then
+            If Not FieldTypeExist(dt, "sk_kormyung", "VARCHAR(200)") AndAlso Not FieldTypeExist(dt, "sk_kormyung", "VARCHAR(255)") Then
                 Sql = " ALTER TABLE " & tbName & " "
                 Sql &= " MODIFY sk_kormyung VARCHAR(200) DEFAULT '', "
                 Sql &= " MODIFY sk_engmyung VARCHAR(200) DEFAULT '' "
