@@ -69,7 +69,7 @@ Partial Public Class clsConnection
     ''' <summary>
     ''' Creates the admission table, or brings an existing one up to the current column set. The
     ''' upgrade steps run in order, and each is skipped once its sentinel column is present. Running
-    ''' this again on a current table issues no DDL apart from the it_group check.
+    ''' this again on a current table issues no DDL.
     ''' </summary>
     Private Sub ItCreate(myCon As MySqlConnection, ByVal DbName As String, ByVal tbName As String)
         Dim Sql As String = ""
@@ -151,10 +151,10 @@ Partial Public Class clsConnection
                 DB_EXECUTE(myCon, Sql, DbName)
             End If
 
-            ' This runs whenever FieldTypeExist returns False for VARCHAR(2). It sets it_group to
+            ' This runs whenever FieldTypeExist returns True for VARCHAR(2). It sets it_group to
             ' VARCHAR(10), the same width the CREATE branch uses. Applying MODIFY with an
             ' unchanged definition again leaves the data as it is.
-            If FieldTypeExist(sdt, "it_group", "VARCHAR(2)") = False Then
+            If FieldTypeExist(sdt, "it_group", "VARCHAR(2)") = True Then
                 Sql = " ALTER TABLE " & DbName & "." & tbName & " "
                 Sql = Sql & " MODIFY it_group VARCHAR(10) DEFAULT '' "
                 DB_EXECUTE(myCon, Sql, DbName)
