@@ -101,7 +101,7 @@ Partial Public Class clsConnection
                 DB_EXECUTE(myCon, WSQL, DbName)
             End If
 
-            If FieldTypeExist(MyDT, "it_group", "VARCHAR(2)") = False Then
+            If FieldTypeExist(MyDT, "it_group", "VARCHAR(2)") = True Then
                 WSQL = " ALTER TABLE " & DbName & "." & tbName & " "
                 WSQL = WSQL & " MODIFY it_group VARCHAR(10) DEFAULT '' "
                 DB_EXECUTE(myCon, WSQL, DbName)
@@ -189,6 +189,7 @@ Partial Public Class clsConnection
             WSQL = WSQL & " it_guardiantel VARCHAR(30) DEFAULT '', "
             WSQL = WSQL & " it_guardianname2 VARCHAR(50) DEFAULT '', "
             WSQL = WSQL & " it_guardiantel2 VARCHAR(30) DEFAULT '', "
+            WSQL = WSQL & " it_etc21 VARCHAR(255) DEFAULT '', "
             WSQL = WSQL & " PRIMARY KEY ( it_logauto ), "
             WSQL = WSQL & " INDEX emritindex ( it_chart, it_ibymd, it_dc ), "
             WSQL = WSQL & " INDEX itindex ( it_chart, it_ibymd, it_saup, it_fymd, it_dc )) "
