@@ -164,7 +164,7 @@ Partial Public Class clsConnection
                 SqlStr += " ADD st_ghanchupyakall DOUBLE DEFAULT 0 AFTER st_ghanchupyakchung, "
                 SqlStr += " ADD st_bhanchupyak DOUBLE DEFAULT 0 AFTER st_ghanchupyakall, "
 
-                SqlStr += " ADD st_chongkumak DOUBLE DEFAULT 0 AFTER st_bhanmulri,"
+                SqlStr += " ADD st_chongkumak DOUBLE DEFAULT 0 AFTER st_bhanchupyak,"
                 SqlStr += " ADD st_boninkumak DOUBLE DEFAULT 0 AFTER st_chongkumak,"
                 SqlStr += " ADD st_chungkumak DOUBLE DEFAULT 0 AFTER st_boninkumak,"
                 SqlStr += " ADD st_jangkumak DOUBLE DEFAULT 0 AFTER st_chungkumak,"
