@@ -251,7 +251,7 @@ Partial Public Class clsConnection
             Query += " ilban_ymd VARCHAR(8) DEFAULT '', "               '  진료일자 
             Query += " ilban_saupkiho VARCHAR(2) DEFAULT '', "          '  사업장기호
             Query += " ilban_suname VARCHAR(50) DEFAULT '', "           '  수진자명
-            Query += " ilban_sujumin VARCHAR(13) DEFAULT '', "          '  수진자주민
+            Query += " ilban_sujumin VARCHAR(48) DEFAULT '', "          '  수진자주민
             Query += " ilban_sutel VARCHAR(15) DEFAULT '', "            '  수진자전화
             Query += " ilban_supost VARCHAR(6) DEFAULT '', "            '  수진자우편
             Query += " ilban_subunji VARCHAR(100) DEFAULT '', "         '  수진자주소
@@ -437,7 +437,7 @@ Partial Public Class clsConnection
             Query += " so_gubun VARCHAR(4) NOT NULL, "          '  구분
             Query += " so_chymd VarChar(8) DEFAULT '', "        '  출력일자
             Query += " so_suname VARCHAR(50) DEFAULT '', "      '  수진자명
-            Query += " so_sujumin VARCHAR(13) DEFAULT '', "     '  수진자주민
+            Query += " so_sujumin VARCHAR(48) DEFAULT '', "     '  수진자주민
             Query += " so_sutel VARCHAR(15) DEFAULT '', "       '  수진자전화
             Query += " so_supost VARCHAR(6) DEFAULT '', "       '  수진자우편
             Query += " so_subunji VARCHAR(100) DEFAULT '', "    '  수진자주소
