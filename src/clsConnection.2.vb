@@ -1344,6 +1344,7 @@ Partial Public Class clsConnection '테이블 생성 파일
                 Case "jy"
                     hJyCreate(oConn, DataBasNm, TableName)
                 Case "ji"
+                    JiCreate(oConn, DataBasNm, TableName)
                 Case "js"
                     JsCreate(oConn, DataBasNm, TableName)
                 Case "kb"
