@@ -535,8 +535,8 @@ Partial Public Class clsConnection
     End Sub
 
     ''' <summary>
-    ''' Creates the table, or upgrades an older one. The upgrade is keyed on the meindex1 index
-    ''' through IndexExist, not on a column.
+    ''' Creates the table, or upgrades an older one. The first step is keyed on the meindex1 index
+    ''' through IndexExist, the second on the me_gubun column.
     ''' </summary>
     Public Sub MeCreate(ByVal myCon As MySqlConnection, ByVal DbName As String, ByVal tbName As String)
 
@@ -550,7 +550,7 @@ Partial Public Class clsConnection
                 Call DB_EXECUTE(myCon, Query, DbName)
             End If
 
-            If IndexExist(dt, "meindex1") Then
+            If FieldExist(dt, "me_gubun") = False Then
                 Query = " ALTER TABLE " & DbName & "." & tbName & " "
                 Query = Query & " DROP INDEX meindex1, "
                 Query = Query & " ADD me_gubun VARCHAR(2) DEFAULT '' AFTER me_ymd, "
