@@ -310,6 +310,7 @@ Partial Public Class clsConnection
             sQuery &= " gn_etc7 VARCHAR(255) DEFAULT '', "
             sQuery &= " gn_etc8 VARCHAR(255) DEFAULT '', "
             sQuery &= " gn_mdanga DOUBLE DEFAULT 0, "
+            sQuery &= " gn_cdanga DOUBLE DEFAULT 0, "
             sQuery &= " gn_drugmargin DOUBLE DEFAULT 0, "
             sQuery &= " PRIMARY KEY ( gn_week, gn_section, gn_saup, gn_weibgu, gn_chart, gn_yuhyung, gn_ackgubun, gn_inymd, gn_gidup, gn_dup )) "
             If WSREC.DBEtc = "4" Then
