@@ -210,7 +210,7 @@ Partial Public Class clsConnection
     End Sub
     ''' <summary>
     ''' Brings the prescription-header table up to date. A missing table is created; an existing one
-    ''' gets only the two changes checked below.
+    ''' gets only the three changes checked below.
     ''' </summary>
     Private Sub GiCreate(ByVal myCon As MySqlConnection, DbName As String, tbName As String)
         Dim qry As String = ""
@@ -224,6 +224,15 @@ Partial Public Class clsConnection
                 ' MODIFY to NOT NULL makes the server reject the ALTER, or store '' instead,
                 ' depending on its SQL mode, if any existing row holds NULL in gi_jumin.
                 qry = qry & " MODIFY gi_jumin VARCHAR(48) NOT NULL "
+                DB_EXECUTE(myCon, qry, DbName)
+            End If
+            ' As in GeCreate, the key is dropped and rebuilt in the same statement that adds the
+            ' section column. Existing rows get section '0', so their keys stay unique.
+            If FieldExist(dt, "gi_section") = False Then
+                qry = " ALTER TABLE " & DbName & "." & tbName & " "
+                qry = qry & " DROP PRIMARY KEY,"
+                qry = qry & " ADD gi_section VARCHAR(2) NOT NULL DEFAULT '0' AFTER gi_week, "
+                qry = qry & " ADD PRIMARY KEY ( gi_week, gi_section, gi_saup, gi_weibgu, gi_chart, gi_yuhyung, gi_ackgubun, gi_inymd, gi_dup ) "
                 DB_EXECUTE(myCon, qry, DbName)
             End If
             ' Same type check and widening as ge_ackgubun. gi_ackgubun is part of the key here
@@ -334,7 +343,7 @@ Partial Public Class clsConnection
             qry = qry & " gi_etc14 VARCHAR(255) DEFAULT '', "
             qry = qry & " gi_etc15 VARCHAR(255) DEFAULT '', "
             qry = qry & " gi_enctype VARCHAR(1) DEFAULT 'Y', "
-            ' gi_section is part of this key, but the existing-table branch above never adds it.
+            ' gi_section is part of this key; the existing-table branch above adds it when missing.
             qry = qry & " PRIMARY KEY ( gi_week, gi_section, gi_saup, gi_weibgu, gi_chart, gi_yuhyung, gi_ackgubun, gi_inymd, gi_dup ))  "
             If WSREC.DBEtc = "4" Then
                 qry = qry & " ENGINE=Aria, Row_Format=Page, Transactional=0 "
