@@ -621,7 +621,7 @@ Partial Public Class clsConnection
             sSql = sSql & " f0208_bigo TEXT, "
 
             sSql = sSql & " PRIMARY KEY ( f0208_schasu, f0208_jupnum, f0208_mcnum, " &
-                                         "f0208_chilyun, f0208_cnum, f0208_milyun, f0208_julnum, f0208_dup )) "
+                                         "f0208_chilyun, f0208_cnum, f0208_milyun, f0208_julnum, f0208_dup, f0208_sayu )) "
 
             If WSREC.DBEtc = "4" Then
                 sSql = sSql & " ENGINE=Aria, Row_Format=Page, Transactional=0 "
