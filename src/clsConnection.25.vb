@@ -153,9 +153,11 @@ Partial Public Class clsConnection
                 W_Sql = W_Sql & " ADD f0402_jpbchungkumak DOUBLE NOT NULL "
                 Call DB_EXECUTE(myCon, W_Sql, DbName)
 
-                W_Sql = " ALTER TABLE " & DbName & "." & tbName & " "
-                W_Sql = W_Sql & " CHANGE f0202_jbhbonkumak f0402_jbhbonkumak DOUBLE NOT NULL "
-                Call DB_EXECUTE(myCon, W_Sql, DbName)
+                If FieldExist(TableRow, "f0202_jbhbonkumak") = True Then
+                    W_Sql = " ALTER TABLE " & DbName & "." & tbName & " "
+                    W_Sql = W_Sql & " CHANGE f0202_jbhbonkumak f0402_jbhbonkumak DOUBLE NOT NULL "
+                    Call DB_EXECUTE(myCon, W_Sql, DbName)
+                End If
             End If
 
 
