@@ -147,7 +147,7 @@ Partial Public Class clsConnection
 
             ' Only the type of sk_kormyung is tested, yet both name columns are restated as
             ' VARCHAR(200) in one statement.
-            If FieldTypeExist(dt, "sk_kormyung", "VARCHAR(200)") = False Then
+            If FieldTypeExist(dt, "sk_kormyung", "VARCHAR(200)") = False AndAlso FieldTypeExist(dt, "sk_kormyung", "VARCHAR(255)") = False Then
                 SqlStr = " ALTER TABLE " & tbName & " "
                 SqlStr = SqlStr & " MODIFY sk_kormyung VARCHAR(200) DEFAULT '', "
                 SqlStr = SqlStr & " MODIFY sk_engmyung VARCHAR(200) DEFAULT '' "
