@@ -259,9 +259,8 @@ Partial Public Class clsConnection
                 SQL = SQL & " ADD kb_etc5 VARCHAR(255) DEFAULT '', "
                 ' The new key is built while every row still has kb_jrauto = 0, so existing rows
                 ' must already be unique over the other seven columns. If they are not, the whole
-                ' ALTER fails and nothing is added. This key (kb_jrauto, kb_ymd) differs from the
-                ' one CREATE TABLE uses below (kb_dd), so upgraded and new tables keep different
-                ' uniqueness rules.
+                ' ALTER fails and nothing is added. CREATE TABLE below uses this same key, so
+                ' upgraded and new tables keep the same uniqueness rules.
                 SQL = SQL & " ADD PRIMARY KEY ( kb_jrauto, kb_saup, kb_weibgu, kb_chart, kb_yuhyung, kb_jinchal, kb_ymd, kb_gyobu ) "
 
                 Call DB_EXECUTE(myCon, SQL, DbName)
@@ -292,7 +291,7 @@ Partial Public Class clsConnection
         SQL = SQL & " kb_etc3 VARCHAR(255) DEFAULT '', "
         SQL = SQL & " kb_etc4 VARCHAR(255) DEFAULT '', "
         SQL = SQL & " kb_etc5 VARCHAR(255) DEFAULT '', "
-        SQL = SQL & " PRIMARY KEY (kb_saup, kb_weibgu, kb_chart, kb_yuhyung, kb_jinchal, kb_dd, kb_gyobu), "
+        SQL = SQL & " PRIMARY KEY ( kb_jrauto, kb_saup, kb_weibgu, kb_chart, kb_yuhyung, kb_jinchal, kb_ymd, kb_gyobu ), "
         SQL = SQL & " INDEX emrkbindex ( kb_ymd )) "
         If WSREC.DBEtc = "4" Then SQL = SQL & " ENGINE=Aria, Row_Format=Page, Transactional=0 "
         Call DB_EXECUTE(myCon, SQL, DbName)
