@@ -159,7 +159,11 @@ Partial Public Class clsConnection
                 strSql = strSql & " ADD or_etc3 VARCHAR(255) DEFAULT '', "
                 strSql = strSql & " ADD or_etc4 VARCHAR(255) DEFAULT '', "
                 strSql = strSql & " ADD or_etc5 VARCHAR(255) DEFAULT '', "
-                strSql = strSql & " ADD PRIMARY KEY ( or_auto ), "
+                strSql = strSql & " ADD PRIMARY KEY ( or_auto ) "
+                DB_EXECUTE(myCon, strSql, DbName)
+                ' The index is added in its own statement, so an older table that already has
+                ' emrodrindex still receives the columns above.
+                strSql = " ALTER TABLE " & DbName & "." & tbName & " "
                 strSql = strSql & " ADD INDEX emrodrindex ( or_saup, or_chart, or_ibymd, or_ymd, or_gubun, or_dup, or_dc ) "
                 ' This ALTER adds no ENGINE clause, so the table keeps whatever engine it already
                 ' had, Aria or not.
