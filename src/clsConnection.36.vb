@@ -307,7 +307,12 @@ Partial Public Class clsConnection
             ' Under Aria, an AUTO_INCREMENT column that is second in the key is numbered per value
             ' of the leading column. For example, ps_pslno 5 gets ps_no 1, 2, 3, and ps_pslno 6
             ' starts again at 1.
-            strSql += " PRIMARY KEY ( ps_pslno, ps_no ))  "
+            strSql += " PRIMARY KEY ( ps_pslno, ps_no ) "
+            ' Other engines need an index that starts with the AUTO_INCREMENT column.
+            If WSREC.DBEtc <> "4" Then
+                strSql += ", INDEX psnoindex ( ps_no ) "
+            End If
+            strSql += ")  "
             If WSREC.DBEtc = "4" Then
                 strSql += " ENGINE=Aria, Row_Format=Page, Transactional=0 "
             End If
