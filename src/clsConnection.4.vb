@@ -135,18 +135,23 @@ Partial Public Class clsConnection
                 ' goes after the one added just before it, which matches the column order of the
                 ' create path.
                 Query = Query & " ADD mc_grpcheck CHAR(1) DEFAULT '0' AFTER mc_etc3, "
-                Query = Query & " ADD mc_lgroup VARCHAR(10) DEFAULT '' AFTER mc_grpcheck, "
+                Query = Query & " ADD mc_lgroup VARCHAR(100) DEFAULT '' AFTER mc_grpcheck, "
                 Query = Query & " ADD mc_lgroupname VARCHAR(100) DEFAULT '' AFTER mc_lgroup, "
-                Query = Query & " ADD mc_mgroup VARCHAR(10) DEFAULT '' AFTER mc_lgroupname, "
+                Query = Query & " ADD mc_mgroup VARCHAR(100) DEFAULT '' AFTER mc_lgroupname, "
                 Query = Query & " ADD mc_mgroupname VARCHAR(100) DEFAULT '' AFTER mc_mgroup, "
-                Query = Query & " ADD mc_sgroup VARCHAR(10) DEFAULT '' AFTER mc_mgroupname, "
+                Query = Query & " ADD mc_sgroup VARCHAR(100) DEFAULT '' AFTER mc_mgroupname, "
                 Query = Query & " ADD mc_sgroupname VARCHAR(100) DEFAULT '' AFTER mc_sgroup, "
                 Query = Query & " ADD mc_chejil VARCHAR(100) DEFAULT '' AFTER mc_sgroupname, "
-                Query = Query & " ADD mc_bigo TEXT AFTER mc_chejil, "
+                If FieldExist(myDt, "mc_chamgo") Then
+                    Query = Query & " CHANGE mc_chamgo mc_bigo TEXT AFTER mc_chejil, "
+                Else
+                    Query = Query & " ADD mc_bigo TEXT AFTER mc_chejil, "
+                End If
                 Query = Query & " ADD mc_etc4 VARCHAR(255) DEFAULT '' AFTER mc_bigo , "
                 Query = Query & " ADD mc_etc5 VARCHAR(255) DEFAULT '' AFTER mc_etc4, "
                 Query = Query & " ADD mc_etc6 VARCHAR(255) DEFAULT '' AFTER mc_etc5 "
                 DB_EXECUTE(myCon, Query, DbName)
+                myDt = TableSchema_SetDataTable(myCon, DbName, tbName)
             End If
 
             ' Renames the older mc_chamgo column to mc_bigo as TEXT and keeps its data. CHANGE

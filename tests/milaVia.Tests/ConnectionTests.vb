@@ -160,4 +160,15 @@ Public Class ConnectionTests
         Assert.Equal(1, My_SELECT(myCon, "SHOW INDEX FROM bh WHERE Key_name = 'bhautoIndex'", ConnectionDb.Db).Rows.Count)
     End Sub
 
+    <Fact>
+    Public Sub Second_call_moves_the_notes_of_mc_chamgo_into_mc_bigo_of_hmc()
+        My_EXECUTE(myCon, "DROP TABLE IF EXISTS hmc", ConnectionDb.Db)
+        My_EXECUTE(myCon, "CREATE TABLE hmc (mc_code VARCHAR(8) NOT NULL, mc_jinchal VARCHAR(2) DEFAULT '', mc_myung VARCHAR(60) DEFAULT '', mc_etc1 VARCHAR(255) DEFAULT '', mc_etc2 VARCHAR(255) DEFAULT '', mc_etc3 VARCHAR(255) DEFAULT '', mc_chamgo VARCHAR(255) DEFAULT '', PRIMARY KEY (mc_code))", ConnectionDb.Db)
+        My_EXECUTE(myCon, "INSERT INTO hmc (mc_code, mc_chamgo) VALUES ('H100', 'old note')", ConnectionDb.Db)
+        db.Create("", "hmc")
+        Dim cols = db.Columns("hmc")
+        Assert.True(cols.ContainsKey("mc_lgroup") AndAlso Not cols.ContainsKey("mc_chamgo"))
+        Assert.Equal("old note", CStr(My_SELECT(myCon, "SELECT mc_bigo FROM hmc WHERE mc_code = 'H100'", ConnectionDb.Db).Rows(0)(0)))
+    End Sub
+
 End Class
