@@ -137,8 +137,8 @@ Partial Public Class clsConnection
         SqlStr += " Eng_ymd VARCHAR(8) DEFAULT '', "
         SqlStr += " Eng_saupkiho VARCHAR(2) DEFAULT '', "
         SqlStr += " Eng_suname VARCHAR(50) DEFAULT '', "
-        ' A new table gets 13 characters here. Only the upgrade path above sets 48.
-        SqlStr += " Eng_sujumin VARCHAR(13) DEFAULT '', "
+        ' A new table gets 48 characters here, the same width the upgrade path above sets.
+        SqlStr += " Eng_sujumin VARCHAR(48) DEFAULT '', "
         SqlStr += " Eng_sutel VARCHAR(15) DEFAULT '', "
         SqlStr += " Eng_supost VARCHAR(6) DEFAULT '', "
         SqlStr += " Eng_subunji VARCHAR(100) DEFAULT '', "

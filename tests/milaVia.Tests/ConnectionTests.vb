@@ -171,4 +171,14 @@ Public Class ConnectionTests
         Assert.Equal("old note", CStr(My_SELECT(myCon, "SELECT mc_bigo FROM hmc WHERE mc_code = 'H100'", ConnectionDb.Db).Rows(0)(0)))
     End Sub
 
+    ' Schema part 2: a new table that already carries its enctype column is never widened by the
+    ' upgrade, so its resident-number column must hold the encrypted form (HEX of AES, 32 characters).
+    <Theory>
+    <InlineData("engjindan", "Eng_num", "Eng_sujumin")>
+    Public Sub New_table_keeps_an_encrypted_resident_number_whole(table As String, key As String, column As String)
+        db.Create("", table)
+        My_EXECUTE(myCon, "INSERT INTO " & table & " (" & key & ", " & column & ") VALUES ('1', HEX(AES_ENCRYPT('8001011234567', 'k')))", ConnectionDb.Db)
+        Assert.Equal("8001011234567", CStr(My_SELECT(myCon, "SELECT IFNULL(CAST(AES_DECRYPT(UNHEX(" & column & "), 'k') AS CHAR), '') FROM " & table & " WHERE " & key & " = '1'", ConnectionDb.Db).Rows(0)(0)))
+    End Sub
+
 End Class
