@@ -31,8 +31,8 @@ Partial Public Class clsConnection
             strQuery += " ca_authnum VARCHAR(15) NOT NULL, "
             strQuery += " ca_vat DOUBLE, "
             strQuery += " ca_svckumak DOUBLE, "
-            strQuery += " ca_cardno VARCHAR(40), "
-            strQuery += " ca_endterm VARCHAR(4), "
+            strQuery += " ca_cardno VARCHAR(96), "
+            strQuery += " ca_endterm VARCHAR(48), "
             strQuery += " ca_halbu VARCHAR(2), "
             strQuery += " ca_membernum VARCHAR(20), "
             strQuery += " ca_ddcflag VARCHAR(1), "
@@ -67,7 +67,7 @@ Partial Public Class clsConnection
             strQuery += " ca_customname VARCHAR(20) DEFAULT '', "
             strQuery += " ca_msg2 VARCHAR(50) DEFAULT '', "
             strQuery += " ca_junmun VARCHAR(3) DEFAULT '', "
-            strQuery += " ca_trackdata VARCHAR(40) DEFAULT '', "
+            strQuery += " ca_trackdata VARCHAR(96) DEFAULT '', "
             strQuery += " ca_gift VARCHAR(40) DEFAULT '',  "
             strQuery += " ca_sysdate VARCHAR(14) DEFAULT '', "
             strQuery += " ca_comname VARCHAR(50) DEFAULT '', "
@@ -94,7 +94,7 @@ Partial Public Class clsConnection
                 strQuery += " ADD ca_enctype VARCHAR(1) DEFAULT 'Y', "
 
                 ' A table made by the CREATE above already has ca_enctype. This branch never runs
-                ' for it, and its card columns keep the CREATE widths of 40, 4 and 40.
+                ' for it, and its card columns already have these widths from the CREATE.
                 strQuery += " MODIFY ca_cardno VARCHAR(96) DEFAULT '', "
                 strQuery += " MODIFY ca_endterm VARCHAR(48) DEFAULT '', "
                 strQuery += " MODIFY ca_trackdata VARCHAR(96) DEFAULT '' "
@@ -365,7 +365,7 @@ Partial Public Class clsConnection
             strQuery += " jjd_saupkiho VARCHAR(2) NOT NULL, "
 
             strQuery += " jjd_suname VARCHAR(50) DEFAULT '', "
-            strQuery += " jjd_sujumin VARCHAR(13) DEFAULT '', "
+            strQuery += " jjd_sujumin VARCHAR(48) DEFAULT '', "
             strQuery += " jjd_supost VARCHAR(6) DEFAULT '', "
             strQuery += " jjd_subunji VARCHAR(200) DEFAULT '', "
             strQuery += " jjd_sutel VARCHAR(15) DEFAULT '', "
@@ -410,8 +410,8 @@ Partial Public Class clsConnection
             DB_EXECUTE(myCon, strQuery, DbName)
         Else
             ' The presence of jjd_enctype marks both changes as done: the new column and the
-            ' widened jjd_sujumin. A freshly created table already has the column, so its
-            ' jjd_sujumin keeps the CREATE width of 13.
+            ' widened jjd_sujumin. A freshly created table already has the column, and its
+            ' jjd_sujumin is already 48 wide from the CREATE.
             If FieldExist(dt, "jjd_enctype") = False Then
                 strQuery = " ALTER TABLE " & tbName & " "
                 strQuery += " ADD jjd_enctype VARCHAR(1) DEFAULT 'Y', "
@@ -437,7 +437,7 @@ Partial Public Class clsConnection
             strQuery += " js_daepyo VARCHAR(20) DEFAULT '', "
             strQuery += " js_hosjuso VARCHAR(200) DEFAULT '', "
             strQuery += " js_suname VARCHAR(8) DEFAULT '', "
-            strQuery += " js_sujumin VARCHAR(13) DEFAULT '', "
+            strQuery += " js_sujumin VARCHAR(48) DEFAULT '', "
             strQuery += " js_supost VARCHAR(6) DEFAULT '', "
             strQuery += " js_sujuso VARCHAR(200) DEFAULT '', "
             strQuery += " js_jangsung VARCHAR(8) DEFAULT '', "
@@ -478,8 +478,8 @@ Partial Public Class clsConnection
                 strQuery += " ,MODIFY COLUMN js_balhangja  VARCHAR(100) "
                 DB_EXECUTE(myCon, strQuery, DbName)
             End If
-            ' A freshly created table already has js_enctype, so its js_sujumin keeps the CREATE
-            ' width of 13.
+            ' A freshly created table already has js_enctype, and its js_sujumin is already 48
+            ' wide from the CREATE.
             If FieldExist(dt, "js_enctype") = False Then
                 strQuery = " ALTER TABLE " & tbName & " "
                 strQuery += " ADD js_enctype VARCHAR(1) DEFAULT 'Y', "
