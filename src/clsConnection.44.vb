@@ -78,7 +78,10 @@ Partial Public Class clsConnection
             SQL &= " hl_etc5 VARCHAR(255) DEFAULT '', "
             ' Rows are unique per (hl_ymd, hl_auto). A lookup that gives only hl_auto cannot use
             ' this key, because hl_ymd leads it.
-            SQL &= " PRIMARY KEY ( hl_ymd, hl_auto )) "
+            SQL &= " PRIMARY KEY ( hl_ymd, hl_auto ) "
+            ' Other engines need hl_auto to lead an index of its own.
+            If WSREC.DBEtc <> "4" Then SQL &= ", INDEX hlautoIndex ( hl_auto ) "
+            SQL &= ") "
             ' Table options must follow the closing parenthesis of the column list, so they are
             ' appended after the key definition. Aria with Transactional=0 gives this table no
             ' crash recovery. With any other DBEtc value the server's default engine is used.
@@ -162,6 +165,8 @@ Partial Public Class clsConnection
             SQL &= " hd_etc4 VARCHAR(255) DEFAULT '', "
             SQL &= " hd_etc5 VARCHAR(255) DEFAULT '', "
             SQL &= " PRIMARY KEY ( hd_ymd, hd_auto ), "
+            ' Other engines need hd_auto to lead an index of its own.
+            If WSREC.DBEtc <> "4" Then SQL &= " INDEX hdautoIndex ( hd_auto ), "
             ' hoIndex serves lookups that start with hd_saup. A query on hd_chart alone cannot use
             ' it.
             SQL &= " INDEX hoIndex ( hd_saup, hd_chart, hd_yuhyung, hd_chk )) "
@@ -542,7 +547,7 @@ Partial Public Class clsConnection
             SQL = SQL & " gnro_chartnum VARCHAR(8) DEFAULT '', "
             SQL = SQL & " gnro_saupkiho VARCHAR(2) DEFAULT '', "
             SQL = SQL & " gnro_suname VARCHAR(50) DEFAULT '', "
-            SQL = SQL & " gnro_sujumin VARCHAR(13) DEFAULT '', "
+            SQL = SQL & " gnro_sujumin VARCHAR(48) DEFAULT '', "
             SQL = SQL & " gnro_born VARCHAR(8) DEFAULT '', "
             SQL = SQL & " gnro_neyong1 VARCHAR(50) DEFAULT '', "
             SQL = SQL & " gnro_neyong2 VARCHAR(50) DEFAULT '', "
