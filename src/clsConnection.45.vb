@@ -86,7 +86,7 @@ Partial Public Class clsConnection
                 Call DB_EXECUTE(myCon, SQL, DbName)
             End If
 
-            If IndexExist(myTable, "emrdlindex2 ") = False Then
+            If IndexExist(myTable, "emrdlindex2") = False Then
                 SQL = " ALTER TABLE " & DbName & "." & tbName & " " & vbTab & vbTab & vbTab
                 SQL = SQL & " ADD INDEX  emrdlindex2 ( dl_saup, dl_ymd )  "
                 Call DB_EXECUTE(myCon, SQL, DbName)
@@ -297,6 +297,10 @@ Partial Public Class clsConnection
             ' separately for each drl_dlauto value. For example, two parents with three reasons
             ' each both get drl_auto 1, 2 and 3.
             SQL = SQL & " PRIMARY KEY ( drl_dlauto, drl_auto ), "
+            ' Other engines need drl_auto to lead an index of its own.
+            If WSREC.DBEtc <> "4" Then
+                SQL = SQL & " INDEX emrdrlindex3 ( drl_auto ), "
+            End If
             SQL = SQL & " INDEX emrdrlindex1 ( drl_saup, drl_weibgu, drl_chart, drl_yuhyung, drl_jinchal, drl_ymd, drl_index, drl_seq, drl_ordernumber, drl_yscode, drl_dc ), "
             SQL = SQL & " INDEX emrdrlindex2 ( drl_chart, drl_ymd, drl_ordernumber, drl_type, drl_level, drl_dc ) ) "
 
