@@ -240,7 +240,7 @@ Partial Public Class clsConnection
             Query += " io_nurse VARCHAR(50) NOT NULL, "
             Query += " io_batch VARCHAR(1) NOT NULL DEFAULT '0', "
             Query += " io_batchtime VARCHAR(20) NOT NULL, "
-            Query += " io_in_index VARCHAR(1) NOT NULL DEFAULT 'O', "
+            Query += " io_in_index VARCHAR(1) NOT NULL DEFAULT '0', "
             Query += " io_in_dietg DOUBLE NOT NULL, "
             Query += " io_in_dietcal DOUBLE NOT NULL, "
             Query += " io_in_water DOUBLE NOT NULL, "
