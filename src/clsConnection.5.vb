@@ -358,7 +358,9 @@ Partial Public Class clsConnection
             sSQL &= " sys_jinchal VARCHAR(2) NOT NULL, "
             sSQL &= " sys_ymd VARCHAR(8) NOT NULL, "
             sSQL &= " sys_chart VARCHAR(8) NOT NULL, "
+            sSQL &= " sys_yuhyung VARCHAR(2) NOT NULL, "
             sSQL &= " sys_yscode VARCHAR(8) NOT NULL, "
+            sSQL &= " sys_dup INTEGER NOT NULL, "
             sSQL &= " sys_myung VARCHAR(60) DEFAULT '', "
             sSQL &= " sys_gmcode VARCHAR(1) DEFAULT '', "
             ' Numeric amounts default to 0 rather than NULL, so sums over rows that never set them
