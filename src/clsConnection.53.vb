@@ -286,8 +286,8 @@ Partial Public Class clsConnection
                 Query += " ADD el_mrfkind VARCHAR(60) DEFAULT ' ' AFTER el_dc, "
                 Query += " ADD el_mrfetc2 VARCHAR(255) DEFAULT ' ' AFTER el_mrfkind, "
                 Query += " ADD el_mrfgubun CHAR(1) DEFAULT '0' AFTER el_mrfetc2, "
-                ' Rows that already exist get this column's default, 0.
-                Query += " ADD el_count INTEGER DEFAULT 0 AFTER el_seq "
+                ' Rows that already exist get this column's default, 1, as in the CREATE.
+                Query += " ADD el_count INTEGER DEFAULT 1 AFTER el_seq "
                 Call DB_EXECUTE(myCon, Query, DbName)
             End If
         End If
