@@ -497,6 +497,7 @@ Partial Public Class clsConnection
             If Not FieldExist(dt, "cal_form") Then
                 sQuery = " ALTER TABLE " & tbName & " "
                 sQuery += " ADD cal_form VARCHAR(2) NOT NULL AFTER cal_ymd "
+                DB_EXECUTE(myCon, sQuery, DbName)
                 Return
             End If
         Else

@@ -182,4 +182,12 @@ Public Class ConnectionTests
         Assert.Equal("8001011234567", CStr(My_SELECT(myCon, "SELECT IFNULL(CAST(AES_DECRYPT(UNHEX(" & column & "), 'k') AS CHAR), '') FROM " & table & " WHERE " & key & " = '1'", ConnectionDb.Db).Rows(0)(0)))
     End Sub
 
+    ' An older civilasslist without cal_form receives the column on the next call.
+    <Fact>
+    Public Sub Second_call_adds_cal_form_to_an_older_civilasslist()
+        My_EXECUTE(myCon, "CREATE TABLE civilasslist (cal_site VARCHAR(1) NOT NULL, cal_ymd VARCHAR(8) NOT NULL, cal_number VARCHAR(30) NOT NULL, PRIMARY KEY (cal_site, cal_ymd, cal_number))", ConnectionDb.Db)
+        db.Create("", "civilasslist")
+        Assert.True(db.Columns("civilasslist").ContainsKey("cal_form"))
+    End Sub
+
 End Class
