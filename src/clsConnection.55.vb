@@ -64,8 +64,11 @@ Partial Public Class clsConnection
             Query = Query & " drm_etc4 VARCHAR(255) DEFAULT '', "  '예비4  일수
             Query = Query & " drm_etc5 VARCHAR(255) DEFAULT '', "    '예비5
             Query = Query & " PRIMARY KEY ( drm_dlauto, drm_auto ), "
+            ' Other engines need drm_auto to lead an index of its own.
+            If WSREC.DBEtc <> "4" Then Query = Query & " INDEX emrdrmindex0 ( drm_auto ), "
             Query = Query & " INDEX emrdrmindex1 ( drm_chart, drm_ymd, drm_seq, drm_jyseq, drm_ordernumber, drm_yscode, drm_dc )) "
-            ' AUTO_INCREMENT as the second key column needs Aria (InnoDB rejects it), as in the sibling tables.
+            ' Under Aria, AUTO_INCREMENT as the second key column is numbered per drm_dlauto; other engines
+            ' (InnoDB rejects it alone) get emrdrmindex0 above.
             If WSREC.DBEtc = "4" Then Query = Query & " ENGINE=Aria, Row_Format=Page, Transactional=0 "
             DB_EXECUTE(myCon, Query, DbName)
         Else
