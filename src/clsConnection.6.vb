@@ -165,7 +165,7 @@ Partial Public Class clsConnection
             SQL = SQL & " jsd_saup VARCHAR(2) NOT NULL, "
             SQL = SQL & " jsd_ymd VARCHAR(8) NOT NULL, "
             SQL = SQL & " jsd_gubun VARCHAR(1) NOT NULL, "
-            SQL = SQL & " jsd_chk VARCHAR(1) NOT NULL, "
+            SQL = SQL & " jsd_chk VARCHAR(2) NOT NULL, "
             SQL = SQL & " jsd_time VARCHAR(8) NOT NULL, "
             SQL = SQL & " jsd_chart VARCHAR(8) NOT NULL, "
             SQL = SQL & " jsd_yuhyung VARCHAR(2) DEFAULT '', "
