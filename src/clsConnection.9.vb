@@ -79,7 +79,7 @@ Partial Public Class clsConnection
             SQL &= " doctor_etc5 VARCHAR(255) DEFAULT '', "
             SQL &= " doctor_etc6 VARCHAR(255) DEFAULT '', "
             SQL &= " doctor_kind VARCHAR(1) DEFAULT '1', "
-            SQL &= " doctor_skwamok VARCHAR(1) DEFAULT '1', "
+            SQL &= " doctor_skwamok VARCHAR(2) DEFAULT '00', "
             SQL &= " doctor_etc7 VARCHAR(255) DEFAULT '', "
             SQL &= " doctor_etc8 VARCHAR(255) DEFAULT '', "
             SQL &= " doctor_etc9 VARCHAR(255) DEFAULT '', "
@@ -218,7 +218,6 @@ Partial Public Class clsConnection
                 DB_EXECUTE(myCon, SQL, DbName)
                 '
                 SQL = " UPDATE " & DbName & "." & tbName & " SET "
-                SQL &= " user_etc1 = user_pass, "
                 SQL &= " user_pass = MD5(user_pass) "      ' passwd 
                 DB_EXECUTE(myCon, SQL, DbName)
             End If

@@ -190,4 +190,13 @@ Public Class ConnectionTests
         Assert.True(db.Columns("civilasslist").ContainsKey("cal_form"))
     End Sub
 
+    ' The screens write doctor_skwamok "00"; a fresh doctor table must keep both characters.
+    <Fact>
+    Public Sub Fresh_doctor_table_keeps_a_two_character_doctor_skwamok()
+        My_EXECUTE(myCon, "DROP TABLE IF EXISTS doctor", ConnectionDb.Db)
+        db.Create("", "doctor")
+        My_EXECUTE(myCon, "REPLACE INTO doctor (doctor_code, doctor_ymd, doctor_skwamok) VALUES ('D1', '20240101', '00')", ConnectionDb.Db)
+        Assert.Equal("00", CStr(My_SELECT(myCon, "SELECT doctor_skwamok FROM doctor WHERE doctor_code = 'D1'", ConnectionDb.Db).Rows(0)(0)))
+    End Sub
+
 End Class
