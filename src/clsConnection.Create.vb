@@ -128,7 +128,7 @@ Partial Public Class clsConnection
                 idx = idx & " ADD PRIMARY KEY ( vs_auto ), "
                 ' Every column named in this index must already exist in the old table, or the
                 ' entire statement fails.
-                idx = idx & " ADD INDEX emrnsindex ( vs_saup, vs_chart, vs_ibymd, vs_ymd, vs_time, vs_dc ) "
+                idx = idx & " ADD INDEX emrvsindex ( vs_saup, vs_chart, vs_ibymd, vs_ymd, vs_time, vs_dc ) "
                 DB_EXECUTE(myCon, idx, DbName)
             End If
             ' Each index is checked on its own, so a table upgraded by an earlier run gets only
@@ -453,7 +453,7 @@ Partial Public Class clsConnection
                 idx = idx & " ADD INDEX emrnsindex ( ns_saup, ns_chart, ns_ibymd, ns_ymd, ns_time, ns_dup, ns_dc ) "
                 DB_EXECUTE(myCon, idx, DbName)
             End If
-            If Not FieldExist(dt, "ns_shift") Then
+            If FieldExist(dt, "ns_dc") AndAlso Not FieldExist(dt, "ns_shift") Then
                 idx = " ALTER TABLE " & DbName & "." & tbName & " "
                 idx = idx & " ADD ns_shift VARCHAR(1) DEFAULT 'D' "
                 DB_EXECUTE(myCon, idx, DbName)
