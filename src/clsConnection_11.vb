@@ -523,8 +523,8 @@ Partial Public Class clsConnection
 
             SqlStr += " ca_vat DOUBLE, "
             SqlStr += " ca_svckumak DOUBLE, "
-            SqlStr += " ca_cardno VARCHAR(40), "
-            SqlStr += " ca_endterm VARCHAR(4), "
+            SqlStr += " ca_cardno VARCHAR(96), "
+            SqlStr += " ca_endterm VARCHAR(48), "
             SqlStr += " ca_halbu VARCHAR(2), "
 
             SqlStr += " ca_membernum VARCHAR(20), "
@@ -565,7 +565,7 @@ Partial Public Class clsConnection
             SqlStr += " ca_customname VARCHAR(20) DEFAULT '', "
             SqlStr += " ca_msg2 VARCHAR(50) DEFAULT '', "
 
-            SqlStr += " ca_trackdata VARCHAR(40) DEFAULT '' , "
+            SqlStr += " ca_trackdata VARCHAR(96) DEFAULT '' , "
             SqlStr += " ca_gift VARCHAR(40) DEFAULT '',   "
             SqlStr += " ca_junmun VARCHAR(3) DEFAULT '', "
             SqlStr += " ca_sugi VARCHAR(1) DEFAULT '', "
