@@ -103,10 +103,10 @@ Partial Public Class clsConnection
             query &= " i010_seosikno VARCHAR(4) DEFAULT '', "
             query &= " i010_yoyangkiho VARCHAR(7) DEFAULT '', "
             query &= " i010_tongjiymd VARCHAR(8) DEFAULT '', "
-            query &= " i010_jupsuno VARCHAR(8) DEFAULT '', "
+            query &= " i010_jupsuno VARCHAR(15) DEFAULT '', "
             query &= " i010_gensu INTEGER DEFAULT 0, "
             query &= " i010_chung DOUBLE DEFAULT 0, "
-            query &= " i010_sayu VARCHAR(2) DEFAULT '', "
+            query &= " i010_sayu VARCHAR(4) DEFAULT '', "
             query &= " i010_chamgo TEXT, "
             ' These four columns are NOT NULL with no DEFAULT, so every insert must supply them,
             ' or it depends on the server SQL mode.
