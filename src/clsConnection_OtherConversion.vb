@@ -124,7 +124,7 @@ Partial Public Class clsConnection
         If dt.Rows.Count <> 0 Then
             If FieldExist(dt, "iol_center") = False Then
                 SqlQuery = " ALTER TABLE " & DbName & "." & tbName & " "
-                SqlQuery += " DROP INDEX emrioindex1, "
+                SqlQuery += " DROP INDEX emriolindex1, "
                 SqlQuery += " ADD iol_centername VARCHAR(100) NOT NULL AFTER iol_lymd, "
                 ' After both clauses the order is iol_lymd, iol_center, iol_centername,
                 ' matching the CREATE branch.
