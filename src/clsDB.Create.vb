@@ -134,7 +134,7 @@ Partial Public Class clsConnection
             SqlQuery &= " ur_jinchal VARCHAR(2) DEFAULT '', "
             SqlQuery &= " ur_bokiho VARCHAR(8) DEFAULT '', "
             SqlQuery &= " ur_hostname VARCHAR(10) DEFAULT '', "
-            SqlQuery &= " ur_hostjumin VARCHAR(13) DEFAULT '', "
+            SqlQuery &= " ur_hostjumin VARCHAR(48) DEFAULT '', "
             SqlQuery &= " ur_suname VARCHAR(50) DEFAULT '', "
             SqlQuery &= " ur_jumin VARCHAR(48) DEFAULT '', "
             SqlQuery &= " ur_juso VARCHAR(255) DEFAULT '', "
