@@ -267,6 +267,8 @@ Partial Public Class frmOtherType4
 
                     JT1 = MSSQL_SELECT(msCon, SQL1, "")
 
+                    Jk.Initialize()
+
                     If JT1.Rows.Count > 0 Then
 
                         For Each Row1 As DataRow In JT1.Rows
@@ -365,7 +367,8 @@ Partial Public Class frmOtherType4
 
                     JT1 = Nothing
 
-                    ' Jk holds the values of the last price row processed.
+                    ' Jk holds the values of the last price row processed, or initial values when
+                    ' the item has no price rows.
                     Call yjTableInsert(YS, Jk)
 
                     With motherForm.barSub
