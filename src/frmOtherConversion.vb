@@ -18,47 +18,61 @@ Partial Public Class frmOtherConversion
             Case "0"
                 Dim otherType2ase = New frmOtherType2
                 otherType2ase.ShowDialog()
+                otherType2ase.Dispose()
 
             Case "3"
                 Dim otherType2ase = New frmOtherType3
                 otherType2ase.ShowDialog()
+                otherType2ase.Dispose()
             Case "4"
                 Dim otherType = New frmOtherType4
                 otherType.ShowDialog()
+                otherType.Dispose()
             Case "5"
                 Dim otherType = New frmOtherType5
                 otherType.ShowDialog()
+                otherType.Dispose()
             Case "6"
                 Dim otherType = New frmOtherType6
                 otherType.ShowDialog()
+                otherType.Dispose()
             Case "7"
                 Dim otherType = New frmOtherType7
                 otherType.ShowDialog()
+                otherType.Dispose()
             Case "8"
                 Dim otherType = New frmOtherType8
                 otherType.ShowDialog()
+                otherType.Dispose()
             Case "9"
                 Dim otherType = New frmOtherType9
                 otherType.ShowDialog()
+                otherType.Dispose()
 
             Case "10"
                 Dim otherType = New frmOtherType10
                 otherType.ShowDialog()
+                otherType.Dispose()
             Case "11"
                 Dim otherType = New frmOtherType11
                 otherType.ShowDialog()
+                otherType.Dispose()
             Case "12"
                 Dim otherType = New frmOtherType12
                 otherType.ShowDialog()
+                otherType.Dispose()
             Case "13"
                 Dim otherType = New frmOtherType13
                 otherType.ShowDialog()
+                otherType.Dispose()
             Case "14"
                 Dim otherType = New frmOtherType14
                 otherType.ShowDialog()
+                otherType.Dispose()
             Case "15"
                 Dim otherType = New frmOtherType15
                 otherType.ShowDialog()
+                otherType.Dispose()
 
             ' Any unmatched value, including "1" and "2", reopens the selection dialog once and
             ' then returns without opening a type dialog.
@@ -66,6 +80,7 @@ Partial Public Class frmOtherConversion
                 otherType1.ShowDialog()
 
         End Select
+        otherType1.Dispose()
 
     End Sub
 
@@ -84,35 +99,41 @@ Partial Public Class frmOtherConversion
 
         Dim frm = New frmOtherType3
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Private Sub Command3_Click(sender As Object, e As EventArgs) Handles Command3.Click
 
         Dim frm = New frmOtherType4
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Private Sub Command7_Click(sender As Object, e As EventArgs) Handles Command7.Click
 
         Dim frm = New frmOtherType5
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Private Sub Command6_Click(sender As Object, e As EventArgs) Handles Command6.Click
 
         Dim frm = New frmOtherType6
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
     Private Sub Command8_Click(sender As Object, e As EventArgs) Handles Command8.Click
 
         Dim frm = New frmOtherType7
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Private Sub Command9_Click(sender As Object, e As EventArgs) Handles Command9.Click
 
         Dim frm = New frmOtherType8
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     ''' <summary>
