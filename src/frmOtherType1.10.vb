@@ -157,6 +157,7 @@ Partial Public Class frmOtherType1
                             If Val(.ilto) = 0 Then .ilto = 1
                             If Val(.Haesu) = 0 Then .Haesu = 1
                             If Val(.chongto) = 0 Then .chongto = 1
+                            wCode = ""
                             If Trim(wMyung) <> "4" Then
                                 ' yeweSeek also sets wCode through its ByRef argument.
                                 .Yewe = yeweSeek(.ysCode, .Gupyeo, wCode)
