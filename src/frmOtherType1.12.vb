@@ -18,18 +18,18 @@ Partial Public Class frmOtherType1
         Call My_EXECUTE(myCon, iSql, WSREC.DBDir)
 
         iSql = " UPDATE wj SET "
-        iSql = iSql & " wj_lymd = '" & sqlEscapeText(jrR.Ymd) & "' "
-        iSql = iSql & " WHERE wj_chart = '" & sqlEscapeText(jrR.Chart) & "' "
-        ' The last-visit date only moves later, or gets filled when blank.
-        iSql = iSql & " AND ( wj_lymd < '" & sqlEscapeText(jrR.Ymd) & "' OR wj_lymd = '') "
-        Call My_EXECUTE(myCon, iSql, WSREC.DBDir)
-
-        iSql = " UPDATE wj SET "
         iSql = iSql & " wj_jinchal = '" & sqlEscapeText(jrR.Jinchal) & "', "
         iSql = iSql & " wj_kwamok = '" & sqlEscapeText(jrR.Kwamok) & "', "
         iSql = iSql & " wj_lymd = '" & sqlEscapeText(jrR.Ymd) & "' "
         iSql = iSql & " WHERE wj_chart = '" & sqlEscapeText(jrR.Chart) & "' "
         iSql = iSql & " AND ( wj_lymd = '' OR wj_lymd < '" & sqlEscapeText(jrR.Ymd) & "' ) "
+        Call My_EXECUTE(myCon, iSql, WSREC.DBDir)
+
+        iSql = " UPDATE wj SET "
+        iSql = iSql & " wj_lymd = '" & sqlEscapeText(jrR.Ymd) & "' "
+        iSql = iSql & " WHERE wj_chart = '" & sqlEscapeText(jrR.Chart) & "' "
+        ' The last-visit date only moves later, or gets filled when blank.
+        iSql = iSql & " AND ( wj_lymd < '" & sqlEscapeText(jrR.Ymd) & "' OR wj_lymd = '') "
         Call My_EXECUTE(myCon, iSql, WSREC.DBDir)
 
         iSql = " UPDATE sw SET "

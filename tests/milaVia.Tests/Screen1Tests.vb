@@ -312,6 +312,8 @@ Public Class Screen1Tests
             Assert.Equal("9", Value("SELECT COUNT(*) FROM dd"))
         Next
         Assert.Equal("20190408", Value("SELECT wj_lymd FROM wj"))
+        ' The latest visit's doctor and subject go to wj together with its date.
+        Assert.Equal(Lines("SELECT jr_jinchal, jr_kwamok FROM jr201904", Site), Lines("SELECT wj_jinchal, wj_kwamok FROM wj"))
         Assert.Equal(100, main.barMain.Value)
         Assert.Equal("2019년 03월 외래 데이터변환...", main.lblInfoMain.Text)
     End Sub
