@@ -269,9 +269,11 @@ Partial Public Class frmOtherType1
                         If IsNumeric(Trim(Dr("필드64") & "")) Then
                             myUsrJinryoRecord.uGigan = CInt(Dr("필드64"))
                         End If
-                        ' A value CInt cannot convert throws here. That ends the whole loop
-                        ' through the Catch below.
-                        myUsrJinryoRecord.uChongto = CInt(Dr("필드39"))          '총투여일수
+                        ' A blank or non-numeric 필드39 gives 0.
+                        myUsrJinryoRecord.uChongto = 0                           '총투여일수
+                        If IsNumeric(Trim(Dr("필드39") & "")) Then
+                            myUsrJinryoRecord.uChongto = CInt(Dr("필드39"))      '총투여일수
+                        End If
                         myUsrJinryoRecord.Simya = Dr("필드7")                      '심야 
 
                         'DB입력을 위한 자료 설정
