@@ -21,8 +21,9 @@ Partial Public Class frmOtherType1
 
     Private Sub cmdUDir_Click(sender As Object, e As EventArgs) Handles cmdUDir.Click
         With fbdlgConv
-            .ShowDialog()
-            txtUDir.Text = .SelectedPath
+            If .ShowDialog() = DialogResult.OK Then
+                txtUDir.Text = .SelectedPath
+            End If
         End With
     End Sub
 
