@@ -31,9 +31,9 @@ Partial Public Class frmOtherType1
         TableExist(myCon, "", WSREC.DBDir, "jh", True)
         wjAlter()
 
-        ' patientc is dropped and recreated on every run, so the rows CharChartSave writes always
+        ' patientc is dropped and recreated on the first pass of each run, so the rows CharChartSave writes always
         ' start from an empty table.
-        If selR.charChart = True And selR.chartToIlyun = False Then
+        If selR.charChart = True And selR.chartToIlyun = False And addConv = False Then
             If TableExist(myCon, "", "test", "patientc", False) = True Then
                 SqlS = " DROP TABLE patientc "
                 My_EXECUTE(myCon, SqlS, "test")
@@ -42,7 +42,7 @@ Partial Public Class frmOtherType1
         End If
         jhAdd("55", "일반환자", "06")
 
-        SqlS = " SELECT * FROM patient "
+        SqlS = " SELECT * FROM " & patTbl & " "
         SqlS = SqlS & " ORDER BY 필드11 ASC "
         dt = My_SELECT(myCon, SqlS, "test")
         ' An empty source ends the run here with its own message, before any progress is shown.
