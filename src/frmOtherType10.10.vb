@@ -137,7 +137,7 @@ Partial Public Class frmOtherType10
         SqlStr += " wj_kwamok = '" & escapeSqlLiteral(jrR.Kwamok) & "', "
         SqlStr += " wj_lymd = '" & escapeSqlLiteral(jrR.Ymd) & "' "
         SqlStr += " WHERE wj_chart = '" & escapeSqlLiteral(jrR.Chart) & "' "
-        SqlStr += " AND ( wj_lymd = '' OR wj_lymd < '" & escapeSqlLiteral(jrR.Ymd) & "' ) "
+        SqlStr += " AND ( wj_lymd = '' OR wj_lymd <= '" & escapeSqlLiteral(jrR.Ymd) & "' ) "
         My_EXECUTE(myCon, SqlStr, WSREC.DBDir)
 
         SqlStr = " UPDATE sw SET "
@@ -146,7 +146,7 @@ Partial Public Class frmOtherType10
         SqlStr += " bh_piboname = '" & escapeSqlLiteral(jrR.Piboname) & "', "
         SqlStr += " wj_lymd = '" & escapeSqlLiteral(jrR.Ymd) & "' "
         SqlStr += " WHERE wj_chart = '" & escapeSqlLiteral(jrR.Chart) & "' "
-        SqlStr += " AND ( wj_lymd < '" & escapeSqlLiteral(jrR.Ymd) & "' OR wj_lymd = '' ) "
+        SqlStr += " AND ( wj_lymd <= '" & escapeSqlLiteral(jrR.Ymd) & "' OR wj_lymd = '' ) "
         My_EXECUTE(myCon, SqlStr, WSREC.DBDir)
 
         SqlStr = " UPDATE bh SET "
@@ -287,6 +287,7 @@ Partial Public Class frmOtherType10
         ' Buttons stay disabled during the loop because DoEvents would otherwise let a second
         ' click start an overlapping conversion.
         buttonEnabled(False)
+        Try
 
         ' Months are counted inclusively for the progress bar. For 20230315 to 20230520, DateDiff
         ' gives 2, so the total is 3.
@@ -344,10 +345,12 @@ Partial Public Class frmOtherType10
 
         Loop
 
+        Finally
         buttonEnabled(True)
 
         msCon.Close()
         msCon = Nothing
+        End Try
 
         MsgBox("진료자료 변환 작업이 완료되었습니다.!!", MsgBoxStyle.Information, "예 시 회 사 (주)")
 
