@@ -202,6 +202,7 @@ Partial Public Class frmOtherType10
             mySql = mySql & " AND jy_ymd = '" & jrR.Ymd & "' "
             SqlErrNum = My_EXECUTE(myCon, mySql, jinryoDbName)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     Private Function SagoymdSeek(ByRef errmessage As String, ByVal Chart As String, ByVal Yuhyung As String, ByVal Startymd As String) As String
@@ -219,7 +220,7 @@ Partial Public Class frmOtherType10
             sagoymd = ""
         Else
             sagoymd = Trim(mytable.Rows.Item(0).Item("bh_sagoymd") & "")
-            If IsDate(Format(sagoymd, "0000-00-00")) = False Then
+            If IsDate(Format(Val(sagoymd), "0000-00-00")) = False Then
                 errmessage = "재해발생 일자가 없거나 잘 못 입력되었습니다.!!"
                 sagoymd = ""
             End If
