@@ -55,10 +55,11 @@ Partial Public Class frmOtherType10
         motherForm.lblInfoMain.Text = ""
         motherForm.lblInfoSub.Text = ""
         With fdlgConv
-            .ShowDialog()
-            sFileName = .FileName
+            If .ShowDialog() = DialogResult.OK Then
+                sFileName = .FileName
+            End If
         End With
-        ' A cancelled dialog leaves FileName empty, so the upload stops here.
+        ' A cancelled dialog leaves sFileName empty, so the upload stops here.
         If Not System.IO.File.Exists(sFileName) Then
             Call Msg("인적사항 엑셀파일을 선택하세요.!!", MessageBoxButtons.OK, 1, "")
             Exit Sub

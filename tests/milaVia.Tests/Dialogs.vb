@@ -41,4 +41,21 @@ Public Module Dialogs
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Runs an action while a timer answers every open-file dialog that opens through its Open
+    ''' button (closing the dialog's form is a cancel under Mono); the file set in it must exist.
+    ''' </summary>
+    Public Sub WithFileOpened(action As Action)
+        Using opener As New Timer With {.Interval = 100}
+            AddHandler opener.Tick,
+                Sub()
+                    For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(d) d.GetType().Name = "DialogForm").ToList()
+                        CType(f.AcceptButton, Button).PerformClick()
+                    Next
+                End Sub
+            opener.Start()
+            action()
+        End Using
+    End Sub
+
 End Module

@@ -117,11 +117,12 @@ Public Class Screen10Tests
         End Try
     End Sub
 
-    ''' <summary>Clicks a button and answers the file dialog it opens with path.</summary>
+    ''' <summary>Clicks a button and answers the file dialog it opens with path, through the
+    ''' dialog's Open button (closing the dialog form is a cancel under Mono).</summary>
     Private Function ClickWithFile(button As DevComponents.DotNetBar.ButtonX, path As String) As List(Of String)
         screen.fdlgConv.FileName = path
         Dim shown As List(Of String) = Nothing
-        WithFileDialog(Sub() shown = Click(button), DialogResult.OK)
+        WithFileOpened(Sub() shown = Click(button))
         Return shown
     End Function
 
