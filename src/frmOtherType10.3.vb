@@ -411,7 +411,7 @@ Partial Public Class frmOtherType10
             Gongsang = "0"
             kcomItChojaeSeek = "7"
         Else
-            Gongsang = Trim(mdt.Rows(0)("hcchk"))
+            Gongsang = Trim(mdt.Rows(0)("hcchk") & "")
             ' Only the first two characters of the trimmed treatGb are matched.
             kcomItChojaeSeek = kcomChojaeSeek(Strings.Left(Trim(mdt.Rows(0)("treatGb") & ""), 2))
         End If
