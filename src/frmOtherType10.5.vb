@@ -38,6 +38,7 @@ Partial Public Class frmOtherType10
         If Trim(oichR.Endymd) <> "" AndAlso Mid(oichR.Endymd, 7, 2) < itNal Then
             startymd = Format(DateAdd("d", 1, Format(Val(oichR.Endymd), "0000-00-00")), "yyyyMMdd")
             endymd = Strings.Left(oichR.Startymd, 6) & itNal
+            If Trim(itR.Teymd) <> "" AndAlso Strings.Left(endymd, 6) = Strings.Left(itR.Teymd, 6) AndAlso Trim(itR.Teymd) < endymd Then endymd = Trim(itR.Teymd)
             ' Skip the new period when the discharge falls in the same month and the gap would
             ' start after the discharge date.
             If Not (Trim(itR.Teymd) <> "" AndAlso Strings.Left(endymd, 6) = Strings.Left(itR.Teymd, 6) And Trim(startymd) > Trim(itR.Teymd)) Then
@@ -166,8 +167,8 @@ Partial Public Class frmOtherType10
     End Sub
     Private Function kcomCodeMake(ByVal mainCD As String, Optional ByVal codeSeq As Integer = 0, Optional ByVal unionCD As String = "") As String
         Dim RtnStr As String
-        ' This calls kcomCodeSeek, which comes back here with codeSeq 0. The recursion therefore
-        ' stops after one step.
+        ' This calls kcomCodeSeek, which returns an empty string when no row matches, so the
+        ' suffixed code is used then.
         If codeSeq > 1 Then
             RtnStr = kcomCodeSeek(mainCD, unionCD)
             If Trim(RtnStr) = "" Then RtnStr = mainCD & "_" & codeSeq
@@ -190,7 +191,7 @@ Partial Public Class frmOtherType10
         Dim dt As DataTable = My_SELECT(myCon, sMsg, WSREC.DBDir)
         Dim RtnCode As String
         If dt.Rows.Count < 1 Then
-            RtnCode = kcomCodeMake(mainCD, 0, "")
+            RtnCode = ""
         Else
             RtnCode = Trim(CStr(dt.Rows(0)("ys_code") & ""))
         End If

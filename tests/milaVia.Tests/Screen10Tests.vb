@@ -254,6 +254,22 @@ Public Class Screen10Tests
         End Try
     End Sub
 
+    ' Two fees under one main code: the older one gets a code of its own (main code, _2) and does
+    ' not replace the newer one.
+    <Fact>
+    Public Sub Second_fee_of_a_main_code_gets_a_code_of_its_own()
+        Source("bs_prescribe", "maincd, unioncd, gubuncd, trustgb, codegb, unit, maincd1, corpname, trustjin, ordate, hanname, engname, groupcnt, eyoecd, imbec",
+               "'K10E1', 'K10E1A', '05', '', '3', '', '', '', '', '21090201', '일공새', '', '1', '', ''",
+               "'K10E1', 'K10E1B', '05', '', '3', '', '', '', '', '21090101', '일공옛', '', '1', '', ''")
+        Source("bs_prescribeday", "maincd, unioncd, adate, unitprc DOUBLE, jinprc DOUBLE, addprc DOUBLE, genprc DOUBLE")
+        Try
+            Assert.Equal({"약수가코드변환이 완료되었습니다.!!!"}, Click(screen.cmdConv9))
+            Assert.Equal({"K10E1|K10E1K10E1A", "K10E1_2|K10E1K10E1B"}, Rows("SELECT ys_code, ys_etc15 FROM ys WHERE ys_code LIKE 'K10%' ORDER BY 1"))
+        Finally
+            DeleteFees()
+        End Try
+    End Sub
+
     ' Bundle 109 (a number, so GR109): an added order line, then drug K10A1, whose fee is converted
     ' on the way; a condition becomes CON-1091.
     <Fact>
