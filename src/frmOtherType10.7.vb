@@ -149,7 +149,7 @@ Partial Public Class frmOtherType10
             If Strings.Left(sMainYak, 1) = "/" Or Trim(sTrustGb) = "1" Then
                 sWechk = "3"
             Else
-                If Strings.Left(sUnionCD, 1) = "/" Then
+                If Strings.Left(sUnionYak, 1) = "/" Then
                     sWechk = "3"
                 End If
             End If
