@@ -166,6 +166,7 @@ Partial Public Class frmOtherType10
         ' Disabling the tab stops a second step from starting while DoEvents in a running step
         ' still lets clicks through.
         Call buttonEnabled(False)
+        Try
 
         ' Every conversion button shares this handler and is told apart by its Tag; a Tag of 13,
         ' or one that Val reads as 0, matches a case that does nothing.
@@ -225,10 +226,12 @@ Partial Public Class frmOtherType10
                 Call nurseMemoConv(msCon)
         End Select
 
+        Finally
         Call buttonEnabled(True)
 
         msCon.Close()
         msCon = Nothing
+        End Try
     End Sub
 
     Private Sub hospInfoConv(ByVal msCon As SqlConnection)
