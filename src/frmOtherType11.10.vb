@@ -130,6 +130,7 @@ Partial Public Class frmOtherType11
 
         Call buttonEnabled(False)
 
+        Try
         ' Counts calendar months, both ends included. Example: 20230315 to 20230510 gives 2 + 1 =
         ' 3. Each pass adds one to iCnt, so the bar reaches 100 on the last month.
         iTot = DateDiff("m", Format(Val(selR.Symd), "0000-00-00"), Format(Val(selR.Eymd), "0000-00-00")) + 1
@@ -193,10 +194,12 @@ Partial Public Class frmOtherType11
             wrkYm = Format(iY, "0000") & Format(iM, "00")
         Loop
 
-        Call buttonEnabled(True)
+        Finally
+            Call buttonEnabled(True)
 
-        msCon.Close()
-        msCon = Nothing
+            msCon.Close()
+            msCon = Nothing
+        End Try
 
         MsgBox("진료자료변환 작업이 완료되었습니다.!!", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "한 빛 정 보 (주)")
     End Sub
@@ -432,6 +435,7 @@ Partial Public Class frmOtherType11
 
             Call My_EXECUTE(myCon, SQL, jinryoDbName)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -459,7 +463,7 @@ Partial Public Class frmOtherType11
             Sagoymd = ""
         Else
             Sagoymd = Trim(dTbl.Rows(0).Item("bh_sagoymd") & "")
-            If Not IsDate(Format(Sagoymd, "0000-00-00")) Then
+            If Not IsDate(Format(Val(Sagoymd), "0000-00-00")) Then
                 errmessage = "재해발생 일자가 없거나 잘 못 입력되었습니다.!!"
                 Sagoymd = ""
             End If
