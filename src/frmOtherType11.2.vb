@@ -173,6 +173,7 @@ Partial Public Class frmOtherType11
         ' Conversions call Application.DoEvents. Disabling the tab keeps a second click from
         ' starting another run meanwhile.
         buttonEnabled(False)
+        Try
 
         ' The button's Tag chooses the step. A Tag with no matching branch runs nothing, but the
         ' tab is still disabled and re-enabled.
@@ -226,10 +227,12 @@ Partial Public Class frmOtherType11
             nurseMemoConv(msCon)
         End If
 
+        Finally
         buttonEnabled(True)
 
         msCon.Close()
         msCon = Nothing
+        End Try
 
     End Sub
 
@@ -406,9 +409,8 @@ Partial Public Class frmOtherType11
             ' Like has no wildcard here, so this is an exact match on the first two characters of
             ' dr_jongname.
             If VB.Left(DR_JongName, 2) Like "한의" Then
-                ' Text comparison, not numeric: a two-digit code such as "23" is below "80" and is
-                ' raised to "85".
-                If Trim(doctR.Kwamok) < "80" Then
+                ' Compared as a number: a code such as "23" is below 80 and is raised to "85".
+                If Val(Trim(doctR.Kwamok)) < 80 Then
                     doctR.Kwamok = "85"
                 End If
             End If
@@ -416,7 +418,7 @@ Partial Public Class frmOtherType11
             Select Case Trim(selR.hosGubun)
                 Case "3"
                     '추가 한방이였는지, 양방이였는지 체크.(임의)
-                    If Trim(doctR.Kwamok) >= "80" Then
+                    If Val(Trim(doctR.Kwamok)) >= 80 Then
                         doctR.Saup = "01"
                         doctR.Jong = "한의사"
                         doctR.Kind = "3"
@@ -426,7 +428,7 @@ Partial Public Class frmOtherType11
                         doctR.Kind = "1"
                     End If
                 Case Else
-                    If Trim(doctR.Kwamok) >= "80" Then
+                    If Val(Trim(doctR.Kwamok)) >= 80 Then
                         doctR.Saup = "02"
                         doctR.Jong = "한의사"
                         doctR.Kind = "3"
