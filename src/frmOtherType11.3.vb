@@ -22,12 +22,13 @@ Partial Public Class frmOtherType11
         motherForm.lblInfoSub.Text = ""
 
         With fdlgConv
-            .ShowDialog()
-            tmpFileName = .FileName()
+            If .ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                tmpFileName = .FileName()
+            End If
         End With
 
-        ' The ShowDialog result is not checked, so this existence test is what stops the import
-        ' when no file was picked.
+        ' A cancelled dialog leaves tmpFileName blank, so this existence test is what stops the
+        ' import when no file was picked.
         If System.IO.File.Exists(tmpFileName) = False Then
             pelnodexModCommon.modCommon.Msg("인적사항 엑셀파일을 선택하세요.!!", MessageBoxButtons.OK, 1, "")
             Exit Sub
