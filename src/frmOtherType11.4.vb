@@ -375,7 +375,7 @@ Partial Public Class frmOtherType11
         ' With no visit row on the admission day, this falls back to Gongsang "0" and code "7".
         If dsChojae.Rows.Count < 1 Then Gongsang = "0" : kcomItChojaeSeek = "7" : dsChojae.Dispose() : dsChojae = Nothing : Exit Function
 
-        Gongsang = Trim(dsChojae.Rows(0)("hcchk"))
+        Gongsang = Trim(dsChojae.Rows(0)("hcchk") & "")
         ' Only the first two characters of treatGb are mapped.
         kcomItChojaeSeek = kcomChojaeSeek(Strings.Left(Trim(dsChojae.Rows(0)("treatGb") & ""), 2))
         dsChojae.Dispose() : dsChojae = Nothing
