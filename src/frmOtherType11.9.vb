@@ -358,6 +358,8 @@ nextRecord:
         My_EXECUTE(myCon, strQuery, WSREC.DBDir)
         '------------------------------------------------------------------------
         strQuery = " UPDATE wj SET "
+        strQuery = strQuery & " wj_jinchal = '" & EscapeSqlValue(jrR.Jinchal) & "', "
+        strQuery = strQuery & " wj_kwamok = '" & EscapeSqlValue(jrR.Kwamok) & "', "
         strQuery = strQuery & " wj_lymd = '" & EscapeSqlValue(jrR.Ymd) & "' "
         strQuery = strQuery & " WHERE wj_chart = '" & EscapeSqlValue(jrR.Chart) & "' "
         ' This keeps the latest visit in wj_lymd; a blank value counts as older than any date.

@@ -208,6 +208,19 @@ Public Class Screen11Tests
         Assert.Equal({"20100101|20110905"}, Rows("SELECT wj_fymd, wj_lymd FROM wj WHERE wj_chart = '11900001'"))
     End Sub
 
+    ' A newer visit gives the patient its doctor and department in wj along with the last visit.
+    <Fact>
+    Public Sub A_newer_visit_gives_wj_its_doctor_and_department()
+        Patients()
+        Click(screen.cmdConv6)
+        Doctor()
+        Source("kcomdb1", "mdh_treatment", Treatment, Visit("2", "20110905"))
+        Dates(#9/1/2011#, #9/30/2011#)
+
+        Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(screen.cmdJinryoConv))
+        Assert.Equal({"11|01|20110905"}, Rows("SELECT wj_jinchal, wj_kwamok, wj_lymd FROM wj WHERE wj_chart = '11900001'"))
+    End Sub
+
     ''' <summary>A stay of chart 11900001 in it, with one claim period per start day (ADRG kind 3, no 자보).</summary>
     Private Sub Stay(ibymd As String, ParamArray starts As String())
         For Each t In {"it", "ich", "itlog", "ichlog", "wj"}
