@@ -212,6 +212,21 @@ Public Class Screen12Tests
         Assert.Equal({"2|3"}, Rows("SELECT mce_ilto, mce_chongto FROM mce WHERE mce_dup = 3"))
     End Sub
 
+    ' A bundle over two routine_slip rows takes its diagnosis and memo lines once.
+    <Fact>
+    Public Sub A_bundle_of_two_slip_rows_takes_its_diagnosis_and_memo_once()
+        Talmero()
+        Click(screen.cmdConv9)
+        Source("routine_slip", 30, "key, code, ymd, no, gb1 INT, gb2 INT, gb3 INT, gb4 INT, gb5 INT, tt1, tn2 INT, tt2, defday, Code#, nm#, Dos# DOUBLE, Day# INT, yb#, sw# INT, bun# INT",
+               "key, no, defday, Code1, Dos1, Day1, yb1 = '129', '1', '닉스묶음', 'N129A', 2, 3, '39'",
+               "key, no, defday, Code1, nm1 = '129', '2', '닉스묶음', 'M', '취침전'")
+        Source("routine_dis", 0, "key, code1, code2, code3, code4, code5, code6, Kwa1, Kwa2, Kwa3, Kwa4, Kwa5, Kwa6", "key, code1, Kwa1 = '129', 'J129', '01'")
+        Source("routine_present", 30, "key, pre#", "key, pre1 = '129', '묶음 메모'")
+        Assert.Equal({"묶음코드변환이 완료되었습니다.!!!"}, Click(screen.cmdConv10))
+        Assert.Equal({"GR129|1|B|J129||01", "GR129|2|A||묶음 메모|", "GR129|3|A|N129A||", "GR129|4|A||취침전|"},
+                     Rows("SELECT mce_code, mce_dup, mce_index, mce_yscode, mce_chamgo, mce_yewe FROM mce ORDER BY 2"))
+    End Sub
+
     <Fact>
     Public Sub Usages_write_br_twice()
         Source("slipyb_sel", 0, "code, usetext", "code, usetext = '39', '하루 세번'")
