@@ -356,7 +356,7 @@ Partial Public Class frmOtherType12
                 lastJungsang = ""
                 ymdOld = ""
             End If
-            MotherForm.lblinfosub.Text = "주요증상 변환 (" & Jcnt & "/" & kCnt & ") => 차트번호:" & sjcR.Chart
+            MotherForm.lblinfosub.Text = "주요증상 변환 (" & Jcnt & "/" & kCnt & ") => 차트번호:" & NIX_CHART
             If Trim(ymdOld) <> Trim(YMD) Then
                 ' A new date opens a section. The first date is followed by a colon and later
                 ' dates go on new lines without one. Val strips any non-digits, and the eight
