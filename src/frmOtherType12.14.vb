@@ -176,23 +176,23 @@ Partial Public Class frmOtherType12
             End If
 
             If Trim(disRegPrson12) <> "" Then     'I:장애진단일자
-                Call nMsgDisSave("I", TmpJUMIN, TmpNAME, disRegPrson13, VL_chwidukdt, TmpYmd, "")
+                Call nMsgDisSave("I", TmpJUMIN, TmpNAME, disRegPrson12, VL_chwidukdt, TmpYmd, "")
             End If
 
             If Trim(disRegPrson13) <> "" Then     'J:산정특례 분류부호
-                Call nMsgDisSave("J", TmpJUMIN, TmpNAME, disRegPrson14, VL_chwidukdt, TmpYmd, "")
+                Call nMsgDisSave("J", TmpJUMIN, TmpNAME, disRegPrson13, VL_chwidukdt, TmpYmd, "")
             End If
 
             If Trim(disRegPrson14) <> "" Then     'K:산정특례 등록일자
-                Call nMsgDisSave("K", TmpJUMIN, TmpNAME, disRegPrson15, VL_chwidukdt, TmpYmd, "")
+                Call nMsgDisSave("K", TmpJUMIN, TmpNAME, disRegPrson14, VL_chwidukdt, TmpYmd, "")
             End If
 
             If Trim(disRegPrson15) <> "" Then     'L:산정특례 사유발생일자
-                Call nMsgDisSave("L", TmpJUMIN, TmpNAME, disRegPrson16, VL_chwidukdt, TmpYmd, "")
+                Call nMsgDisSave("L", TmpJUMIN, TmpNAME, disRegPrson15, VL_chwidukdt, TmpYmd, "")
             End If
 
             If Trim(disRegPrson16) <> "" Then     'M:희귀난치여부
-                Call nMsgDisSave("M", TmpJUMIN, TmpNAME, disRegPrson12, VL_chwidukdt, TmpYmd, "")
+                Call nMsgDisSave("M", TmpJUMIN, TmpNAME, disRegPrson16, VL_chwidukdt, TmpYmd, "")
             End If
 
             If Trim(disRegPrson17) <> "" Then     'N:결핵등록자여부
