@@ -18,7 +18,7 @@ Partial Public Class frmOtherType12
         Dim tmpSymd, tmpEymd, oldSymd As String
 
         If Trim(disRegPrson) = "" Then
-            If Not IsDate(Format(Inymd, "0000-00-00")) Then Exit Sub
+            If Not IsDate(Format(Val(Inymd), "0000-00-00")) Then Exit Sub
 
             On Error Resume Next
             Select Case UCase(ndisIndex)
@@ -279,14 +279,14 @@ Partial Public Class frmOtherType12
         Call My_EXECUTE(myCon, mySql, WSREC.DBDir)
 
         mySql = " UPDATE wj SET "
+        mySql = mySql & " wj_jinchal = '" & jrR.Jinchal & "', "
+        mySql = mySql & " wj_kwamok = '" & jrR.Kwamok & "', "
         mySql = mySql & " wj_lymd = '" & jrR.Ymd & "' "
         mySql = mySql & " WHERE wj_chart = '" & jrR.Chart & "' "
         mySql = mySql & " AND ( wj_lymd < '" & jrR.Ymd & "' OR wj_lymd = '') "
         Call My_EXECUTE(myCon, mySql, WSREC.DBDir)
 
         mySql = " UPDATE wj SET "
-        mySql = mySql & " wj_jinchal = '" & jrR.Jinchal & "', "
-        mySql = mySql & " wj_kwamok = '" & jrR.Kwamok & "', "
         mySql = mySql & " wj_lymd = '" & jrR.Ymd & "' "
         mySql = mySql & " WHERE wj_chart = '" & jrR.Chart & "' "
         mySql = mySql & " AND ( wj_lymd = '' OR wj_lymd < '" & jrR.Ymd & "' ) "
