@@ -141,6 +141,7 @@ Partial Public Class frmOtherType12
         ' Buttons stay disabled for the whole loop because Application.DoEvents inside it lets the
         ' form take clicks that could start a second run.
         buttonEnabled(False)
+        Try
         '분석 년월 수
         allMonth = DateDiff("m", Format(Val(selR.Symd), "0000-00-00"), Format(Val(selR.Eymd), "0000-00-00")) + 1
         workMonth = 0
@@ -186,9 +187,11 @@ Partial Public Class frmOtherType12
             End If
             Ym = Format(Year, "0000") & Format(myMonth, "00")
         Loop
+        Finally
         buttonEnabled(True)
         sCn.Close()
         sCn = Nothing
+        End Try
         MsgBox("진료자료 변환 작업이 완료되었습니다.!!", MsgBoxStyle.Information, "예 시 회 사 (주)")
     End Sub
     Private Sub jinryoDelete(msR As monthSelectRecord, ByVal Weibgu As String)
