@@ -133,13 +133,14 @@ Partial Public Class frmOtherType12
 
     Private Sub jyDateDelete(ByVal jinryoDbName As String, ByVal jyTable As String, ByVal jrR As jrRecord)
         Try
-            ' The table name is concatenated as given. Any error during the delete is ignored.
+            ' The table name is concatenated as given. Any error during the delete is passed on to the caller.
             Dim iSql As String = " DELETE FROM " & jyTable & " "
             iSql = iSql & " WHERE jy_jrauto = " & jrR.Auto & " "
             iSql = iSql & " AND jy_chart = '" & myText(jrR.Chart) & "' "
             iSql = iSql & " AND jy_ymd = '" & myText(jrR.Ymd) & "' "
             cspModCommon.modCommon.My_EXECUTE(cspModCommon.modCommon.myCon, iSql, jinryoDbName)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -158,7 +159,7 @@ Partial Public Class frmOtherType12
         Dim rtnValue As String = Trim(iDt1.Rows(0)("bh_sagoymd") & "")
         ' A yyyymmdd value such as "20190805" is formatted to "2019-08-05" before the date check.
         ' An empty or malformed value fails the check and returns "" with a message.
-        If Not IsDate(Format(rtnValue, "0000-00-00")) Then
+        If Not IsDate(Format(Val(rtnValue), "0000-00-00")) Then
             errmessage = "재해발생 일자가 없거나 잘 못 입력되었습니다.!!"
             Return ""
         End If
