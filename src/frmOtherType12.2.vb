@@ -164,6 +164,7 @@ Partial Public Class frmOtherType12
         ' The whole tab control is disabled, not just one button, so no second step can start
         ' while this one runs.
         buttonEnabled(False)
+        Try
 
         ' Every conversion button shares this handler, and its Tag picks the step. A Tag with no
         ' matching Case, including an empty one that Val turns into 0, runs no step but still
@@ -217,9 +218,11 @@ Partial Public Class frmOtherType12
                 ccConv(fConnection)
         End Select
 
-        buttonEnabled(True)
-        fConnection.Close()
-        fConnection = Nothing
+        Finally
+            buttonEnabled(True)
+            fConnection.Close()
+            fConnection = Nothing
+        End Try
     End Sub
 
     Private Function nixYoyangkihoSeek(ByVal msCon As SqlClient.SqlConnection) As String
