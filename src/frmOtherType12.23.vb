@@ -549,7 +549,7 @@ Partial Public Class frmOtherType12
             curChart = Trim(dRow.Item("code") & "")
             curYmd = Trim(dRow.Item("ymd") & "")
             curPicno = dRow.Item("picno")
-            curPicnm = dRow.Item("picnm")
+            curPicnm = dRow.Item("picnm") & ""
             curTempt = Trim(dRow.Item("tt2") & "")
             ' Rows with a blank date or blank picnm are skipped. They still count toward progress,
             ' so the bar reaches 100 on the last row.
