@@ -103,8 +103,8 @@ Partial Public Class frmOtherType12
 
                 Case "3"
 
-                    ' Compared as text, e.g. "80" and above is oriental medicine, "12" is not.
-                    If (Trim(doctor.Kwamok) >= "80") Then
+                    ' Compared as a number, e.g. 80 and above is oriental medicine, 12 is not.
+                    If (Val(Trim(doctor.Kwamok)) >= 80) Then
 
                         doctor.Saup = "01"
                         doctor.Jong = "한의사"
@@ -119,7 +119,7 @@ Partial Public Class frmOtherType12
 
                 Case Else
 
-                    If (Trim(doctor.Kwamok) >= "80") Then
+                    If (Val(Trim(doctor.Kwamok)) >= 80) Then
 
                         doctor.Saup = "02"
                         doctor.Jong = "한의사"
@@ -172,8 +172,9 @@ Partial Public Class frmOtherType12
         motherForm.lblInfoSub.Text = ""
 
         With fdlgConv
-            .ShowDialog()
-            xlsFile = .FileName
+            If .ShowDialog() = DialogResult.OK Then
+                xlsFile = .FileName
+            End If
         End With
 
         ' The existence check is the only test of the chosen file before it is opened.
