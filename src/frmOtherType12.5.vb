@@ -190,18 +190,20 @@ ErrorHandle:
 
         itR.Gongsang = oncePrevent
 
+        bhR.wjAuto = nixJaboAuto : bhR.Chart = itR.Chart : bhR.Chymd = itR.Ibymd : bhR.Piboname = itR.Suname : bhR.Kwange = "1"
+        ' When no match is found, a record is inserted and the same lookup runs again.
+        If InjukSeek(itR.Chart, bhR.Yuhyung, itR.Ibymd, "", itR.Suname, itR.Jumin, "", "", mainPano, itR.Sex, itR.birthDay) = False Then
+            injukRead(itR.Chart, itR.Suname, itR.Jumin, itR.birthDay, itR.Sex)
+            bhR.Piboname = itR.Suname
+            Call bhInsert(bhR)
+            Call InjukSeek(itR.Chart, bhR.Yuhyung, itR.Ibymd, "", itR.Suname, itR.Jumin, "", "", mainPano, itR.Sex, itR.birthDay)
+        End If
+
         Select Case Trim(bhR.Yuhyung)
             Case "04"
                 itR.Gongsang = nGongsangSeek("1", itR.Gongsang, itR.Ibymd, itR.Jumin, itR.Suname)
                 If Trim(itR.Gongsang) = "0" Then itR.Gongsang = nGongsangSeek("3", itR.Gongsang, itR.Ibymd, itR.Jumin, itR.Suname)
         End Select
-
-        bhR.wjAuto = nixJaboAuto : bhR.Chart = itR.Chart : bhR.Chymd = itR.Ibymd : bhR.Piboname = itR.Suname : bhR.Kwange = "1"
-        ' When no match is found, a record is inserted and the same lookup runs again.
-        If InjukSeek(itR.Chart, bhR.Yuhyung, itR.Ibymd, "", itR.Suname, itR.Jumin, "", "", mainPano, itR.Sex, itR.birthDay) = False Then
-            Call bhInsert(bhR)
-            Call InjukSeek(itR.Chart, bhR.Yuhyung, itR.Ibymd, "", itR.Suname, itR.Jumin, "", "", mainPano, itR.Sex, itR.birthDay)
-        End If
 
         Call itTableInsert(itR)
 
