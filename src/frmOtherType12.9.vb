@@ -155,19 +155,19 @@ Partial Public Class frmOtherType12
                         My_SQL &= " ys_ilto = '" & mYsRec.Ilto & "', "
                         My_SQL &= " ys_sutakgu = '" & mySqlLiteral(mYsRec.Sutakgu) & "', "
                         My_SQL &= " ys_yoyangno = '" & mySqlLiteral(mYsRec.Yoyangno) & "' "
-                        My_SQL &= " WHERE ys_code = '" & mySqlLiteral(mYScode) & "' "
+                        My_SQL &= " WHERE ys_code = '" & mySqlLiteral(Trim(AdoD2.Rows(0)("jk_code") & "")) & "' "
                         My_EXECUTE(myCon, My_SQL, WSREC.DBDir)
 
                         My_SQL = " UPDATE jk SET "
                         My_SQL &= " jk_bogasan = '1', "
                         My_SQL &= " jk_jbgasan = '1', "
                         My_SQL &= " jk_sjgasan = '1' "
-                        My_SQL &= " WHERE jk_code = '" & mySqlLiteral(mYScode) & "' "
+                        My_SQL &= " WHERE jk_code = '" & mySqlLiteral(Trim(AdoD2.Rows(0)("jk_code") & "")) & "' "
                         My_EXECUTE(myCon, My_SQL, WSREC.DBDir)
 
                         My_SQL = " UPDATE yj SET "
                         My_SQL &= " jk_bogasan = '1' "
-                        My_SQL &= " WHERE ys_code = '" & mySqlLiteral(mYScode) & "' "
+                        My_SQL &= " WHERE ys_code = '" & mySqlLiteral(Trim(AdoD2.Rows(0)("jk_code") & "")) & "' "
                         My_EXECUTE(myCon, My_SQL, WSREC.DBDir)
                     End If
 
