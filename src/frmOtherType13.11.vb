@@ -23,7 +23,7 @@ Partial Public Class frmOtherType13
             .Gb3 = dR.Item("gb3")
             .Gb4 = dR.Item("gb4")
             .Gb5 = dR.Item("gb5")
-            .Tt1 = Val(dR.Item("tt1"))
+            .Tt1 = Val(dR.Item("tt1") & "")
             .Tn2 = dR.Item("tn2")
             .Tt1 = Trim(dR.Item("tt1") & "")
             .Tt2 = Trim(dR.Item("tt2") & "")
@@ -94,13 +94,13 @@ Partial Public Class frmOtherType13
                 GrpKey = nixRec.Key
                 ' Dup numbering restarts for each new group.
                 mceDup = 0
+
+                ' These run only for a group's first row, and both look up by key.
+                ' Diagnoses, then instructions, then drugs all draw on the same mceDup counter.
+                Call mcSubDisConv(msCon, mcRec, nixRec, mceDup)
+                Call mcSubPresentConv(msCon, mcRec, nixRec, mceDup)
             End If
 
-
-            ' These run for every slip row, not only a group's first row, and both look up by key.
-            ' Diagnoses, then instructions, then drugs all draw on the same mceDup counter.
-            Call mcSubDisConv(msCon, mcRec, nixRec, mceDup)
-            Call mcSubPresentConv(msCon, mcRec, nixRec, mceDup)
 
             With nixRec
                 For i As Integer = 1 To 30
