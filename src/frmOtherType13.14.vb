@@ -102,11 +102,11 @@ Partial Public Class frmOtherType13
 			If Trim(pReConE3) <> "" Then Call nMsgDisSave("E", pJumin, pName, pReConE3, pQlfChwidukDt, pYmd, "")
 			If Trim(pHereA2) <> "" Then Call nMsgDisSave("F", pJumin, pName, pHereA2, pQlfChwidukDt, pYmd, "")
 
-			If Trim(pHereB1) <> "" Then Call nMsgDisSave("I", pJumin, pName, pSinSulA1, pQlfChwidukDt, pYmd, "")
-			If Trim(pSinSulA1) <> "" Then Call nMsgDisSave("J", pJumin, pName, pSinSulCount, pQlfChwidukDt, pYmd, "")
-			If Trim(pSinSulCount) <> "" Then Call nMsgDisSave("K", pJumin, pName, pSinSulCon, pQlfChwidukDt, pYmd, "")
-			If Trim(pSinSulCon) <> "" Then Call nMsgDisSave("L", pJumin, pName, pKiExt1, pQlfChwidukDt, pYmd, "")
-			If Trim(pKiExt1) <> "" Then Call nMsgDisSave("M", pJumin, pName, pHereB1, pQlfChwidukDt, pYmd, "")
+			If Trim(pHereB1) <> "" Then Call nMsgDisSave("I", pJumin, pName, pHereB1, pQlfChwidukDt, pYmd, "")
+			If Trim(pSinSulA1) <> "" Then Call nMsgDisSave("J", pJumin, pName, pSinSulA1, pQlfChwidukDt, pYmd, "")
+			If Trim(pSinSulCount) <> "" Then Call nMsgDisSave("K", pJumin, pName, pSinSulCount, pQlfChwidukDt, pYmd, "")
+			If Trim(pSinSulCon) <> "" Then Call nMsgDisSave("L", pJumin, pName, pSinSulCon, pQlfChwidukDt, pYmd, "")
+			If Trim(pKiExt1) <> "" Then Call nMsgDisSave("M", pJumin, pName, pKiExt1, pQlfChwidukDt, pYmd, "")
 
 			If Trim(pKiExt3) <> "" Then Call nMsgDisSave("N", pJumin, pName, pKiExt3, pQlfChwidukDt, pYmd, "")
 			If Trim(pCountExt1) <> "" Then Call nMsgDisSave("O", pJumin, pName, pCountExt1, pQlfChwidukDt, pYmd, "")
