@@ -25,7 +25,7 @@ Partial Public Class frmOtherType13
         If Trim(disRegPrson) = "" Then
             ' Inymd is expected as yyyyMMdd. It is reshaped to yyyy-MM-dd only for this date
             ' check.
-            If Not IsDate(Format(Inymd, "0000-00-00")) Then Exit Sub
+            If Not IsDate(Format(Val(Inymd), "0000-00-00")) Then Exit Sub
 
             ' A failed update is skipped silently, so the caller cannot tell whether a period was
             ' closed.
@@ -327,18 +327,18 @@ Partial Public Class frmOtherType13
         Call My_EXECUTE(myCon, SelectSql, WSREC.DBDir)
 
         SelectSql = " UPDATE wj SET "
-        SelectSql = SelectSql & " wj_lymd = '" & EscText(jrR.Ymd) & "' "
-        SelectSql = SelectSql & " WHERE wj_chart = '" & EscText(jrR.Chart) & "' "
-        ' The last-visit date only moves later. An empty value counts as older than any date.
-        SelectSql = SelectSql & " AND ( wj_lymd < '" & EscText(jrR.Ymd) & "' OR wj_lymd = '') "
-        Call My_EXECUTE(myCon, SelectSql, WSREC.DBDir)
-
-        SelectSql = " UPDATE wj SET "
         SelectSql = SelectSql & " wj_jinchal = '" & EscText(jrR.Jinchal) & "', "
         SelectSql = SelectSql & " wj_kwamok = '" & EscText(jrR.Kwamok) & "', "
         SelectSql = SelectSql & " wj_lymd = '" & EscText(jrR.Ymd) & "' "
         SelectSql = SelectSql & " WHERE wj_chart = '" & EscText(jrR.Chart) & "' "
         SelectSql = SelectSql & " AND ( wj_lymd = '' OR wj_lymd < '" & EscText(jrR.Ymd) & "' ) "
+        Call My_EXECUTE(myCon, SelectSql, WSREC.DBDir)
+
+        SelectSql = " UPDATE wj SET "
+        SelectSql = SelectSql & " wj_lymd = '" & EscText(jrR.Ymd) & "' "
+        SelectSql = SelectSql & " WHERE wj_chart = '" & EscText(jrR.Chart) & "' "
+        ' The last-visit date only moves later. An empty value counts as older than any date.
+        SelectSql = SelectSql & " AND ( wj_lymd < '" & EscText(jrR.Ymd) & "' OR wj_lymd = '') "
         Call My_EXECUTE(myCon, SelectSql, WSREC.DBDir)
 
         ' sw keeps its own last-visit date. Its insurance fields are overwritten only when this
