@@ -292,7 +292,7 @@ Partial Public Class frmOtherType13
             sagoYmd = ""
         Else
             sagoYmd = Trim(dt.Rows(0)("bh_sagoymd") & "")
-            If Not IsDate(Format(sagoYmd, "0000-00-00")) Then
+            If Not IsDate(Format(Val(sagoYmd), "0000-00-00")) Then
                 errmessage = "재해발생 일자가 없거나 잘 못 입력되었습니다.!!"
                 sagoYmd = ""
             End If
