@@ -450,9 +450,9 @@ Partial Public Class frmOtherType13
     ''' </summary>
     Private Sub cmdIDir_Click(sender As Object, e As EventArgs) Handles cmdIDir.Click
         With fbdlgConv
-            .ShowDialog()
-
-            txtIDir.Text = .SelectedPath
+            If .ShowDialog() = DialogResult.OK Then
+                txtIDir.Text = .SelectedPath
+            End If
         End With
     End Sub
 
@@ -477,11 +477,13 @@ Partial Public Class frmOtherType13
         selR.imageDir = Trim(txtIDir.Text)
         If Trim(selR.imageDir) = "" Or System.IO.Directory.Exists(selR.imageDir) = False Then
             MsgBox("닉스 캡쳐 디렉토리를 선택하세요.!!", MsgBoxStyle.Information, "샘 플 시 스 템 (주)")
+            msCon.Close()
             Exit Sub
         End If
 
         If Trim(Cymd) > Trim(ceYmd) Then
             Call modCommon.Msg("시작일자가 종료일자 보다 큽니다.!!", MessageBoxButtons.OK, 1, "")
+            msCon.Close()
             Exit Sub
         End If
         '캡쳐 테이블 확인
@@ -490,11 +492,14 @@ Partial Public Class frmOtherType13
         ' Buttons stay disabled while captureConv runs, so the conversion cannot be started a
         ' second time meanwhile.
         buttonEnabled(False)
-        captureConv(msCon, Cymd, ceYmd)
-        buttonEnabled(True)
+        Try
+            captureConv(msCon, Cymd, ceYmd)
+        Finally
+            buttonEnabled(True)
 
-        msCon.Close()
-        msCon = Nothing
+            msCon.Close()
+            msCon = Nothing
+        End Try
 
         MsgBox("캡쳐자료변환이 완료되었습니다.!!!", MsgBoxStyle.Information, "샘 플 시 스 템 (주)")
     End Sub
