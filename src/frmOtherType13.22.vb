@@ -615,7 +615,7 @@ Partial Public Class frmOtherType13
             Chart = Trim(jrRow.Item("code") & "")
             Ymd = Trim(jrRow.Item("ymd") & "")
             Picno = jrRow.Item("picno")
-            PicName = jrRow.Item("picnm")
+            PicName = jrRow.Item("picnm") & ""
             dirName = Trim(jrRow.Item("tt2") & "")
 
             ' Rows with an empty ymd or picnm are skipped and write nothing.
