@@ -165,8 +165,7 @@ Partial Public Class frmOtherType13
         motherForm.lblInfoSub.Text = ""
 
         With fdlgConv
-            .ShowDialog()
-            nowFile = .FileName
+            If .ShowDialog() = DialogResult.OK Then nowFile = .FileName
         End With
 
         If File.Exists(nowFile) = False Then
@@ -193,6 +192,7 @@ Partial Public Class frmOtherType13
                 nowCount += 1
 
                 nixItem = Split(nixD, ",")
+                If UBound(nixItem) < 11 Then ReDim Preserve nixItem(11)
                 For pCount = 0 To UBound(nixItem)
                     nixItem(pCount) = Trim(getStr2(nixItem(pCount), 0))
                 Next pCount
@@ -253,8 +253,7 @@ Partial Public Class frmOtherType13
         motherForm.lblInfoSub.Text = ""
 
         With fdlgConv
-            .ShowDialog()
-            nowFile = .FileName
+            If .ShowDialog() = DialogResult.OK Then nowFile = .FileName
         End With
 
         If File.Exists(nowFile) = False Then

@@ -56,11 +56,18 @@ Public Class Screen13Tests
         Return My_SELECT(myCon, sql, db).Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) Trim(v & "")))).ToArray()
     End Function
 
-    ''' <summary>Clicks a button that opens the file dialog; the dialog is answered with file (Cancel when Nothing).</summary>
+    ''' <summary>
+    ''' Clicks a button that opens the file dialog; the dialog is answered with file through its Open
+    ''' button when the file exists, else it is closed (Cancel), as a user would.
+    ''' </summary>
     Private Function ClickWithFile(button As DevComponents.DotNetBar.ButtonX, file As String) As List(Of String)
         screen.fdlgConv.FileName = If(file, "")
         Dim shown As List(Of String) = Nothing
-        WithFileDialog(Sub() shown = Answer(Sub() button.PerformClick()), If(file Is Nothing, DialogResult.Cancel, DialogResult.OK))
+        If file IsNot Nothing AndAlso IO.File.Exists(file) Then
+            WithFileOpened(Sub() shown = Answer(Sub() button.PerformClick()))
+        Else
+            WithFileDialog(Sub() shown = Answer(Sub() button.PerformClick()), DialogResult.Cancel)
+        End If
         Return shown
     End Function
 
@@ -165,6 +172,19 @@ Public Class Screen13Tests
         Assert.Equal({"인적사항 엑셀파일을 선택하세요.!!"}, ClickWithFile(screen.cmdConv19, Path.Combine(Path.GetTempPath(), "screen13-none.xls")))
         Assert.Empty(Rows("SELECT * FROM dasominjuk WHERE di_chart IN " & Charts, "test"))
         Assert.True(screen.tabConv.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub A_cancelled_dialog_does_not_upload_the_file_chosen_before()
+        Dim csv As String = TempFile("injuk.csv")
+        File.WriteAllText(csv, "차트번호,수진자명,주민번호,피보험자,유형,최초내원,최종내원,전화,핸드폰,주소,이메일,메모" & vbCrLf &
+                               "139001,김일삼,390101-1234567,,국민건강,2039.03.01,,,,,," & vbCrLf, Text.Encoding.GetEncoding(949))
+        ' The dialog still holds the file of an earlier upload; the user cancels it this time.
+        screen.fdlgConv.FileName = csv
+        Dim shown As List(Of String) = Nothing
+        WithFileDialog(Sub() shown = Answer(Sub() screen.cmdConv5.PerformClick()), DialogResult.Cancel)
+        Assert.Equal({"인적사항 엑셀파일을 선택하세요.!!"}, shown)
+        Assert.Empty(Rows("SELECT * FROM dasominjuk WHERE di_chart IN " & Charts, "test"))
     End Sub
 
 End Class
