@@ -57,11 +57,11 @@ Partial Public Class frmOtherType13
         mybhR.wjAuto = wjAuto
         mybhR.Chart = myitR.Chart
         mybhR.Chymd = myitR.Ibymd
-        mybhR.Piboname = myitR.Suname
         mybhR.Kwange = "1"
         With myitR
             '21.02.04 자격
             If InjukSeek(myitR.Chart, mybhR.Yuhyung, myitR.Ibymd, "", .Suname, .Jumin, "", "", "", .Sex, .birthDay) = False Then
+                mybhR.Piboname = .Suname
                 bhInsert(mybhR)
                 InjukSeek(myitR.Chart, mybhR.Yuhyung, myitR.Ibymd, "", .Suname, .Jumin, "", "", "", .Sex, .birthDay)
             End If
