@@ -140,19 +140,19 @@ Partial Public Class frmOtherType13
                             usql += " ys_ilto = '" & Replace(.Ilto, "'", "''") & "', "
                             usql += " ys_sutakgu = '" & Replace(.Sutakgu, "'", "''") & "', "
                             usql += " ys_yoyangno = '" & Replace(.Yoyangno, "'", "''") & "' "
-                            usql += " WHERE ys_code = '" & Replace(sSutakgu, "'", "''") & "' "
+                            usql += " WHERE ys_code = '" & Replace(Trim(xR.Rows(0)("jk_code") & ""), "'", "''") & "' "
                             Call My_EXECUTE(myCon, usql, WSREC.DBDir)
 
                             usql = " UPDATE jk SET "
                             usql += " jk_bogasan = '1', "
                             usql += " jk_jbgasan = '1', "
                             usql += " jk_sjgasan = '1' "
-                            usql += " WHERE jk_code = '" & Replace(sSutakgu, "'", "''") & "' "
+                            usql += " WHERE jk_code = '" & Replace(Trim(xR.Rows(0)("jk_code") & ""), "'", "''") & "' "
                             Call My_EXECUTE(myCon, usql, WSREC.DBDir)
 
                             usql = " UPDATE yj SET "
                             usql += " jk_bogasan = '1' "
-                            usql += " WHERE ys_code = '" & Replace(sSutakgu, "'", "''") & "' "
+                            usql += " WHERE ys_code = '" & Replace(Trim(xR.Rows(0)("jk_code") & ""), "'", "''") & "' "
                             Call My_EXECUTE(myCon, usql, WSREC.DBDir)
                         End If
                         ' Only the first matching jk_code is used if several rows match.
