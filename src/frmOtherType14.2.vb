@@ -159,6 +159,7 @@ Partial Public Class frmOtherType14
 
         ' Val of a missing or non-numeric Tag gives 0, and no Case matches 0 or 12. The SQL Server
         ' connection is still opened and closed.
+        Try
         Select Case Val(sender.Tag)
             Case 1
                 Call hospInfoConv(msCon)
@@ -205,11 +206,13 @@ Partial Public Class frmOtherType14
                 Call nurseMemoConv(msCon)
         End Select
 
-        ' The buttons are re-enabled and the connection closed only when the selected routine
-        ' returns normally.
+        Finally
+        ' The buttons are re-enabled and the connection closed even when the selected routine
+        ' throws.
         Call buttonEnabled(True)
         msCon.Close()
         msCon = Nothing
+        End Try
     End Sub
 
     Private Sub hospInfoConv(ByVal msCon As SqlClient.SqlConnection)
