@@ -23,6 +23,7 @@ Partial Public Class frmOtherType14
         motherForm.lblInfoSub.Text = ""
 
         With fdlgConv
+            .FileName = ""
             .ShowDialog()
             FileName = .FileName
         End With
