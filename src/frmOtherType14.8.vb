@@ -126,18 +126,18 @@ Partial Public Class frmOtherType14
         My_EXECUTE(myCon, sSql, WSREC.DBDir)
 
         sSql = " UPDATE wj SET "
-        sSql = sSql & " wj_lymd = '" & injukSqlText(jrR.Ymd) & "' "
-        sSql = sSql & " WHERE wj_chart = '" & injukSqlText(jrR.Chart) & "' "
-        ' The last-visit date only moves later. It replaces an empty value or any earlier date.
-        sSql = sSql & " AND ( wj_lymd < '" & injukSqlText(jrR.Ymd) & "' OR wj_lymd = '') "
-        My_EXECUTE(myCon, sSql, WSREC.DBDir)
-
-        sSql = " UPDATE wj SET "
         sSql = sSql & " wj_jinchal = '" & injukSqlText(jrR.Jinchal) & "', "
         sSql = sSql & " wj_kwamok = '" & injukSqlText(jrR.Kwamok) & "', "
         sSql = sSql & " wj_lymd = '" & injukSqlText(jrR.Ymd) & "' "
         sSql = sSql & " WHERE wj_chart = '" & injukSqlText(jrR.Chart) & "' "
         sSql = sSql & " AND ( wj_lymd = '' OR wj_lymd < '" & injukSqlText(jrR.Ymd) & "' ) "
+        My_EXECUTE(myCon, sSql, WSREC.DBDir)
+
+        sSql = " UPDATE wj SET "
+        sSql = sSql & " wj_lymd = '" & injukSqlText(jrR.Ymd) & "' "
+        sSql = sSql & " WHERE wj_chart = '" & injukSqlText(jrR.Chart) & "' "
+        ' The last-visit date only moves later. It replaces an empty value or any earlier date.
+        sSql = sSql & " AND ( wj_lymd < '" & injukSqlText(jrR.Ymd) & "' OR wj_lymd = '') "
         My_EXECUTE(myCon, sSql, WSREC.DBDir)
 
         sSql = " UPDATE sw SET "
@@ -282,6 +282,7 @@ Partial Public Class frmOtherType14
         ' start.
         buttonEnabled(False)
 
+        Try
         ' sH counts the months in the range, including both ends. Example: 20230115 to 20230310
         ' gives 2 + 1 = 3.
         sH = DateDiff("m", Format(Val(selR.Symd), "0000-00-00"), _
@@ -321,9 +322,11 @@ Partial Public Class frmOtherType14
             End If
             Ym = Format(sYear, "0000") & Format(sMonth, "00")
         Loop
+        Finally
         buttonEnabled(True)
         msCon.Close()
         msCon = Nothing
+        End Try
 
         MsgBox("진료자료 변환 작업이 완료되었습니다.!!", vbInformation, "예시정보시스템")
 
