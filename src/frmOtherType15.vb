@@ -649,8 +649,8 @@ Public Class frmOtherType15
             bR.Chymd = pf.Fymd
             bR.Pibojumin = ""
             bR.Piboname = pf.Suname
-            bR.Yuhyung = eonmYuhyungSeek(eR.Yuhyung, bR.saupKiho, bR.Jongbl)
             bR.saupKiho = ""
+            bR.Yuhyung = eonmYuhyungSeek(eR.Yuhyung, bR.saupKiho, bR.Jongbl)
             bR.Kwange = "1"
             bR.Jungno = ""
 

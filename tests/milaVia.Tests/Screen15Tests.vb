@@ -101,8 +101,8 @@ Public Class Screen15Tests
                       "8|15900001|김일오|5901011234567|20240115|20240115|15900001|서울시 김일오|메모 김일오|010-1590-0000|19590101|남|23",
                       "9|01590002|이일오|5902022234567|20240201|20240201|1590002|서울시 이일오|메모 이일오|010-1590-0000|19590101|남|23"},
                      Rows("SELECT wj_auto, wj_chart, wj_suname, " & Decryptsql("wj_jumin") & ", wj_fymd, wj_lymd, wj_xray, wj_juso, wj_chamgo, wj_hptel, wj_birthday, wj_sex, wj_kwamok FROM wj ORDER BY wj_auto"))
-        ' 보험 is 04, 보호2종 05 with 종별 2, any other type 06 (its business code left blank).
-        Assert.Equal({"01590002|20240201|05||1|이일오|2", "15900001|20240115|04||1|김일오|", "15909999|20240301|06||1|박일오|"},
+        ' 보험 is 04, 보호2종 05 with 종별 2, any other type 06 with business code 1.
+        Assert.Equal({"01590002|20240201|05||1|이일오|2", "15900001|20240115|04||1|김일오|", "15909999|20240301|06|1|1|박일오|"},
                      Rows("SELECT bh_chart, bh_chymd, bh_yuhyung, bh_saupkiho, bh_kwange, bh_piboname, bh_jongbl FROM bh JOIN wj ON wj_auto = bh_wjauto ORDER BY bh_chart"))
     End Sub
 
