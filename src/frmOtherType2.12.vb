@@ -48,6 +48,7 @@ Partial Public Class frmOtherType2
 
         buttonEnabled(False)
 
+        Try
         myCount = DateDiff("m", Format(Val(selR.Symd), "0000-00-00"), Format(Val(selR.Eymd), "0000-00-00")) + 1
         myTemp = 0
         myYm = Microsoft.VisualBasic.Left(selR.Eymd, 6)
@@ -136,10 +137,12 @@ nextStep:
             myYm = Format(myYear, "0000") & Format(myMonth, "00")
         Loop
 
+        Finally
         buttonEnabled(True)
 
         orcl.Close()
         orcl = Nothing
+        End Try
 
         MsgBox("진료자료변환 작업이 완료되었습니다.!!", MsgBoxStyle.Information, "예 시 회 사 (주)")
     End Sub
@@ -208,17 +211,17 @@ nextStep:
         My_EXECUTE(myCon, sqC, WSREC.DBDir)
 
         sqC = " UPDATE wj SET "
-        sqC = sqC & " wj_lymd = '" & sqlLiteral(jrR.Ymd) & "' "
-        sqC = sqC & " WHERE wj_chart = '" & sqlLiteral(jrR.Chart) & "' "
-        sqC = sqC & " AND ( wj_lymd < '" & sqlLiteral(jrR.Ymd) & "' OR wj_lymd = '') "
-        My_EXECUTE(myCon, sqC, WSREC.DBDir)
-
-        sqC = " UPDATE wj SET "
         sqC = sqC & " wj_jinchal = '" & sqlLiteral(jrR.Jinchal) & "', "
         sqC = sqC & " wj_kwamok = '" & sqlLiteral(jrR.Kwamok) & "', "
         sqC = sqC & " wj_lymd = '" & sqlLiteral(jrR.Ymd) & "' "
         sqC = sqC & " WHERE wj_chart = '" & sqlLiteral(jrR.Chart) & "' "
         sqC = sqC & " AND ( wj_lymd = '' OR wj_lymd < '" & sqlLiteral(jrR.Ymd) & "' ) "
+        My_EXECUTE(myCon, sqC, WSREC.DBDir)
+
+        sqC = " UPDATE wj SET "
+        sqC = sqC & " wj_lymd = '" & sqlLiteral(jrR.Ymd) & "' "
+        sqC = sqC & " WHERE wj_chart = '" & sqlLiteral(jrR.Chart) & "' "
+        sqC = sqC & " AND ( wj_lymd < '" & sqlLiteral(jrR.Ymd) & "' OR wj_lymd = '') "
         My_EXECUTE(myCon, sqC, WSREC.DBDir)
 
         sqC = " UPDATE sw SET "
