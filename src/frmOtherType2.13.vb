@@ -378,6 +378,7 @@ Partial Public Class frmOtherType2
                 jcR.Ymd = Trim(jrR.Ymd)
 
                 jcR.Dup = Loop1
+                Loop1 = Loop1 + 1
 
                 jcR.chGubun = $"1"
                 jcR.spGubun = $"1"

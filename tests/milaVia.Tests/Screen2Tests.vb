@@ -225,6 +225,20 @@ Public Class Screen2Tests
         Assert.Equal("0", Text("SELECT COUNT(*) FROM information_schema.TABLES WHERE TABLE_SCHEMA = 's2_jinryo01' AND TABLE_NAME = 'jr202312'"))
     End Sub
 
+    ' An inpatient order with two notes (adm215t) keeps both in jc, one line each.
+    <Fact>
+    Public Sub Two_notes_of_an_inpatient_order_both_go_to_jc()
+        Screen2Db.Source("INSERT INTO adm215t VALUES ('29001', '1', '20240110', '01', '입원메모2')")
+        Try
+            Click(screen.cmdConv2, screen.cmdConv5, screen.cmdConv10)
+            TreatmentTab(#2024-01-01#, #2024-01-31#)
+            Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(screen.cmdJinryoConv))
+            Assert.Equal("0,입원메모|1,입원메모2", Text("SELECT jc_dup, jc_chamgo FROM jc202401 ORDER BY jc_dup", "s2_jinryo01"))
+        Finally
+            Screen2Db.Source("DELETE FROM adm215t WHERE remark = '입원메모2'")
+        End Try
+    End Sub
+
     ' 한방자료: departments from 50 up, into the 한방 database (MisDir), with the acupoints' codes.
     <Fact>
     Public Sub Hanbang_treatment_records_go_to_the_hanbang_database()
