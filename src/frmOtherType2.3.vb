@@ -137,6 +137,7 @@ Partial Public Class frmOtherType2
 
         ' The button's Tag picks the step. A Tag that is missing or not listed matches no case, so
         ' the click only opens and closes the Oracle connection.
+        Try
         Select Case Val(sender.Tag)
             Case 1      '병원정보 변환 부분
                 hospInfoConv(orCon)
@@ -167,10 +168,12 @@ Partial Public Class frmOtherType2
                 mcConvH(orCon)
         End Select
         '--------------------------------------------------------------------------------------------------
+        Finally
         buttonEnabled(True)
         ' The Oracle connection is closed after every step, so each click opens a fresh one.
         orCon.Close()
         orCon = Nothing
+        End Try
     End Sub
     Private Sub hospInfoConv(ByVal orCon As OracleConnection)
 
