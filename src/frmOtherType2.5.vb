@@ -195,7 +195,7 @@ Partial Public Class frmOtherType2
                 ichR.Endymd = itR.Teymd
                 ichR.Kwamok = DoctorKwamokSeek(rw("deptcode"), ichR.Startymd)
                 If ichR.Kwamok = "" Then
-                    vW = " SELECT doctor_kwamok FROM doctor WHERE doctor_code = '" & Replace(itR.Jinchal, "'", "''") & "'" &
+                    vW = " SELECT doctor_kwamok FROM doctor WHERE doctor_code = '" & Replace(Trim(rw("deptcode") & ""), "'", "''") & "'" &
                          " ORDER BY doctor_ymd DESC"
                     wDt = My_SELECT(myCon, vW)
                     If wDt.Rows.Count > 0 Then
