@@ -290,7 +290,7 @@ Partial Public Class frmOtherType2
                 If Trim(SmallCode) = "1" Then
                     BillMid = "10"
                 Else
-                    If Trim(BillMid) = "03" Then
+                    If Trim(MidCode) = "03" Then
                         BillMid = "13"
                     Else
                         BillMid = "11"
@@ -310,17 +310,15 @@ Partial Public Class frmOtherType2
                 Else
                     BillMid = "11"
                 End If
-            ' Cases 13 to 16 are numbers, not strings, so BigCode is converted to a number when it
-            ' reaches them. Any BigCode not matched by "01" to "12" must be numeric text, and
-            ' empty or non-numeric text throws there.
-            Case 13
+            ' These are string case labels, so the trimmed text must match exactly.
+            Case "13"
                 BillBig = "03"
                 If Trim(SmallCode) = "1" Then
                     BillMid = "10"
                 Else
                     BillMid = "15"
                 End If
-            Case 14
+            Case "14"
                 BillBig = "04"
                 Select Case Trim(MidCode)
                     Case "01"
@@ -338,7 +336,7 @@ Partial Public Class frmOtherType2
                             BillMid = "51"
                         End If
                 End Select
-            Case 15
+            Case "15"
                 BillBig = "05"
                 Select Case Trim(MidCode)
                     Case "01"
@@ -354,7 +352,7 @@ Partial Public Class frmOtherType2
                             BillMid = "41"
                         End If
                 End Select
-            Case 16
+            Case "16"
                 BillBig = "06"
                 If Trim(SmallCode) = "1" Then
                     BillMid = "10"
