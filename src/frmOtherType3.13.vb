@@ -86,17 +86,9 @@ Partial Public Class frmOtherType3
         Call pelnodexModCommon.modCommon.My_EXECUTE(pelnodexModCommon.modCommon.myCon, SQL, pelnodexModCommon.modCommon.WSREC.DBDir)
 
         SQL = " UPDATE wj SET " & vbCrLf
-        SQL = SQL & " wj_lymd = '" & sqlText(jrR.Ymd) & "' " & vbCrLf
-        SQL = SQL & " WHERE wj_chart = '" & sqlText(jrR.Chart) & "' " & vbCrLf
-        ' The last-visit date only moves later, and an empty value also counts as not yet set.
-        SQL = SQL & " AND ( wj_lymd < '" & sqlText(jrR.Ymd) & "' OR wj_lymd = '') " & vbCrLf
-
-        Call pelnodexModCommon.modCommon.My_EXECUTE(pelnodexModCommon.modCommon.myCon, SQL, pelnodexModCommon.modCommon.WSREC.DBDir)
-
-        SQL = " UPDATE wj SET " & vbCrLf
         SQL = SQL & " wj_jinchal = '" & sqlText(jrR.Jinchal) & "', " & vbCrLf
         SQL = SQL & " wj_kwamok = '" & sqlText(jrR.Kwamok) & "', " & vbCrLf
-        SQL = SQL & " wj_lymd = '" & sqlText(jrR.Ymd) & "' " & vbCrLf
+        SQL = SQL & " wj_lymd = wj_lymd " & vbCrLf
         SQL = SQL & " WHERE wj_chart = '" & sqlText(jrR.Chart) & "' " & vbCrLf
         SQL = SQL & " AND ( wj_lymd = '' OR wj_lymd < '" & sqlText(jrR.Ymd) & "' ) " & vbCrLf
 
@@ -109,6 +101,14 @@ Partial Public Class frmOtherType3
         SQL = SQL & " wj_lymd = '" & sqlText(jrR.Ymd) & "' " & vbCrLf
         SQL = SQL & " WHERE wj_chart = '" & sqlText(jrR.Chart) & "' " & vbCrLf
         SQL = SQL & " AND ( wj_lymd < '" & sqlText(jrR.Ymd) & "' OR wj_lymd = '' ) " & vbCrLf
+
+        Call pelnodexModCommon.modCommon.My_EXECUTE(pelnodexModCommon.modCommon.myCon, SQL, pelnodexModCommon.modCommon.WSREC.DBDir)
+
+        SQL = " UPDATE wj SET " & vbCrLf
+        SQL = SQL & " wj_lymd = '" & sqlText(jrR.Ymd) & "' " & vbCrLf
+        SQL = SQL & " WHERE wj_chart = '" & sqlText(jrR.Chart) & "' " & vbCrLf
+        ' The last-visit date only moves later, and an empty value also counts as not yet set.
+        SQL = SQL & " AND ( wj_lymd < '" & sqlText(jrR.Ymd) & "' OR wj_lymd = '') " & vbCrLf
 
         Call pelnodexModCommon.modCommon.My_EXECUTE(pelnodexModCommon.modCommon.myCon, SQL, pelnodexModCommon.modCommon.WSREC.DBDir)
 
