@@ -37,7 +37,7 @@ Partial Public Class frmOtherType3
         sqlStr = sqlStr & vbLf & " AND b.dctr_gwam >= '80' "
         sqlStr = sqlStr & vbLf & " AND a.ijub_date >= '" & msText(msR.Fymd) & "' "
         sqlStr = sqlStr & vbLf & " AND a.ijub_date <= '" & msText(msR.Lymd) & "' "
-        sqlStr = sqlStr & vbLf & " ORDER BY a.ijub_in_date ASC, a.ijub_cham ASC, a.ijub_date ASC "
+        sqlStr = sqlStr & vbLf & " ORDER BY a.ijub_in_date ASC, a.ijub_cham ASC, a.ijub_date ASC, a.ijub_dctr ASC "
         tempDt = MSSQL_SELECT(msCon, sqlStr, "")
         If tempDt.Rows.Count < 1 Then
             tempDt = Nothing
