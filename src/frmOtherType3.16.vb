@@ -176,9 +176,9 @@ Partial Public Class frmOtherType3
         Sql = Sql & vbLf & " AND b.dctr_gwam < '80' "
         Sql = Sql & vbLf & " AND a.ojub_date >= '" & Replace(msR.Fymd, "'", "''") & "' "
         Sql = Sql & vbLf & " AND a.ojub_date <= '" & Replace(msR.Lymd, "'", "''") & "' "
-        ' The sort keeps a patient's rows for the same date next to each other, because the
+        ' The sort keeps a patient's rows for the same date and doctor next to each other, because the
         ' duplicate check below only compares each row with the one just before it.
-        Sql = Sql & vbLf & " ORDER BY a.ojub_cham ASC, a.ojub_date ASC "
+        Sql = Sql & vbLf & " ORDER BY a.ojub_cham ASC, a.ojub_date ASC, a.ojub_dctr ASC "
 
         jrTable = MSSQL_SELECT(mscon, Sql, "")
         ' An empty month returns False and writes nothing. This exit also keeps totalCnt above
