@@ -230,6 +230,7 @@ Partial Public Class frmOtherType3
         ' runs.
         buttonEnabled(False)
 
+        Try
         Select Case Val(sender.Tag)
             Case 1
                 hospInfoConv(msCon)
@@ -272,10 +273,12 @@ Partial Public Class frmOtherType3
                 yakSugaConvH(msCon)
         End Select
 
+        Finally
         buttonEnabled(True)
 
         msCon.Close()
         msCon = Nothing
+        End Try
 
     End Sub
 
