@@ -194,9 +194,6 @@ Partial Public Class frmOtherType3
                         End If
                         bhR.Pibojumin = ""
                         bhR.Jungno = Replace(Trim(MSdsRow1("chao_jeung") & ""), "\", "")
-                        If Trim(bhR.Yuhyung) = "05" And Trim(bhR.Jungno) = "0" Then
-                            bhR.Jungno = ""
-                        End If
                         bhR.Kwange = Trim(MSdsRow("cham_gwan") & "")
                         ' When the insured name equals the patient name, the relationship is
                         ' forced to "1". This includes the case where a blank cham_bohoja was
@@ -210,6 +207,9 @@ Partial Public Class frmOtherType3
                         saupKiho = Me.brainPartSeek(msCon, bhR.saupKiho)
                         yuhyungCode = Trim(MSdsRow1("chao_tprt") & "")
                         bhR.Yuhyung = Me.brainYuhyungSeek(saupKiho, True, yuhyungCode, bhR.Jongbl, bhR.saupKiho, "")
+                        If Trim(bhR.Yuhyung) = "05" And Trim(bhR.Jungno) = "0" Then
+                            bhR.Jungno = ""
+                        End If
 
                         bhR.Upchemyung = "" '저장하면서 뽑힌다
                         bhR.Sungkiho = ""
