@@ -389,16 +389,15 @@ Partial Public Class frmOtherType3
                 Else
                     gubun = "11"
                 End If
-            ' This is an Integer case label, not a string one, so the match depends on how the
-            ' trimmed text converts to a number.
-            Case 13
+            ' These are string case labels, so the trimmed text must match exactly.
+            Case "13"
                 sikbyulgubun = "03"
                 If Trim(flag3) = "1" Then
                     gubun = "10"
                 Else
                     gubun = "15"
                 End If
-            Case 14
+            Case "14"
                 sikbyulgubun = "04"
                 Select Case Trim(flag2)
                     Case "01"
@@ -416,7 +415,7 @@ Partial Public Class frmOtherType3
                             gubun = "51"
                         End If
                 End Select
-            Case 15
+            Case "15"
                 sikbyulgubun = "05"
                 Select Case Trim(flag2)
                     Case "01"
@@ -432,7 +431,7 @@ Partial Public Class frmOtherType3
                             gubun = "41"
                         End If
                 End Select
-            Case 16
+            Case "16"
                 sikbyulgubun = "06"
                 If Trim(flag3) = "1" Then
                     gubun = "10"
