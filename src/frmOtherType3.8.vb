@@ -218,6 +218,7 @@ Partial Public Class frmOtherType3
             sCmd = sCmd & " WHERE momd_key = '" & Replace(brainYCode, "'", "''") & "' "
             sCmd = sCmd & " ORDER BY momd_date ASC "
             momd = MSSQL_SELECT(msCon, sCmd, "")
+            JR.Initialize()
 
             If momd.Rows.Count > 0 Then
                 For Each DRow As DataRow In momd.Rows

@@ -211,6 +211,22 @@ Public Class Screen3Tests
         End Try
     End Sub
 
+    ' A drug with no price rows, converted after one with prices, gets no price of the other in yj.
+    <Fact>
+    Public Sub A_drug_without_prices_takes_none_from_the_drug_before_it()
+        Source("aspmomm", "momm_key, momm_connect, momm_i_ii_gubun, momm_code_gubun, momm_hang, momm_mok, momm_susul, momm_sour_key, momm_bun, momm_unit, momm_exce, momm_e_date, momm_bigub_print INT, momm_h_name",
+               "'B39', '', '', '2', '3', '1', '', '', '', 'T', '', '99991231', 0, '삼구정'",
+               "'B40', '', '', '2', '3', '1', '', '', '', 'T', '', '99991231', 0, '사공정'")
+        Source("aspmomu", "momu_key, momu_momm, momu_dism", "'S39001', 'B39', ''", "'S39002', 'B40', ''")
+        Source("aspmomd", "momd_key, momd_date, momd_b_danga DOUBLE, momd_point DOUBLE, momd_j_danga DOUBLE, momd_i_danga DOUBLE", "'B39', '20390101', 1000, 80.5, 1200, 1500")
+        Try
+            Assert.Equal({"약수가코드변환이 완료되었습니다.!!!"}, Click(screen.cmdConv9))
+            Assert.Equal({"S39001|B39|80.5", "S39002||"}, Rows("SELECT ys_code, jk_ycode, jk_bodanga FROM yj WHERE ys_code LIKE 'S39%' ORDER BY 1"))
+        Finally
+            DeleteDrugs()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Bundles_write_mc_and_mce_from_the_four_sources()
         Source("asptoia", "toia_key, toia_name", "'T39', '삼구묶음'")
