@@ -253,6 +253,7 @@ Partial Public Class frmOtherType3
             SqlString = SqlString & " ORDER BY danb_date ASC "
             dataSet2 = My_SELECT(myCon, SqlString, "test")
 
+            jkR.Initialize()
             If dataSet2.Rows.Count > 0 Then
                 For Each rRow As System.Data.DataRow In dataSet2.Rows
                     fromDate = Trim(rRow("danb_date") & "")
