@@ -327,6 +327,7 @@ Partial Public Class frmOtherType4
                 WK_Sql1 = WK_Sql1 & " WHERE danb_momn = '" & Replace(bCode, "'", "''") & "' "
                 WK_Sql1 = WK_Sql1 & " ORDER BY danb_date ASC"
                 WK_dt1 = MSSQL_SELECT(msCon, WK_Sql1, "")
+                hjRec.Initialize()
 
                 If WK_dt1.Rows.Count > 0 Then
                     For Each WK_ROW As DataRow In WK_dt1.Rows
@@ -397,7 +398,8 @@ Partial Public Class frmOtherType4
                 End If
                 WK_dt1 = Nothing
                 ' hjRec still holds the last price row from the loop above, which is the newest
-                ' date because wdanb is read in ascending order.
+                ' date because wdanb is read in ascending order, or initial values when the code
+                ' has no price rows.
                 hyjTableInsert(hsRec, hjRec)
 
                 With motherForm.barSub
