@@ -297,19 +297,19 @@ NextRow:
         sQuery = sQuery & " AND ( wj_fymd = '19990101' OR wj_fymd > '" & EscapeText(jrR.Ymd) & "' ) "
         My_EXECUTE(myCon, sQuery, WSREC.DBDir)
 
-        ' The last-visit date only moves later, or is filled when empty.
-        sQuery = " UPDATE wj SET "
-        sQuery = sQuery & " wj_lymd = '" & EscapeText(jrR.Ymd) & "' "
-        sQuery = sQuery & " WHERE wj_chart = '" & EscapeText(jrR.Chart) & "' "
-        sQuery = sQuery & " AND ( wj_lymd < '" & EscapeText(jrR.Ymd) & "' OR wj_lymd = '') "
-        My_EXECUTE(myCon, sQuery, WSREC.DBDir)
-
         sQuery = " UPDATE wj SET "
         sQuery = sQuery & " wj_jinchal = '" & EscapeText(jrR.Jinchal) & "', "
         sQuery = sQuery & " wj_kwamok = '" & EscapeText(jrR.Kwamok) & "', "
         sQuery = sQuery & " wj_lymd = '" & EscapeText(jrR.Ymd) & "' "
         sQuery = sQuery & " WHERE wj_chart = '" & EscapeText(jrR.Chart) & "' "
         sQuery = sQuery & " AND ( wj_lymd = '' OR wj_lymd < '" & EscapeText(jrR.Ymd) & "' ) "
+        My_EXECUTE(myCon, sQuery, WSREC.DBDir)
+
+        ' The last-visit date only moves later, or is filled when empty.
+        sQuery = " UPDATE wj SET "
+        sQuery = sQuery & " wj_lymd = '" & EscapeText(jrR.Ymd) & "' "
+        sQuery = sQuery & " WHERE wj_chart = '" & EscapeText(jrR.Chart) & "' "
+        sQuery = sQuery & " AND ( wj_lymd < '" & EscapeText(jrR.Ymd) & "' OR wj_lymd = '') "
         My_EXECUTE(myCon, sQuery, WSREC.DBDir)
 
         sQuery = " UPDATE sw SET "
