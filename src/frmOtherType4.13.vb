@@ -118,7 +118,7 @@ Partial Public Class frmOtherType4
             Call My_EXECUTE(myCon, sql, jinryoDbName)
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -143,7 +143,7 @@ Partial Public Class frmOtherType4
 
         Sagoymd = Trim(dt1.Rows.Item(0).Item("bh_sagoymd") & "")
         ' The yyyymmdd value is reshaped to dashed form so IsDate can check it as a date.
-        If IsDate(Format(Sagoymd, "0000-00-00")) = False Then
+        If IsDate(Format(Val(Sagoymd), "0000-00-00")) = False Then
             errmessage = "재해발생 일자가 없거나 잘 못 입력되었습니다.!!"
             SagoymdSeek = ""
             Exit Function
