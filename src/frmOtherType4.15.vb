@@ -297,7 +297,7 @@ Partial Public Class frmOtherType4
             .K1(10) = Val(HMid(baR.Content, 299, 1))
             .K1_j1 = Val(HMid(baR.Content, 300, 1))
 
-            .K1_j1 = Val(HMid(baR.Content, 301, 1))
+            .K1_j2 = Val(HMid(baR.Content, 301, 1))
 
             .K1(11) = Val(HMid(baR.Content, 302, 1))
             .K1(12) = Val(HMid(baR.Content, 303, 1))
