@@ -318,7 +318,7 @@ Partial Public Class frmOtherType4
         Return rtnVal
     End Function
 
-    Private Function eatCodeSeek(ByVal ocsCon As SqlConnection, ByVal Code As String, ByVal Ymd As String, ByVal Yuhyung As String, ByVal eatBigubCode As String) As String
+    Private Function eatCodeSeek(ByVal ocsCon As SqlConnection, ByVal Code As String, ByVal Ymd As String, ByVal Yuhyung As String, ByRef eatBigubCode As String) As String
         Dim mssql As String
         Dim DataTable As DataTable = Nothing
         Dim RtnVal As String = ""
