@@ -90,7 +90,7 @@ Partial Public Class frmOtherType4
                 lastDay = lastDay + 1
                 ' lastIlto is written only when there is a partial day; otherwise the caller's
                 ' value stays as it was.
-                lastIlto = j - Dosage * lastDay
+                lastIlto = j - Dosage * (lastDay - 1)
             End If
             dcCalculate = lastDay
         End If
@@ -188,7 +188,7 @@ Partial Public Class frmOtherType4
         ' Discharge stores the lines once with their full day counts. Otherwise they are repeated
         ' one day at a time.
         If repeatYn Then
-            jyDateInsertEMR(msCon, bjR, jyR, msR.jyTable, msR, jrR, False, repeatYn, oHanbang)
+            jyDateInsertEMR(msCon, bjR, jyR, msR.jyTable, msR, jrR, False, repeatYn, False, oHanbang)
         Else
             repeatChongto = tUbound '투약기간만큼 반복해준다.
             ibwonJyRepeatEMR(msCon, bjR, jyR, msR, jrR, repeatChongto, oHanbang)
@@ -335,8 +335,8 @@ Partial Public Class frmOtherType4
                 jyR1.Chongto = 1
             End If
 
-            ' On the last repeated day a set pIlto replaces the daily dose.
-            If lastDay And jyR1.pIlto > 0 Then
+            ' On a line's last repeated day a set pIlto replaces the daily dose.
+            If (lastDay Or (Not tewonDay And jyR(i).Chongto = 1)) And jyR1.pIlto > 0 Then
                 jyR1.Ilto = jyR1.pIlto
             End If
 
@@ -437,7 +437,7 @@ Partial Public Class frmOtherType4
         sqlstr += vbLf & " AND a.ojub_date >= '" & msText(msR.Fymd) & "' "
         sqlstr += vbLf & " AND a.ojub_date <= '" & msText(msR.Lymd) & "' "
         ' Rows for one patient and date arrive together, which the repeat check below relies on.
-        sqlstr += vbLf & " ORDER BY a.ojub_cham ASC, a.ojub_date ASC "
+        sqlstr += vbLf & " ORDER BY a.ojub_cham ASC, a.ojub_date ASC, a.ojub_dctr ASC "
         dt = MSSQL_SELECT(msCon, sqlstr, "")
 
         If dt.Rows.Count < 1 Then

@@ -382,6 +382,24 @@ Public Class Screen4Tests
     End Sub
 
     <Fact>
+    Public Sub Treatment_from_Brain_EMR_gives_the_last_day_what_the_discontinued_amount_leaves()
+        EmptyJinryo()
+        ' 2 a day for 2 days with 1 discontinued leaves 2 on the first day and 1 on the second.
+        Screen4Source.Exec("UPDATE brocs.oijam SET ijam_dosage = '2', ijam_dc = '1' WHERE ijam_cnt = '1'")
+        Try
+            Dim screen = OpenJinryo()
+            ConvertMasters(screen)
+            screen.chkBrainEMR.Checked = True
+            screen.optIb.Checked = True
+            Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(screen.cmdJinryoConv))
+            Assert.Equal({"20240301|2", "20240302|1"},
+                         Values(Rows("SELECT jy_ymd, jy_ilto FROM jy202403 WHERE jy_yscode = '00000123' ORDER BY jy_ymd", Screen4Source.Jinryo)))
+        Finally
+            Screen4Source.Exec("UPDATE brocs.oijam SET ijam_dosage = '1', ijam_dc = '0' WHERE ijam_cnt = '1'")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Treatment_from_Brain_EMR_makes_the_nursing_tables_it_writes()
         EmptyJinryo()
         Screen4Source.Exec("DROP TABLE IF EXISTS ns, nslogs, vs, vslog, progressnote")
