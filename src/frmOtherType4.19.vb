@@ -158,6 +158,7 @@ Partial Public Class frmOtherType4
         sql += " AND ojsu_tprt = " & bjR.Part & " "
         sql += " AND ojsu_dctr = '" & bjR.ID & "' "
         sql += " AND ojsu_mtype IN ( 'M1', 'M3' ) "
+        sql += " ORDER BY ojsu_mtype ASC "
         dt = modCommon.MSSQL_SELECT(msCon, sql, "")
         If dt.Rows.Count < 1 Then
             dt = Nothing
@@ -375,16 +376,18 @@ Partial Public Class frmOtherType4
         modCommon.TableExist(myCon, "", WSREC.DBDir, "ns", True)
         modCommon.TableExist(myCon, "", WSREC.DBDir, "nslogs", True)
 
-        Call buttonEnabled(False)
+        Try
+            Call buttonEnabled(False)
 
-        If selR.jinryoDelete = True Then
-            Call nsDelete()
-        End If
-        Call nsConv(ocsCon, "01", selR.Symd, selR.Eymd)
-
-        Call buttonEnabled(True)
-        ocsCon.Close()
-        ocsCon = Nothing
+            If selR.jinryoDelete = True Then
+                Call nsDelete()
+            End If
+            Call nsConv(ocsCon, "01", selR.Symd, selR.Eymd)
+        Finally
+            Call buttonEnabled(True)
+            ocsCon.Close()
+            ocsCon = Nothing
+        End Try
         MsgBox("간호기록변환 작업이 완료되었습니다.!!", MsgBoxStyle.Information, "새 솔 정 보 (주)")
     End Sub
 
