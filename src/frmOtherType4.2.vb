@@ -162,11 +162,12 @@ Partial Public Class frmOtherType4
     End Sub
 
     Private Sub cmbYh_DropDownClosed(sender As Object, e As EventArgs) Handles cmbYh.DropDownClosed
-        ' A "1" selection sets the business to "01", and any other selection sets it to "02".
-        If Trim(Microsoft.VisualBasic.Left(cmbYh.Text, 1)) = "1" Then
-            cmbSaup.Text = "01 사업자"
-        Else
+        ' A "1" selection sets the business to "02", and any other selection sets it to "01",
+        ' as the form starts; a 한방병원 pairs them the other way, as doctorConv does.
+        If (Trim(Microsoft.VisualBasic.Left(cmbYh.Text, 1)) = "1") <> optHanbang.Checked Then
             cmbSaup.Text = "02 사업자"
+        Else
+            cmbSaup.Text = "01 사업자"
         End If
     End Sub
 
@@ -208,6 +209,7 @@ Partial Public Class frmOtherType4
         ' The tab stays disabled for the whole conversion and is re-enabled only at the end of
         ' this handler.
         buttonEnabled(False)
+        Try
         Select Case Val(sender.Tag)
             Case 1
                 hospInfoConv(msCon)
@@ -254,8 +256,7 @@ Partial Public Class frmOtherType4
                 ' separate connection.
                 If SQLConnection(subCon, selR.Server, "brocs", selR.ID, selR.Password) = False Then
                     subCon = Nothing
-                    ' Exit Sub skips the shared cleanup at the end, so this path must re-enable
-                    ' the tab and close msCon itself.
+                    ' This path re-enables the tab and closes msCon itself before Exit Sub.
                     buttonEnabled(True)
                     msCon.Close()
                     msCon = Nothing
@@ -269,7 +270,7 @@ Partial Public Class frmOtherType4
                 mcConvHotkey(msCon, subCon)
 
                 ' subCon exists only for this case, so it is closed here. The shared cleanup
-                ' closes only msCon.
+                ' closes it only when this case stops early.
                 subCon.Close()
                 subCon = Nothing
 
@@ -285,10 +286,12 @@ Partial Public Class frmOtherType4
                 dementiaResultListConv(msCon)
 
         End Select
-
-        buttonEnabled(True)
-        msCon.Close()
-        msCon = Nothing
+        Finally
+            If subCon IsNot Nothing Then subCon.Close()
+            buttonEnabled(True)
+            If msCon IsNot Nothing Then msCon.Close()
+            msCon = Nothing
+        End Try
     End Sub
     ''' <summary>
     ''' This copies hospital details from wmedm into setup. Keys under "01" hold detail values, and
