@@ -203,9 +203,6 @@ Partial Public Class frmOtherType4
                         End If
                         bhREC.Pibojumin = ""
                         bhREC.Jungno = Replace(Trim(dRow1.Item("chao_jeung") & ""), "\", "")
-                        If Trim(bhREC.Yuhyung) = "05" And Trim(bhREC.Jungno) = "0" Then
-                            bhREC.Jungno = ""
-                        End If
                         bhREC.Kwange = Trim(dRow.Item("cham_gwan") & "")
                         If Trim(wjREC.Suname) = Trim(bhREC.Piboname) Then
                             bhREC.Kwange = "1"
@@ -213,6 +210,9 @@ Partial Public Class frmOtherType4
                         tmpKihoS = brainPartSeek(msCon, bhREC.saupKiho)
                         tmpYuhyung = Trim(dRow1.Item("chao_tprt") & "")
                         bhREC.Yuhyung = brainYuhyungSeek(tmpKihoS, True, tmpYuhyung, bhREC.Jongbl, bhREC.saupKiho, "")
+                        If Trim(bhREC.Yuhyung) = "05" And Trim(bhREC.Jungno) = "0" Then
+                            bhREC.Jungno = ""
+                        End If
                         bhREC.Upchemyung = ""
                         bhREC.Sungkiho = ""
                         bhREC.Sagoymd = ""
