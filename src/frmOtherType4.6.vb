@@ -245,7 +245,7 @@ Partial Public Class frmOtherType4
         Sql = Sql & " AND a.ijub_cham ='" & oChart & "'  "
         Sql = Sql & " AND a.ijub_in_date = '" & T1.Ibymd & "' "
         Sql = Sql & " AND a.ijub_auto_ib <> '0' "
-        If Trim(oDaeyul) >= 80 Then
+        If Val(Trim(oDaeyul)) >= 80 Then
             Sql = Sql & " AND b.dctr_gwam >= 80 "
         Else
             Sql = Sql & " AND b.dctr_gwam < 80 "
@@ -295,7 +295,7 @@ Partial Public Class frmOtherType4
                     Sql = Sql & " ch_endymd = '" & cYyyymm & "', "
                     Sql = Sql & " ch_tetime = '' "
                     Sql = Sql & " WHERE ch_chart ='" & T1.Chart & "' "
-                    Sql = Sql & " AND ch_saup = '" & T1.Saup & "' "
+                    Sql = Sql & " AND ch_saup = '" & oT3.Saup & "' "
                     Sql = Sql & " AND ch_ibymd = '" & T1.Ibymd & "' "
                     Sql = Sql & " AND ch_yuhyung = '" & oT3.Yuhyung & "' "
                     Sql = Sql & " AND ch_startymd = '" & oBefDate & "' "
@@ -351,7 +351,7 @@ Partial Public Class frmOtherType4
         Sql = Sql & " AND a.ijub_cham ='" & oChart & "'  "
         Sql = Sql & " AND a.ijub_in_date = '" & T1.Ibymd & "' "
         Sql = Sql & " AND a.ijub_auto_hyub = '1' "
-        If Trim(oDaeyul) >= 80 Then
+        If Val(Trim(oDaeyul)) >= 80 Then
             Sql = Sql & " AND b.dctr_gwam < 80 "
         Else
             Sql = Sql & " AND b.dctr_gwam >= 80 "
