@@ -284,7 +284,11 @@ Partial Public Class frmOtherType4
                     mceRecord.chongto = 0
                     mceRecord.Haesu = 0
                     mceRecord.Yongbup = ""
-                    Call mceTableInsert(mceRecord)
+                    If Trim(hy_gubun) = "2" Then
+                        Call hmceTableInsert(mceRecord)
+                    Else
+                        Call mceTableInsert(mceRecord)
+                    End If
                 Case Else
                     ' Dup restarts at 1 for each header.
                     dupCnt = 0
