@@ -79,7 +79,7 @@ Partial Public Class frmOtherType5
     'TOOPENDENT
     Private Sub jyDateDelete(ByVal jinryoDbName As String, ByVal jyTable As String, ByVal jrR As clsCalculateStructure.jrRecord)
 
-        ' Any error is caught and dropped, so callers cannot tell whether the old rows were
+        ' Any error is caught and passed on, so callers can tell whether the old rows were
         ' removed.
         Try
             Dim sQuery As String
@@ -89,7 +89,7 @@ Partial Public Class frmOtherType5
             sQuery = sQuery & " AND jy_ymd = '" & myStr(jrR.Ymd) & "' "
             Call My_EXECUTE(myCon, sQuery, jinryoDbName)
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -530,9 +530,10 @@ Partial Public Class frmOtherType5
     Private Function welvavikYscodeSeek(ByVal aCode As String, Optional ByVal Inx As Integer = 0) As String
 
         Dim TaCode As String
-        ' Numeric codes of up to eight characters are zero-padded to eight digits, so "123"
-        ' becomes "00000123". The length test is on the raw string, before padding.
-        If IsNumeric(aCode) = True AndAlso Len(aCode) <= 8 Then
+        ' Numeric codes of up to eight characters, other than those starting with a dot, are
+        ' zero-padded to eight digits, so "123" becomes "00000123". The length test is on the raw
+        ' string, before padding.
+        If IsNumeric(aCode) = True AndAlso Len(aCode) <= 8 AndAlso Strings.Left(aCode, 1) <> "." Then
             TaCode = Format(Val(aCode), "00000000")
         ElseIf Strings.Left(aCode, 1) = "." Then
             TaCode = selR.replaceChar & Mid(aCode, 2)
