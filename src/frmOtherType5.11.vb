@@ -49,7 +49,7 @@ Partial Public Class frmOtherType5
         Dim syTable As String 'SangbyungIaa
         Public Sub Initialize()
             Ym = "" : Fymd = "" : Lymd = "" : jrTable = "" : jcTable = "" : jnTable = ""
-            jsTable = "" : jyTable = "" : kbTable = "" : syTable = """"
+            jsTable = "" : jyTable = "" : kbTable = "" : syTable = ""
         End Sub
     End Structure
 
