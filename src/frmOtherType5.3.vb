@@ -82,6 +82,7 @@ Partial Public Class frmOtherType5
         ' Buttons are disabled only after the connection succeeds. A failed connection returns
         ' with the tab still usable.
         buttonEnabled(False)
+        Try
 
         ' The button's Tag selects the step. An unmatched tag runs nothing, but buttons are still
         ' re-enabled and the connection is still closed.
@@ -124,9 +125,11 @@ Partial Public Class frmOtherType5
                 pneSepConv(msCon)
         End Select
 
+        Finally
         buttonEnabled(True)
         msCon.Close()
         msCon = Nothing
+        End Try
 
     End Sub
     Private Sub hospInfoConv(msCon As SqlClient.SqlConnection) '병원정보
