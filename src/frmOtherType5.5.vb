@@ -167,11 +167,14 @@ Partial Public Class frmOtherType5
             End If
             ichTableInsert(ichR)
         Else
+            ichR.Initialize()
             For Each tempR As DataRow In msDt.Rows
                 Dim gubunSub As String = ""
                 If Trim$(selR.hosGubun) = "2" Then
                     gubunSub = Trim$(tempR!장기입원구분 & "")
                 End If
+
+                If IsDate(Trim$(tempR!청구시작일 & "")) = False Then GoTo nextLine
 
                 ichR.Initialize()
                 ichR.itAuto = itR.Auto
