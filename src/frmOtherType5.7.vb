@@ -61,8 +61,8 @@ Partial Public Class frmOtherType5
             adamGroupCode = Trim(mRow("병원약속코드") & "")
             Call bufR.Initialize()
             bufR.Code = adamGroupCode
-            ' Only the detail query at the next SELECT uses the shortened adamGroupCode. bufR.Code
-            ' keeps the full value.
+            ' adamGroupCode is shortened here, but the detail query at the next SELECT matches on
+            ' the full source code. bufR.Code keeps the full value.
             If HLen(bufR.Code) > 8 Then
                 adamGroupCode = GetStr(HLeft(adamGroupCode, 8, False), 0)
             End If
@@ -80,7 +80,7 @@ Partial Public Class frmOtherType5
             myDup = 0
             '기사용묶음세부 변환 
             mySql2 = " SELECT * FROM 병원약속자료 "
-            mySql2 = mySql2 & " WHERE 병원약속코드 = '" & Replace(adamGroupCode, "'", "''") & "' "
+            mySql2 = mySql2 & " WHERE 병원약속코드 = '" & Replace(Trim(mRow("병원약속코드") & ""), "'", "''") & "' "
             mySql2 = mySql2 & " AND 요양기관기호 = '" & Replace(WKSREC(myJepum).Yoyangno, "'", "''") & "' "
             mySql2 = mySql2 & " ORDER BY 병원전용코드 ASC, 줄번호 "
             adamR2 = MSSQL_SELECT(msCon, mySql2, "")
