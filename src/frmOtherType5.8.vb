@@ -254,19 +254,19 @@ MoveNext1:
         My_EXECUTE(myCon, sSql, WSREC.DBDir)
 
         sSql = " UPDATE wj SET "
-        sSql = sSql & " wj_lymd = '" & sqlText(jrR.Ymd) & "' "
-        sSql = sSql & " WHERE wj_chart = '" & sqlText(jrR.Chart) & "' "
-        ' '' marks an unset last date. Otherwise wj_lymd only moves later.
-        sSql = sSql & " AND ( wj_lymd < '" & sqlText(jrR.Ymd) & "' OR wj_lymd = '') "
-        My_EXECUTE(myCon, sSql, WSREC.DBDir)
-
-        sSql = " UPDATE wj SET "
         sSql = sSql & " wj_jinchal = '" & sqlText(jrR.Jinchal) & "', "
         sSql = sSql & " wj_kwamok = '" & sqlText(jrR.Kwamok) & "', "
         sSql = sSql & " wj_lymd = '" & sqlText(jrR.Ymd) & "' "
         sSql = sSql & " WHERE wj_chart = '" & sqlText(jrR.Chart) & "' "
         sSql = sSql & " AND ( wj_lymd = '' OR wj_lymd < '" & sqlText(jrR.Ymd) & "' ) "
 
+        My_EXECUTE(myCon, sSql, WSREC.DBDir)
+
+        sSql = " UPDATE wj SET "
+        sSql = sSql & " wj_lymd = '" & sqlText(jrR.Ymd) & "' "
+        sSql = sSql & " WHERE wj_chart = '" & sqlText(jrR.Chart) & "' "
+        ' '' marks an unset last date. Otherwise wj_lymd only moves later.
+        sSql = sSql & " AND ( wj_lymd < '" & sqlText(jrR.Ymd) & "' OR wj_lymd = '') "
         My_EXECUTE(myCon, sSql, WSREC.DBDir)
 
         sSql = " UPDATE sw SET "

@@ -212,6 +212,18 @@ Public Class Screen5Tests
     End Sub
 
     <Fact>
+    Public Sub Treatments_bring_the_doctor_and_subject_of_the_last_visit_to_the_patient()
+        Click(screen.cmdConv11)
+        Click(screen.cmdConv21)
+        My_EXECUTE(myCon, "UPDATE wj SET wj_jinchal = '', wj_kwamok = '', wj_lymd = ''", Target)
+        Month(New Date(2024, 3, 1), New Date(2024, 3, 31))
+        Click(screen.cmdJinryoConv)
+        ' As the visits' jr rows have them.
+        Assert.Equal({"05900001|01|01|20240305", "05900002|02|01|20240311"}, Rows("SELECT jr_chart, jr_jinchal, jr_kwamok, jr_ymd FROM jr202403 ORDER BY 1", Jinryo))
+        Assert.Equal({"05900001|01|01|20240305", "05900002|02|01|20240311"}, Rows("SELECT wj_chart, wj_jinchal, wj_kwamok, wj_lymd FROM wj ORDER BY 1"))
+    End Sub
+
+    <Fact>
     Public Sub Treatments_outside_the_dates_are_left_out()
         Click(screen.cmdConv21)
         Month(New Date(2024, 3, 6), New Date(2024, 3, 31))
