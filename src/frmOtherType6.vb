@@ -689,7 +689,7 @@ Public Class frmOtherType6
         Call TableExist(myCon, "", WSREC.DBDir, "sjc", True)
 
         tmpSql = " SELECT * FROM 환자메모 "
-        tmpSql = tmpSql & " WHERE 메모사항 is not null OR 메모사항 <> '' "
+        tmpSql = tmpSql & " WHERE 메모사항 is not null AND 메모사항 <> '' "
         tmpSql = tmpSql & " ORDER BY 환자번호"
 
         tmpDt = MSSQL_SELECT(msCon, tmpSql, "")
