@@ -37,6 +37,8 @@ Partial Public Class frmOtherType7
             End If
         Catch ex As Exception
             ErrLog2(ex.Message & vbLf & SubQuery, False)
+            JyConv = False
+            Exit Function
         End Try
 
         For Each jyRow1 As DataRow In jyCds.Rows
@@ -88,7 +90,7 @@ Partial Public Class frmOtherType7
                     If KBInsert Then
                         jyR.ysCode = tmpYsCode
                     Else
-                        If Trim(jyRow1("행위가산") & "") = 7 Then
+                        If Val(Trim(jyRow1("행위가산") & "")) = 7 Then
                             jyR.ysCode = tmpYsCode
                         Else
                             Continue For

@@ -326,6 +326,22 @@ Public Class Screen7Tests
         Assert.Equal(100, main.barMain.Value)
     End Sub
 
+    ' An order of a usage group not listed (30) with a blank 행위가산 is left out; the visit's other
+    ' lines are still converted.
+    <Fact>
+    Public Sub An_unlisted_usage_group_with_a_blank_행위가산_leaves_the_other_orders()
+        Patient("790001", "79000001", "칠하나")
+        FeeCode()
+        Visits("('790001', '칠하나', '1997-07-20', '09:30:00', 0, '1', '', '79100001', '12345678901', '칠하나', '남', '1', '2', '0', '0')")
+        Charts("9707", "('790001', '1997-07-20', 1, 'J06.9', '1', '', '1')",
+               "('1997-07-20', '790001', 0, '0', 1, 'S7X', '기타', '30', '04', 'S7X', '', '1', 1, '1', '1', '', '1'), " &
+               "('1997-07-20', '790001', 0, '0', 2, '79001', '칠구정', '1', '04', 'A79001', '', '1', 3, '2', '3', '식후', '1')")
+        Range("1997-07-01", "1997-07-31")
+        Click(screen.cmdJinryoConv)
+        Dim jy = Rows("SELECT jy_dup, jy_yscode FROM jy199707 WHERE jy_chart = '79000001' ORDER BY jy_dup", "jinryo01")
+        Assert.Equal({"1|00079001"}, jy.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
+    End Sub
+
     ' Rules the jobs rest on.
 
     <Fact>
