@@ -249,6 +249,9 @@ Partial Public Class frmOtherType7
         Catch ex As Exception
             wereStart = False
             ErrLog2(ex.Message, False)
+        Finally
+            If chartCon IsNot Nothing Then chartCon.Close()
+            If mcon IsNot Nothing Then mcon.Close()
         End Try
     End Function
 
