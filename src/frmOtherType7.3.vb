@@ -10,7 +10,7 @@ Imports milaVia.modOtherStructure
 Partial Public Class frmOtherType7
     Inherits DevComponents.DotNetBar.OfficeForm
 
-    Private Sub injukRead(ByVal Chart As String, ByVal Suname As String, ByVal Jumin As String, ByVal birthDay As String, ByVal Sex As String)
+    Private Sub injukRead(ByVal Chart As String, ByRef Suname As String, ByRef Jumin As String, ByRef birthDay As String, ByRef Sex As String)
         Dim strSQL As String, mytable As DataTable
 
         ' wj_enctype is read with the number so DecryptValue can use the row's own encryption
@@ -132,6 +132,8 @@ Partial Public Class frmOtherType7
             Next
         End If
         mytable = Nothing
+        aDB.Close()
+        aDB = Nothing
         MsgBox("병원정보 변환이 완료되었습니다.!!", vbInformation, "예시시스템")
 
     End Sub
@@ -156,6 +158,8 @@ Partial Public Class frmOtherType7
         If mytable.Rows.Count < 1 Then
             MsgBox("의사정보 자료가 없습니다.!!", vbInformation, "예시시스템")
             mytable = Nothing
+            aDB.Close()
+            aDB = Nothing
             Exit Sub
         End If
         tCount = mytable.Rows.Count
@@ -211,6 +215,8 @@ Partial Public Class frmOtherType7
             End With
         Next
         mytable = Nothing
+        aDB.Close()
+        aDB = Nothing
         MsgBox("의사정보 변환이 완료되었습니다.!!", vbInformation, "예시시스템")
 
     End Sub
