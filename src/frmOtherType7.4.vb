@@ -55,6 +55,7 @@ Partial Public Class frmOtherType7
 
         ' A sheet with only the header row returns False without a message.
         If nRowCnt = 0 Then
+            sheetView1.Dispose()
             FileToTable = False
             Exit Function
         End If
@@ -121,6 +122,7 @@ Partial Public Class frmOtherType7
             Next tRow
         End With
 
+        sheetView1.Dispose()
         FileToTable = True
 
     End Function
@@ -133,7 +135,9 @@ Partial Public Class frmOtherType7
 
         bRes = FileToTable(txtExcel.Text)
 
-        MsgBox("인적사항 복사가 완료되었습니다.!!!" & vbCrLf & "인적사항 변환을 시도하세요!", MsgBoxStyle.Information, "한 빛 정 보 (주)")
+        If bRes Then
+            MsgBox("인적사항 복사가 완료되었습니다.!!!" & vbCrLf & "인적사항 변환을 시도하세요!", MsgBoxStyle.Information, "한 빛 정 보 (주)")
+        End If
 
     End Sub
 

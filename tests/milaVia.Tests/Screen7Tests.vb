@@ -383,7 +383,7 @@ Public Class Screen7Tests
     Public Sub A_missing_Excel_file_is_named()
         screen.txtExcel.Text = Path.Combine(dataDir, "none.xlsx")
         Dim shown = Click(screen.cmdConv4)
-        Assert.Equal({screen.txtExcel.Text & "이(가) 없습니다.!!", "인적사항 복사가 완료되었습니다.!!!" & vbCrLf & "인적사항 변환을 시도하세요!"}, shown)
+        Assert.Equal({screen.txtExcel.Text & "이(가) 없습니다.!!"}, shown)
     End Sub
 
 End Class
