@@ -46,7 +46,7 @@ Partial Public Class frmOtherType7
         msDATA = mbSelect(iCON, mStrQuery)
 
         '환자인적사항
-        If msDATA.Rows.Count < 0 Then
+        If msDATA.Rows.Count = 0 Then
             Msg("인적사항 자료가 없습니다.", MessageBoxButtons.OK, 1, "")
             msDATA = Nothing
             GoTo Movie_Exit
