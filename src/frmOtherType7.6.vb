@@ -62,12 +62,15 @@ Partial Public Class frmOtherType7
         If RsRsvn.Rows.Count < 1 Then
             MsgBox("변환할 약수가가 없습니다.!!" + vbCrLf + "기초자료 복사작업을 수행하세요.!!", MsgBoxStyle.Information, "한 빛 정 보 (주)")
             RsRsvn = Nothing
+            DtbRsvn.Close()
+            DtbPrice.Close()
             Exit Sub
         End If
 
         nRecCount = RsRsvn.Rows.Count
         nIndex = 0
 
+        Try
         For Each row As DataRow In RsRsvn.Rows
             ' The message loop is pumped on every record so the progress bar and labels repaint
             ' during a long conversion.
@@ -111,6 +114,8 @@ Partial Public Class frmOtherType7
                 Else
                     YsRec.Code = Mok
                 End If
+            Else
+                YsRec.Code = Mok
             End If
 
             ' Letter 항 values become numeric groups: C to 11 and M to 12. A blank 항 becomes group
@@ -491,6 +496,10 @@ nextRecord:
                 .Text = .Value & " %"
             End With
         Next
+        Finally
+            DtbRsvn.Close()
+            DtbPrice.Close()
+        End Try
 
         RsRsvn = Nothing
         DtbRsvn.Close()
