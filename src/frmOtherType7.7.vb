@@ -76,6 +76,7 @@ Partial Public Class frmOtherType7
         Dim Gcode As String = ""
         Dim motherText As String = Trim(txtDataDir.Text)
 
+        Try
         mbPath = motherText + "\기초자료\참고자료.mdb"
         modOtherDatabaseConnect.mbLoad(PCon, mbPath)
 
@@ -190,6 +191,7 @@ Partial Public Class frmOtherType7
 
         motherForm.barSub.Value = 0
 
+        mcBefore = ""
         mbQuery = " SELECT * FROM 증상 "
         mbQuery = mbQuery + " ORDER BY 코드 "
 
@@ -211,7 +213,7 @@ Partial Public Class frmOtherType7
                 mccData.Myung = GetStr(Trim(tRow("처방명칭") & ""), 0)
                 motherForm.lblInfoSub.Text = "증상 데이터 변환중"
 
-                ' mcBefore still holds the last bundle code from the loop above.
+                ' mcBefore is cleared before this loop, so the first symptom code gets a header.
                 If mcBefore <> Trim(tRow("코드") & "") Then
                     mcData.Initialize()
                     mcData.Code = mccData.mcCode
@@ -232,10 +234,12 @@ Partial Public Class frmOtherType7
             Next
         End If
 
-        PCon.Close()
-        YCon.Close()
-        PCon = Nothing
-        YCon = Nothing
+        Finally
+            If PCon IsNot Nothing Then PCon.Close()
+            If YCon IsNot Nothing Then YCon.Close()
+            PCon = Nothing
+            YCon = Nothing
+        End Try
         MsgBox("묶음코드변환이 완료되었습니다.!!!", MsgBoxStyle.Information, "예시상사 (주)")
 
     End Sub
