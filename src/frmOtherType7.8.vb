@@ -62,6 +62,8 @@ Partial Public Class frmOtherType7
         Rs = mbSelect(Connection, vSql)
         If Rs.Rows.Count <= 0 Then
             Rs = Nothing
+            Connection.Close()
+            Connection = Nothing
             Exit Sub
         End If
 
@@ -82,16 +84,16 @@ Partial Public Class frmOtherType7
 
             ConvChart = ByungComChartSeek(ConvChartOld, "") '환자 고유번호 설정
 
-            ConvUpsoOld = Trim(row.Item("조합구분"))
+            ConvUpsoOld = Trim(row.Item("조합구분") & "")
             ConvUpso = byungcomYuhyungSeek(ConvUpsoOld, "", "", "", "", "", "", "")
 
             ' "09:30" becomes "0930".
             KcTime = Replace(Trim(row.Item("접수시간") & ""), ":", "")
-            Temperature = IIf(Val(Trim(row.Item("체온") & "")) > 0, CDbl(Trim(row.Item("체온") & "")), "")
+            Temperature = If(Val(Trim(row.Item("체온") & "")) > 0, CStr(CDbl(Trim(row.Item("체온") & ""))), "")
             ' Blood pressure is stored as "systolic/diastolic", for example "120/80". The record
             ' is kept when only one side is above 0.
-            BloodAP = IIf(Val(Trim(row.Item("혈압1") & "")) > 0 Or Val(Trim(row.Item("혈압2") & "")) > 0, CInt(Trim(row.Item("혈압1") & "")) & "/" & CInt(Trim(row.Item("혈압2") & "")), "")
-            Weight = IIf(Val(Trim(row.Item("체중") & "")) > 0, CDbl(Trim(row.Item("체중") & "")), "")
+            BloodAP = If(Val(Trim(row.Item("혈압1") & "")) > 0 Or Val(Trim(row.Item("혈압2") & "")) > 0, CInt(Val(Trim(row.Item("혈압1") & ""))) & "/" & CInt(Val(Trim(row.Item("혈압2") & ""))), "")
+            Weight = If(Val(Trim(row.Item("체중") & "")) > 0, CStr(CDbl(Trim(row.Item("체중") & ""))), "")
 
             '기초검사색인 테이블에 추가
             '이경우에는 REPLACE INTO를 사용해서 INSERT나 UPDATE를 결정한다.
@@ -160,7 +162,7 @@ Partial Public Class frmOtherType7
         motherForm.lblInfoMain.Text = ""
         motherForm.lblInfoSub.Text = ""
 
-        Call TableExist(myCon, "", WSREC.DBDir, "scj", True)
+        Call TableExist(myCon, "", WSREC.DBDir, "sjc", True)
 
         motherForm.lblInfoSub.Text = "주요증상 변환 중..."
 
@@ -177,6 +179,8 @@ Partial Public Class frmOtherType7
         Rs = mbSelect(Connection, vSql)
         If Rs.Rows.Count <= 0 Then
             Rs = Nothing
+            Connection.Close()
+            Connection = Nothing
             Exit Sub
         End If
 
@@ -199,7 +203,7 @@ Partial Public Class frmOtherType7
                 If Trim(OldChart) <> "" Then
                     '주요증상색인 테이블에 추가
                     '이경우에는 REPLACE INTO를 사용해서 INSERT나 UPDATE를 결정한다.
-                    InsSql = " REPLACE INTO sjc VALUES ( "
+                    InsSql = " REPLACE INTO sjc ( sjc_chart, sjc_jc ) VALUES ( "
                     InsSql = InsSql & " '" & MySqlHelper.EscapeString(OldChart) & "', '" & MySqlHelper.EscapeString(NewJuyoJungsang) & "' ) "
 
                     Call My_EXECUTE(myCon, InsSql, "")
@@ -229,7 +233,7 @@ Partial Public Class frmOtherType7
 
         '마지막 환자
         If Trim(OldChart) <> "" Then
-            InsSql = " REPLACE INTO sjc VALUES ( "
+            InsSql = " REPLACE INTO sjc ( sjc_chart, sjc_jc ) VALUES ( "
             InsSql = InsSql & " '" & MySqlHelper.EscapeString(OldChart) & "', '" & MySqlHelper.EscapeString(NewJuyoJungsang) & "' ) "
 
             Call My_EXECUTE(myCon, InsSql, "")
@@ -496,6 +500,9 @@ Partial Public Class frmOtherType7
 
         Rs = Nothing
 
+        Connection.Close()
+
+        Connection = Nothing
         MsgBox("위탁검사요양기관 변환이 완료되었습니다.!!!", MsgBoxStyle.Information, "가 나 다 정 보 (주)")
     End Sub
 
