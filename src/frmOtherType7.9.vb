@@ -111,6 +111,7 @@ Partial Public Class frmOtherType7
 
         Dim FolderName As String = Trim(txtDataDir.Text)
         sSQL = FolderName & "\진료자료\진료색인.mdb"
+        Try
         Call mbLoad(myJinryoCon, sSQL)
         sSQL = FolderName & "\진료자료\병리검사.mdb"
         Call mbLoad(myBungaeCon, sSQL)
@@ -193,6 +194,11 @@ Partial Public Class frmOtherType7
                MsgBoxStyle.Information,
                "예 시 회 사 (주)")
 
+        Finally
+            If myJinryoCon IsNot Nothing Then myJinryoCon.Close()
+            If myBungaeCon IsNot Nothing Then myBungaeCon.Close()
+        End Try
+
     End Sub
 
     ''' <summary>
@@ -268,17 +274,9 @@ Partial Public Class frmOtherType7
         sSQL &= " AND ( wj_fymd = '19990101' OR wj_fymd > '" & sqlText(jrR.Ymd) & "' ) "
         My_EXECUTE(myCon, sSQL, WSREC.DBDir)
 
-        ' wj_lymd only moves to a later date; an empty value counts as unset.
-        sSQL = " UPDATE wj SET "
-        sSQL &= " wj_lymd = '" & sqlText(jrR.Ymd) & "' "
-        sSQL &= " WHERE wj_chart = '" & sqlText(jrR.Chart) & "' "
-        sSQL &= " AND ( wj_lymd < '" & sqlText(jrR.Ymd) & "' OR wj_lymd = '') "
-        My_EXECUTE(myCon, sSQL, WSREC.DBDir)
-
         sSQL = " UPDATE wj SET "
         sSQL &= " wj_jinchal = '" & sqlText(jrR.Jinchal) & "', "
-        sSQL &= " wj_kwamok = '" & sqlText(jrR.Kwamok) & "', "
-        sSQL &= " wj_lymd = '" & sqlText(jrR.Ymd) & "' "
+        sSQL &= " wj_kwamok = '" & sqlText(jrR.Kwamok) & "' "
         sSQL &= " WHERE wj_chart = '" & sqlText(jrR.Chart) & "' "
         sSQL &= " AND ( wj_lymd = '' OR wj_lymd < '" & sqlText(jrR.Ymd) & "' ) "
         My_EXECUTE(myCon, sSQL, WSREC.DBDir)
@@ -290,6 +288,13 @@ Partial Public Class frmOtherType7
         sSQL &= " wj_lymd = '" & sqlText(jrR.Ymd) & "' "
         sSQL &= " WHERE wj_chart = '" & sqlText(jrR.Chart) & "' "
         sSQL &= " AND ( wj_lymd < '" & sqlText(jrR.Ymd) & "' OR wj_lymd = '' ) "
+        My_EXECUTE(myCon, sSQL, WSREC.DBDir)
+
+        ' wj_lymd only moves to a later date; an empty value counts as unset.
+        sSQL = " UPDATE wj SET "
+        sSQL &= " wj_lymd = '" & sqlText(jrR.Ymd) & "' "
+        sSQL &= " WHERE wj_chart = '" & sqlText(jrR.Chart) & "' "
+        sSQL &= " AND ( wj_lymd < '" & sqlText(jrR.Ymd) & "' OR wj_lymd = '') "
         My_EXECUTE(myCon, sSQL, WSREC.DBDir)
 
         ' bh_chymd keeps the earliest date per chart and yuhyung, and also replaces '19990101'.
