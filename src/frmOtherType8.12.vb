@@ -76,7 +76,7 @@ Partial Public Class frmOtherType8
             jsR.Username = Trim(dRow("수정ID") & "")
 
             jsR.Part = ""
-            If Trim(dRow("의증")) = "1" Then
+            If Trim(dRow("의증") & "") = "1" Then
                 jsR.Part = "D"
             End If
 
