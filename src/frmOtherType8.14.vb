@@ -280,7 +280,7 @@ Partial Public Class frmOtherType8
             .K1(10) = Val(cspModCommon.modCommon.HMid(naR.평가표내용(11), 16, 1))
             .K1_j1 = Val(cspModCommon.modCommon.HMid(naR.평가표내용(11), 17, 1))
 
-            .K1_j1 = Val(cspModCommon.modCommon.HMid(naR.평가표내용(11), 18, 1))
+            .K1_j2 = Val(cspModCommon.modCommon.HMid(naR.평가표내용(11), 18, 1))
             .K1(11) = Val(cspModCommon.modCommon.HMid(naR.평가표내용(11), 19, 1))
             .K1(12) = Val(cspModCommon.modCommon.HMid(naR.평가표내용(11), 20, 1))
             .K2 = Val(cspModCommon.modCommon.HMid(naR.평가표내용(11), 21, 1))
