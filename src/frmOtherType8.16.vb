@@ -333,7 +333,11 @@ Partial Public Class frmOtherType8
             .Suname = jrR.Suname
             .Yuhyung = jrR.Yuhyung
             .Jinchal = jrR.Jinchal
-            .inDate = Format(Trim(dR.Item("수정일자") & ""), "yyyyMMddHHmmss")
+            If IsDate(dR.Item("수정일자")) Then
+                .inDate = Format(CDate(dR.Item("수정일자")), "yyyyMMddHHmmss")
+            Else
+                .inDate = Trim(dR.Item("수정일자") & "")
+            End If
             ' An existing row for the same chart, date and time is updated, not duplicated. Only
             ' the columns for this vital code are set, so values from another code at the same
             ' time stay on the row.
