@@ -74,8 +74,9 @@ Partial Public Class frmOtherType8
 
             For Each jinR As DataRow In jinDr.Rows
                 dctrCode = Trim(jinR.Item("담당의사") & "")
-                ' CDate throws on an empty or unreadable 수정일자. That exception is caught below and
-                ' skips the rest of this visit.
+                ' A row whose 수정일자 is empty or unreadable is skipped, and the other rows of this
+                ' visit are still written.
+                If Not IsDate(Trim(jinR.Item("수정일자") & "")) Then Continue For
                 iljaja = Format(CDate(Trim(jinR.Item("수정일자") & "")), "yyyyMMddHHmmss")
                 gyName = RTrim(jinR.Item("증상") & "")
                 ' Blank symptoms are skipped before 진료번호 is read, so they never reach
