@@ -171,6 +171,7 @@ Partial Public Class frmOtherType8
 		
 		Call buttonEnabled(False)
 		
+		Try
 		Index = Val(sender.Tag)
 		Select Case Index
 			Case 1 '의원 정보 변환
@@ -211,10 +212,12 @@ Partial Public Class frmOtherType8
 				Call sjcConv(msCon)
 		End Select
 		
+		Finally
 		Call buttonEnabled(True)
 		
 		msCon.Close()
 		msCon = Nothing
+		End Try
 		
 	End Sub
 	
