@@ -234,8 +234,8 @@ Partial Public Class frmOtherType8
             inRow = inRow + 1
             brainChart = Trim(SqlRow.Item("챠트번호") & "")
             '알파벳문자가 포함되어 있으면 skip
+            If IsNumeric(brainChart) = False Then GoTo SKIP_JUMIN
             hpChart = neoChartMake(brainChart)
-            If IsNumeric(hpChart) = False Then GoTo SKIP_JUMIN
             WjREC.Initialize()
             WjREC.Auto = 0
             WjREC.Chart = hpChart
@@ -368,7 +368,6 @@ Partial Public Class frmOtherType8
                 If Trim(BhREC.Piboname) = "" Then BhREC.Piboname = WjREC.Suname
                 BhREC.Pibojumin = ""
                 BhREC.Jungno = Trim(myRow.Item("보험증번호") & "")
-                If Trim(BhREC.Yuhyung) = "05" And Trim(BhREC.Jungno) = "0" Then BhREC.Jungno = ""
                 ' A blank insured name was already filled with the patient name above, so it
                 ' counts as a match and gets "1".
                 If Trim(WjREC.Suname) = Trim(BhREC.Piboname) Then
@@ -380,6 +379,7 @@ Partial Public Class frmOtherType8
                 ' that value. It must also run before bhAutoSeek, which uses Yuhyung in its
                 ' lookup.
                 BhREC.Yuhyung = neoYuhyungSeek(Trim(myRow.Item("보험구분") & ""), BhREC.saupKiho)
+                If Trim(BhREC.Yuhyung) = "05" And Trim(BhREC.Jungno) = "0" Then BhREC.Jungno = ""
                 BhREC.Upchemyung = ""
                 BhREC.Sungkiho = ""
                 BhREC.Sagoymd = ""
