@@ -209,10 +209,9 @@ Partial Public Class frmOtherType8
                         Call hjkTableInsert(yhjkRecord)
 
                     Next
+                    Call hyjTableInsert(yhysRecord, yhjkRecord)
                 End If
                 yDt = Nothing
-
-                Call hyjTableInsert(yhysRecord, yhjkRecord)
             End With
             With motherForm.barSub
                 ' CLng rounds half to even, so 37 of 200 rows (18.5) shows as 18 %.
