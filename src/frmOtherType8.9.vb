@@ -132,6 +132,7 @@ nextJ:
                 ' other type maps to "0". A non-numeric ID raises a conversion error.
                 If Trim(DR("메모종류ID") & "") = 2 Then .Index = "1"
                 .Chart = neoChartSeek(hChart)
+                If Trim(.Chart) = "" Then GoTo nextJ
 
                 .Jc = GetStr(Trim(DR("메모내용") & ""), 0)
                 .Rtf = ""
@@ -141,7 +142,7 @@ nextJ:
                 motherForm.lblInfoSub.Text = "주요증상 변환 (" & j & "/" & wCount & ") => " & "차트번호:" & .Chart
                 Call sjcTableInsert(sjcR)
             End With
-
+nextJ:
             With motherForm.barSub
                 .Value = CLng(j / wCount * 100)
                 .Text = .Value & " %"
@@ -186,7 +187,7 @@ nextJ:
         sqlstr = sqlstr & " wj_kwamok = '" & SqlQuote(jrR.Kwamok) & "', "
         sqlstr = sqlstr & " wj_lymd = '" & SqlQuote(jrR.Ymd) & "' "
         sqlstr = sqlstr & " WHERE wj_chart = '" & SqlQuote(jrR.Chart) & "' "
-        sqlstr = sqlstr & " AND ( wj_lymd = '' OR wj_lymd < '" & SqlQuote(jrR.Ymd) & "' ) "
+        sqlstr = sqlstr & " AND ( wj_lymd = '' OR wj_lymd <= '" & SqlQuote(jrR.Ymd) & "' ) "
         Call My_EXECUTE(myCon, sqlstr, WSREC.DBDir)
 
         sqlstr = " UPDATE sw SET "
