@@ -203,10 +203,11 @@ Partial Public Class frmOtherType9
                 End Select
 
                 hsRec = objCal.ysReadFromCode(mceRec.ysCode, Format(Now, "yyyyMMdd"), "04", mceRec.Gupyeo)
-                ' hsRec is not read again after this conversion, so the 1.1 check below sees an
-                ' empty hCode for such codes.
+                ' hsRec is read again after this conversion, so the 1.1 check below sees the
+                ' converted code.
                 If Trim(hsRec.hCode) = "" Then
                     Call yakSugaConvOne(msCon, ysCode)
+                    hsRec = objCal.ysReadFromCode(mceRec.ysCode, Format(Now, "yyyyMMdd"), "04", mceRec.Gupyeo)
                 End If
 
                 mceRec.ilto = "1"
