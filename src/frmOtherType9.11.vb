@@ -177,6 +177,7 @@ Partial Public Class frmOtherType9
                 sqlText = sqlText & " ORDER BY 적용일자  ASC"
 
                 tbHyd = MSSQL_SELECT(msCon, sqlText)
+                uRecHjk.Initialize()
 
                 If tbHyd.Rows.Count > 0 Then
 
