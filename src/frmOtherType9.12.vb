@@ -222,6 +222,8 @@ Partial Public Class frmOtherType9
                             nUpdate = nUpdate & " kc_5 = '" & MySqlHelper.EscapeString(myRec.Kc_5 & "") & "' "
                         Case "맥박"
                             nUpdate = nUpdate & " kc_6 = '" & MySqlHelper.EscapeString(myRec.Kc_6 & "") & "' "
+                        Case Else
+                            nUpdate = nUpdate & " kc_chart = kc_chart "
                     End Select
                     ' The match is on chart and date only, so kcTime and Username keep the values
                     ' already stored for that day.
@@ -259,18 +261,18 @@ Partial Public Class frmOtherType9
         pelnodexModCommon.modCommon.My_EXECUTE(pelnodexModCommon.modCommon.myCon, nUpdate, pelnodexModCommon.modCommon.WSREC.DBDir)
 
         nUpdate = " UPDATE wj SET "
-        nUpdate = nUpdate & " wj_lymd = '" & MySqlHelper.EscapeString(jrR.Ymd & "") & "' "
-        nUpdate = nUpdate & " WHERE wj_chart = '" & MySqlHelper.EscapeString(jrR.Chart & "") & "' "
-        ' An empty wj_lymd counts as no last-visit date and is always overwritten.
-        nUpdate = nUpdate & " AND ( wj_lymd < '" & MySqlHelper.EscapeString(jrR.Ymd & "") & "' OR wj_lymd = '') "
-        pelnodexModCommon.modCommon.My_EXECUTE(pelnodexModCommon.modCommon.myCon, nUpdate, pelnodexModCommon.modCommon.WSREC.DBDir)
-
-        nUpdate = " UPDATE wj SET "
         nUpdate = nUpdate & " wj_jinchal = '" & MySqlHelper.EscapeString(jrR.Jinchal & "") & "', "
         nUpdate = nUpdate & " wj_kwamok = '" & MySqlHelper.EscapeString(jrR.Kwamok & "") & "', "
         nUpdate = nUpdate & " wj_lymd = '" & MySqlHelper.EscapeString(jrR.Ymd & "") & "' "
         nUpdate = nUpdate & " WHERE wj_chart = '" & MySqlHelper.EscapeString(jrR.Chart & "") & "' "
         nUpdate = nUpdate & " AND ( wj_lymd = '' OR wj_lymd < '" & MySqlHelper.EscapeString(jrR.Ymd & "") & "' ) "
+        pelnodexModCommon.modCommon.My_EXECUTE(pelnodexModCommon.modCommon.myCon, nUpdate, pelnodexModCommon.modCommon.WSREC.DBDir)
+
+        nUpdate = " UPDATE wj SET "
+        nUpdate = nUpdate & " wj_lymd = '" & MySqlHelper.EscapeString(jrR.Ymd & "") & "' "
+        nUpdate = nUpdate & " WHERE wj_chart = '" & MySqlHelper.EscapeString(jrR.Chart & "") & "' "
+        ' An empty wj_lymd counts as no last-visit date and is always overwritten.
+        nUpdate = nUpdate & " AND ( wj_lymd < '" & MySqlHelper.EscapeString(jrR.Ymd & "") & "' OR wj_lymd = '') "
         pelnodexModCommon.modCommon.My_EXECUTE(pelnodexModCommon.modCommon.myCon, nUpdate, pelnodexModCommon.modCommon.WSREC.DBDir)
 
         nUpdate = " UPDATE sw SET "
