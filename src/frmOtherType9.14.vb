@@ -177,7 +177,7 @@ Partial Public Class frmOtherType9
             Call My_EXECUTE(myCon, SQL, jinryoDbName)
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -206,7 +206,7 @@ Partial Public Class frmOtherType9
             SagoymdSeek = Trim(dt.Rows(0)("bh_sagoymd") & "")
             ' An empty or unparsable accident date returns "" with a message rather than a bad
             ' date.
-            If IsDate(Format(SagoymdSeek, "0000-00-00")) = False Then
+            If IsDate(Format(Val(SagoymdSeek), "0000-00-00")) = False Then
                 errmessage = "재해발생 일자가 없거나 잘 못 입력되었습니다.!!"
                 SagoymdSeek = ""
             End If
