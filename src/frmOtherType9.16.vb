@@ -36,7 +36,7 @@ Partial Public Class frmOtherType9
         rtnVal.작성자 = Trim(dR("작성자") & "")
         rtnVal.산정코드 = Trim(dR("산정코드") & "")
         rtnVal.상태 = Trim(dR("상태") & "")
-        rtnVal.단가 = dR("입원연번")
+        rtnVal.단가 = dR("단가")
         rtnVal.버전 = Trim(dR("버전") & "")
         rtnVal.치매평가점수 = Trim(dR("치매평가점수") & "")
 
