@@ -151,6 +151,7 @@ Partial Public Class frmOtherType9
         ' The whole tab is disabled while a step runs so that DoEvents inside a step cannot start
         ' a second step.
         buttonEnabled(False)
+        Try
         ' The button's Tag picks the step. A missing or non-numeric Tag gives 0, which matches no
         ' branch.
         tNumber = Val(sender.Tag)
@@ -197,10 +198,12 @@ Partial Public Class frmOtherType9
         ElseIf tNumber = 15 Then    '15.기침감사변환
             kichoGumsaConv(msCon)
         End If
-        buttonEnabled(True)
+        Finally
+            buttonEnabled(True)
 
-        msCon.Close()
-        msCon = Nothing
+            msCon.Close()
+            msCon = Nothing
+        End Try
     End Sub
 
     Private Sub hospInfoConv(ByVal msCon As SqlConnection)
