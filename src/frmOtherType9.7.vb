@@ -241,6 +241,7 @@ Partial Public Class frmOtherType9
             ' A nonblank gammang from the hang/mok lookup replaces the insurance coverage flag for
             ' the jk rows only. ys is already written by this point.
             If Trim(gammang) <> "" Then boGu = gammang
+            jk.Initialize()
 
             '============================
             'jk, yj 테이블 입력

@@ -272,6 +272,16 @@ Public Class Screen9Tests
         Assert.Equal({"09909001|644900010|120|20240101", "C9909|C9909|5000|20240101"}, Rows("SELECT ys_code, jk_ycode, jk_bodanga, jk_ymd FROM yj ORDER BY ys_code"))
     End Sub
 
+    ' A code without prices after one with prices: its yj row takes no price of the code before.
+    <Fact>
+    Public Sub Fee_code_without_prices_takes_no_price_of_the_code_before()
+        Fees()
+        Target("dp")
+        Run("INSERT INTO dbbasic.수가정보 VALUES ('D9909', '644900020', '구공새약', '3', '', '', '', '급여', '급여', '급여', '3', '1', '', '', '', '1', '1', '1', '', '', '')")
+        Assert.Equal({"약수가코드변환이 완료되었습니다.!!!"}, Click(Function(s) s.cmdConv9))
+        Assert.Equal({"D9909|||"}, Rows("SELECT ys_code, jk_ycode, jk_bodanga, jk_ymd FROM yj WHERE ys_code = 'D9909'"))
+    End Sub
+
     <Fact>
     Public Sub Bundles_become_mc_and_mce_with_their_groups()
         Fees()
