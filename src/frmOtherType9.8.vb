@@ -124,12 +124,13 @@ Partial Public Class frmOtherType9
                             pmceRecord.Gupyeo = "2"
                     End Select
 
-                    ' The lookup uses today's date. pWysRecord is read before yakSugaConvOne runs,
-                    ' so the check further down sees the record from before conversion.
+                    ' The lookup uses today's date. pWysRecord is read again after yakSugaConvOne runs,
+                    ' so the check further down sees the record after conversion.
                     pWysRecord = yLink.ysReadFromCode(pmceRecord.ysCode, Format(Now, "yyyyMMdd"), "04", pmceRecord.Gupyeo)
 
                     If Trim(pWysRecord.hCode) = "" Then
                         yakSugaConvOne(msCon, sSugaCode)
+                        pWysRecord = yLink.ysReadFromCode(pmceRecord.ysCode, Format(Now, "yyyyMMdd"), "04", pmceRecord.Gupyeo)
 
                     End If
 
