@@ -167,6 +167,7 @@ Partial Public Class frmOtherType9
                         rsHos = objCal.ysReadFromCode(mceRec.ysCode, Format(Now, "yyyyMMdd"), "04", mceRec.Gupyeo)
                         If Trim(rsHos.hCode) = "" Then
                             Call Me.yakSugaConvOne(msCon, strTemp)
+                            rsHos = objCal.ysReadFromCode(mceRec.ysCode, Format(Now, "yyyyMMdd"), "04", mceRec.Gupyeo)
                         End If
 
                         ' Dose, days and frequency default to 1 when the source value is not
