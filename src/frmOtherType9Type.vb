@@ -287,7 +287,7 @@ Partial Public Class frmOtherType9
         myDr = MSSQL_SELECT(msCon, mySql, "")
 
         If myDr.Rows.Count < 1 Then
-            Return False
+            Return ""
         End If
 
         ' Appending "" turns a DBNull name into an empty string before Trim.
