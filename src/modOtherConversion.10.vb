@@ -22,9 +22,8 @@ Partial Module modOtherConversion
         Dim Rs As DataTable
         Dim SQL As String
 
-        ' The value is LAST_INSERT_ID() on the connection, not a column of ns. The WHERE clause
-        ' only decides whether any row comes back to carry it.
-        SQL = " SELECT LAST_INSERT_ID() AS nsauto FROM ns "
+        ' The value is the ns_auto key of the note that the WHERE clause matches.
+        SQL = " SELECT ns_auto AS nsauto FROM ns "
         SQL = SQL & " WHERE ns_chart = '" & SqlText(Chart) & "' "
         SQL = SQL & " AND ns_ymd = '" & SqlText(Ymd) & "' "
         SQL = SQL & " AND ns_time = '" & SqlText(nsTime) & "' "
