@@ -36,7 +36,7 @@ Partial Module modOtherConversion
 
         Dim vsTbl As DataTable = Nothing
 
-        Dim SQL As String = " SELECT LAST_INSERT_ID() AS vsauto FROM vs "
+        Dim SQL As String = " SELECT vs_auto AS vsauto FROM vs "
         SQL += " WHERE vs_chart = '" & sqlStr(Chart) & "' "
         SQL += " AND vs_ymd = '" & sqlStr(Ymd) & "' "
         SQL += " AND vs_time = '" & sqlStr(vsTime) & "' "
