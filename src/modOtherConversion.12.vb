@@ -77,9 +77,9 @@ Partial Module modOtherConversion
         sqlT = sqlT & " mrf_orientation, mrf_header, mrf_footer, mrf_margin_bottom, mrf_margin_left, mrf_margin_right, mrf_margin_top, mrf_zoom, mrf_tofit, "
         sqlT = sqlT & " mrf_efgubun, mrf_onedayoverlab, mrf_yuhyogubun, mrf_yuhyovalue, mrf_etc1, mrf_etc2, mrf_etc3, mrf_etc4, mrf_etc5 ) "
         sqlT = sqlT & " VALUES ( "
-        sqlT = sqlT & " '" & mrfR.Code & "', '" & mrfR.Name & "', '" & mrfR.formName & "', '" & mrfR.lClass & "', '" & mrfR.mClass & "', '" & mrfR.sClass & "', '" & mrfR.Kind & "', '" & mrfR.Part & "', "
+        sqlT = sqlT & " '" & mrfR.Code & "', '" & sqlLiteral(mrfR.Name) & "', '" & sqlLiteral(mrfR.formName) & "', '" & mrfR.lClass & "', '" & mrfR.mClass & "', '" & mrfR.sClass & "', '" & mrfR.Kind & "', '" & mrfR.Part & "', "
         sqlT = sqlT & " '" & mrfR.eSign & "', '" & mrfR.Essentiality & "', '" & mrfR.Deficiency & "', '" & mrfR.Fidelity & "', '" & mrfR.allUse & "', '" & mrfR.notInquire & "', '" & mrfR.Input & "', "
-        sqlT = sqlT & " '" & mrfR.InscribeAuth & "', '" & mrfR.InquireAuth & "', '" & mrfR.Symd & "', '" & mrfR.Eymd & "', NULL, NULL, '" & mrfR.Html & "', '" & mrfR.Xml & "', '" & mrfR.Form & "', "
+        sqlT = sqlT & " '" & mrfR.InscribeAuth & "', '" & mrfR.InquireAuth & "', '" & mrfR.Symd & "', '" & mrfR.Eymd & "', NULL, NULL, '" & sqlLiteral(mrfR.Html) & "', '" & sqlLiteral(mrfR.Xml) & "', '" & sqlLiteral(mrfR.Form) & "', "
         sqlT = sqlT & " '" & mrfR.Username & "', '" & mrfR.Orientation & "', '" & mrfR.Header & "', '" & mrfR.Footer & "', " & mrfR.marginBottom & ", " & mrfR.marginLeft & ", " & mrfR.marginRight & ", "
         sqlT = sqlT & " " & mrfR.marginTop & ", " & mrfR.Zoom & ", '" & mrfR.ToFit & "', '" & mrfR.efGubun & "', '" & mrfR.OneDayOverLab & "', '" & mrfR.yuhyoGubun & "', " & mrfR.yuhyoValue & ", "
         sqlT = sqlT & " '" & mrfR.Etc1 & "', '" & mrfR.Etc2 & "', '" & mrfR.Etc3 & "', '" & mrfR.Etc4 & "', '" & mrfR.Etc5 & "' ) "
@@ -92,7 +92,7 @@ Partial Module modOtherConversion
         sqlT = sqlT & " ecf_esignpath, ecf_signdate, ecf_etc1, ecf_etc2, ecf_etc3, ecf_etc4, ecf_etc5 ) "
         sqlT = sqlT & " VALUES ( "
         sqlT = sqlT & " " & ecfR.Auto & ", '" & ecfR.Saup & "', '" & ecfR.Weibgu & "', '" & ecfR.Chart & "', '" & ecfR.Yuhyung & "', '" & ecfR.Jinchal & "', '" & ecfR.Ymd & "', '" & ecfR.mrfCode & "', "
-        sqlT = sqlT & " '" & ecfR.mrfName & "', '" & ecfR.mrfLClass & "', '" & ecfR.mrfMClass & "', '" & ecfR.mrfSClass & "', '" & ecfR.Suname & "', '" & ecfR.Sex & "', '" & ecfR.Nai & "', '" & ecfR.Ibymd & "', "
+        sqlT = sqlT & " '" & sqlLiteral(ecfR.mrfName) & "', '" & ecfR.mrfLClass & "', '" & ecfR.mrfMClass & "', '" & ecfR.mrfSClass & "', '" & sqlLiteral(ecfR.Suname) & "', '" & ecfR.Sex & "', '" & ecfR.Nai & "', '" & ecfR.Ibymd & "', "
         sqlT = sqlT & " '" & ecfR.BsCode & "', '" & ecfR.Username & "', DATE_FORMAT(now(),'%Y%m%d%H%i%s'), NULL, '', '', NULL, '', '', '', '', '" & ecfR.Etc1 & "', '" & ecfR.Etc2 & "', '" & ecfR.Etc3 & "', "
         sqlT = sqlT & " '" & ecfR.Etc4 & "', '" & ecfR.Etc5 & "' ) "
         My_EXECUTE(myCon, sqlT, "emr")
@@ -104,11 +104,11 @@ Partial Module modOtherConversion
         sqlT = sqlT & " ecf_yuhyung = '" & ecfR.Yuhyung & "', "
         sqlT = sqlT & " ecf_jinchal = '" & ecfR.Jinchal & "', "
         sqlT = sqlT & " ecf_mrfcode = '" & ecfR.mrfCode & "', "
-        sqlT = sqlT & " ecf_mrfname = '" & ecfR.mrfName & "', "
+        sqlT = sqlT & " ecf_mrfname = '" & sqlLiteral(ecfR.mrfName) & "', "
         sqlT = sqlT & " ecf_mrflclass = '" & ecfR.mrfLClass & "', "
         sqlT = sqlT & " ecf_mrfmclass = '" & ecfR.mrfMClass & "', "
         sqlT = sqlT & " ecf_mrfsclass = '" & ecfR.mrfSClass & "', "
-        sqlT = sqlT & " ecf_suname = '" & ecfR.Suname & "', "
+        sqlT = sqlT & " ecf_suname = '" & sqlLiteral(ecfR.Suname) & "', "
         sqlT = sqlT & " ecf_sex = '" & ecfR.Sex & "', "
         sqlT = sqlT & " ecf_nai = '" & ecfR.Nai & "', "
         sqlT = sqlT & " ecf_ibymd = '" & ecfR.Ibymd & "', "
@@ -127,7 +127,7 @@ Partial Module modOtherConversion
         sqlT = sqlT & " ( emrf_ecfauto, emrf_dup, emrf_saup, emrf_chart, emrf_ymd, emrf_status, emrf_image, emrf_file, emrf_html, emrf_xml, emrf_username, emrf_sign, emrf_insertdate, "
         sqlT = sqlT & " emrf_updatedate, emrf_etc1, emrf_etc2, emrf_etc3, emrf_etc4, emrf_etc5 ) "
         sqlT = sqlT & " VALUES ( "
-        sqlT = sqlT & " " & emrfR.ecfAuto & ", " & emrfR.Dup & ", '" & emrfR.Saup & "', '" & emrfR.Chart & "', '" & emrfR.Ymd & "', '" & emrfR.Status & "', ?1, NULL, '', '" & emrfR.Xml & "', "
+        sqlT = sqlT & " " & emrfR.ecfAuto & ", " & emrfR.Dup & ", '" & emrfR.Saup & "', '" & emrfR.Chart & "', '" & emrfR.Ymd & "', '" & emrfR.Status & "', ?1, NULL, '', '" & sqlLiteral(emrfR.Xml) & "', "
         sqlT = sqlT & " '" & emrfR.Username & "', NULL, DATE_FORMAT(now(),'%Y%m%d%H%i%s'), '', '" & emrfR.Etc1 & "', '" & emrfR.Etc2 & "', '" & emrfR.Etc3 & "', '" & emrfR.Etc4 & "', '" & emrfR.Etc5 & "' ) "
         byteToBlobField(myCon, sqlT, "emr", {emrfR.imgBuffer})
     End Sub
@@ -243,12 +243,10 @@ Partial Module modOtherConversion
         Dup = jcMaxDupSeek(jinryoDb, jcTbl, jrR.Saup, jrR.Weibgu, jrR.Chart, jrR.Yuhyung, jrR.Jinchal, jrR.Ymd)
         '환자투약군코드 처리
         If Trim(nexR.specialCode) <> "" Then
-            Dup += 1
             jcInsertOne(jinryoDb, jcTbl, jrR, Dup, "1", "1", "MT018", nexR.specialCode, "", 0, oHanbang)
         End If
         '도입량-상한액관리 제외코드 처리
         If Trim(nexR.admNumber) <> "" Then
-            Dup += 1
             jcInsertOne(jinryoDb, jcTbl, jrR, Dup, "1", "1", "MT019", nexR.admNumber, "", 0, oHanbang)
         End If
     End Sub
