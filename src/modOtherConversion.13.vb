@@ -37,11 +37,11 @@ Partial Module modOtherConversion
 
         Dim SQL As String = ""
         SQL = " SELECT ca_auto FROM ca "
-        SQL = SQL & " WHERE ca_chart = '" & caR.Chart & "' "
-        SQL = SQL & " AND ca_yuhyung = '" & caR.Yuhyung & "' "
-        SQL = SQL & " AND ca_ymd = '" & caR.Ymd & "' "
-        SQL = SQL & " AND ca_gubun = '" & caR.Gubun & "' "
-        SQL = SQL & " AND ca_etc = '" & caR.Etc & "' "
+        SQL = SQL & " WHERE ca_chart = '" & SqlText(caR.Chart) & "' "
+        SQL = SQL & " AND ca_yuhyung = '" & SqlText(caR.Yuhyung) & "' "
+        SQL = SQL & " AND ca_ymd = '" & SqlText(caR.Ymd) & "' "
+        SQL = SQL & " AND ca_gubun = '" & SqlText(caR.Gubun) & "' "
+        SQL = SQL & " AND ca_etc = '" & SqlText(caR.Etc) & "' "
         SQL = SQL & " AND ca_dc <> '1' "
         nTable = My_SELECT(myCon, SQL, WSREC.DBDir)
         If nTable.Rows.Count < 1 Then
@@ -59,8 +59,8 @@ Partial Module modOtherConversion
         SQL = SQL & "  ( ca_auto, ca_chart, ca_yuhyung, ca_ymd, ca_gubun, ca_etc, ca_chamgo, ca_username, ca_dc, ca_indate, ca_update, ca_dcdate, ca_inuser, "
         SQL = SQL & " ca_upuser, ca_dcuser, ca_etc1, ca_etc2, ca_etc3, ca_etc4, ca_etc5 ) "
         SQL = SQL & " VALUES ( "
-        SQL = SQL & " " & caR.Auto & ", '" & caR.Chart & "', '" & caR.Yuhyung & "', '" & caR.Ymd & "', '" & caR.Gubun & "', '" & caR.Etc & "', '" & caR.Chamgo & "', '" & caR.Username & "', "
-        SQL = SQL & " '" & caR.Dc & "', '" & caR.inDate & "', '" & caR.upDate & "', '" & caR.dcDate & "', '" & caR.inUser & "', '" & caR.upUser & "', '" & caR.dcUser & "', '', '', '', '', '' ) "
+        SQL = SQL & " " & caR.Auto & ", '" & SqlText(caR.Chart) & "', '" & SqlText(caR.Yuhyung) & "', '" & SqlText(caR.Ymd) & "', '" & SqlText(caR.Gubun) & "', '" & SqlText(caR.Etc) & "', '" & SqlText(caR.Chamgo) & "', '" & SqlText(caR.Username) & "', "
+        SQL = SQL & " '" & SqlText(caR.Dc) & "', '" & SqlText(caR.inDate) & "', '" & SqlText(caR.upDate) & "', '" & SqlText(caR.dcDate) & "', '" & SqlText(caR.inUser) & "', '" & SqlText(caR.upUser) & "', '" & SqlText(caR.dcUser) & "', '', '', '', '', '' ) "
         Call My_EXECUTE(myCon, SQL, WSREC.DBDir)
 
         If caR.Auto = 0 Then
@@ -94,9 +94,9 @@ Partial Module modOtherConversion
         SQL = SQL & " ( cap_auto, cap_caauto, cap_chart, cap_yuhyung, cap_ymd, cap_gubun, cap_etc, cap_no, cap_path, cap_index, cap_image, cap_dc, cap_indate, cap_update, "
         SQL = SQL & " cap_dcdate, cap_inuser, cap_upuser, cap_dcuser, cap_etc1, cap_etc2, cap_etc3, cap_etc4, cap_etc5 ) "
         SQL = SQL & " VALUES ( "
-        SQL = SQL & " " & capR.Auto & ", " & capR.caAuto & ", '" & capR.Chart & "', '" & capR.Yuhyung & "', '" & capR.Ymd & "', '" & capR.Gubun & "', '" & capR.Etc & "', " & capR.No & ", "
-        SQL = SQL & " '" & capR.Path & "', '" & capR.Index & "', ?1, '" & capR.Dc & "', '" & capR.inDate & "', '" & capR.upDate & "', '" & capR.dcDate & "', '" & capR.inUser & "', "
-        SQL = SQL & " '" & capR.upUser & "', '" & capR.dcUser & "', '', '', '', '', '' ) "
+        SQL = SQL & " " & capR.Auto & ", " & capR.caAuto & ", '" & SqlText(capR.Chart) & "', '" & SqlText(capR.Yuhyung) & "', '" & SqlText(capR.Ymd) & "', '" & SqlText(capR.Gubun) & "', '" & SqlText(capR.Etc) & "', " & capR.No & ", "
+        SQL = SQL & " '" & SqlText(capR.Path) & "', '" & SqlText(capR.Index) & "', ?1, '" & SqlText(capR.Dc) & "', '" & SqlText(capR.inDate) & "', '" & SqlText(capR.upDate) & "', '" & SqlText(capR.dcDate) & "', '" & SqlText(capR.inUser) & "', "
+        SQL = SQL & " '" & SqlText(capR.upUser) & "', '" & SqlText(capR.dcUser) & "', '', '', '', '', '' ) "
         Call byteToBlobField(myCon, SQL, WSREC.DBDir, capR.imgBuffer)
     End Sub
 End Module
