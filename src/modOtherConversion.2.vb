@@ -232,7 +232,7 @@ Partial Module modOtherConversion
         YSRd.AddIlto = Trim(CStr(dR("ys_addilto") & ""))
         YSRd.WeChk = Trim(CStr(dR("ys_wechk") & ""))
         YSRd.Jinchal = Trim(CStr(dR("ys_jinchal") & ""))
-        YSRd.MaxIlto = CStr(dR("ys_maxilto"))
+        YSRd.MaxIlto = Trim(CStr(dR("ys_maxilto") & ""))
         YSRd.Etc1 = Trim(CStr(dR("ys_etc1") & ""))
         YSRd.Etc2 = Trim(CStr(dR("ys_etc2") & ""))
         YSRd.Etc3 = Trim(CStr(dR("ys_etc3") & ""))
