@@ -255,7 +255,7 @@ Partial Module modOtherConversion
             Dur = Trim(mySet.Rows(0)("ya_dur") & "")
             Age = Trim(mySet.Rows(0)("ya_age") & "")
             ageDanwi = Trim(mySet.Rows(0)("ya_agedanwi") & "")
-            boKDanga = mySet.Rows(0)("ya_danga")
+            boKDanga = mySet.Rows(0)("ya_danga") & ""
         End If
 
         mySet = Nothing
