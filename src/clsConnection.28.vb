@@ -110,8 +110,8 @@ Partial Public Class clsConnection
                 ' With no AFTER clause the columns are appended at the end. Running step 1 before
                 ' step 2 keeps an upgraded table's column order the same as a newly created one.
                 Ssql = " ALTER TABLE " & DbName & "." & tbName & " "
-                Ssql = Ssql & vbLf & " ADD f0702_swhankumak2 DOUBLE NOT NULL, " '환자실제가압금액 23.02.14 추가
-                Ssql = Ssql & vbLf & " ADD f0702_jwhankumak2 DOUBLE NOT NULL " '조산실제가압금액 23.02.14 추가
+                Ssql = Ssql & vbLf & " ADD f0702_swhankumak2 DOUBLE DEFAULT 0, " '환자실제가압금액 23.02.14 추가
+                Ssql = Ssql & vbLf & " ADD f0702_jwhankumak2 DOUBLE DEFAULT 0 " '조산실제가압금액 23.02.14 추가
 
                 Call DB_EXECUTE(myCon, Ssql, DbName)
             End If
@@ -192,8 +192,8 @@ Partial Public Class clsConnection
             '2. f0703_swhankumak, f0703_jwhankumak 23.02.14 추가
             If Not FieldExist(dt, "f0703_swhankumak2") Then
                 Ssql = " ALTER TABLE " & DbName & "." & tbName & " "
-                Ssql = Ssql & vbLf & " ADD f0703_swhankumak2 DOUBLE NOT NULL, " '환자실제가압금액 23.02.14 추가
-                Ssql = Ssql & vbLf & " ADD f0703_jwhankumak2 DOUBLE NOT NULL " '조산실제가압금액 23.02.14 추가
+                Ssql = Ssql & vbLf & " ADD f0703_swhankumak2 DOUBLE DEFAULT 0, " '환자실제가압금액 23.02.14 추가
+                Ssql = Ssql & vbLf & " ADD f0703_jwhankumak2 DOUBLE DEFAULT 0 " '조산실제가압금액 23.02.14 추가
 
                 Call DB_EXECUTE(myCon, Ssql, DbName)
             End If
@@ -429,7 +429,7 @@ Partial Public Class clsConnection
             '2. f0802_whankumak 23.02.14 추가
             If Not FieldExist(dt, "f0802_whankumak2") Then
                 Ssql = " ALTER TABLE " & DbName & "." & tbName & " "
-                Ssql = Ssql & vbLf & " ADD f0802_whankumak2 DOUBLE NOT NULL " '제가압금액(bh09b연금가압) 23.02.14 추가
+                Ssql = Ssql & vbLf & " ADD f0802_whankumak2 DOUBLE DEFAULT 0 " '제가압금액(bh09b연금가압) 23.02.14 추가
 
                 Call DB_EXECUTE(myCon, Ssql, DbName)
             End If
@@ -495,7 +495,7 @@ Partial Public Class clsConnection
             '2. f0803_whankumak 23.02.14 추가
             If Not FieldExist(dt, "f0803_whankumak2") Then
                 Ssql = " ALTER TABLE " & DbName & "." & tbName & " "
-                Ssql = Ssql & vbLf & " ADD f0803_whankumak2 DOUBLE NOT NULL " '제가압금액(bh09b연금가압) 23.02.14 추가
+                Ssql = Ssql & vbLf & " ADD f0803_whankumak2 DOUBLE DEFAULT 0 " '제가압금액(bh09b연금가압) 23.02.14 추가
 
                 Call DB_EXECUTE(myCon, Ssql, DbName)
             End If
