@@ -96,9 +96,9 @@ Partial Public Class clsConnection
             Query = Query & " chartnum VARCHAR(8) DEFAULT '', "
             Query = Query & " saupkiho VARCHAR(2) DEFAULT '', "
             Query = Query & " hostname VARCHAR(10) DEFAULT '', "
-            Query = Query & " hostjumin VARCHAR(13) DEFAULT '', "
+            Query = Query & " hostjumin VARCHAR(48) DEFAULT '', "
             Query = Query & " suname VARCHAR(50) DEFAULT '', "
-            Query = Query & " sujumin VARCHAR(13) DEFAULT '', "
+            Query = Query & " sujumin VARCHAR(48) DEFAULT '', "
             Query = Query & " juso VARCHAR(255) DEFAULT '', "
             Query = Query & " gubun VARCHAR(1) DEFAULT '', "
             Query = Query & " byungmyung VARCHAR(40) DEFAULT '', "
@@ -114,9 +114,8 @@ Partial Public Class clsConnection
             Query = Query & " deapyo VARCHAR(10) DEFAULT '', "
             Query = Query & " gigwanjuso VARCHAR(40) DEFAULT '', "
             Query = Query & " username VARCHAR(20) DEFAULT '', "
-            ' New tables get enctype here while hostjumin and sujumin stay at 13 characters. The
-            ' upgrade below runs only when enctype is absent, so it never widens them on a table
-            ' created by this method.
+            ' New tables get enctype here, so the upgrade below, which runs only when enctype is
+            ' absent, never reaches them: hostjumin and sujumin are made 48 wide above, as it sets.
             Query = Query & " enctype VARCHAR(1) DEFAULT 'Y', "
             Query = Query & " PRIMARY KEY ( num ), "
             Query = Query & " INDEX name ( num, chartnum )) "

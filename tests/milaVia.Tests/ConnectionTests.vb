@@ -177,6 +177,7 @@ Public Class ConnectionTests
     <InlineData("engjindan", "Eng_num", "Eng_sujumin")>
     <InlineData("gnrojindan", "gnro_num", "gnro_sujumin")>
     <InlineData("urclient", "ur_num", "ur_hostjumin")>
+    <InlineData("ilsuorder", "num", "sujumin")>
     Public Sub New_table_keeps_an_encrypted_resident_number_whole(table As String, key As String, column As String)
         db.Create("", table)
         My_EXECUTE(myCon, "INSERT INTO " & table & " (" & key & ", " & column & ") VALUES ('1', HEX(AES_ENCRYPT('8001011234567', 'k')))", ConnectionDb.Db)
