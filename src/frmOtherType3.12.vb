@@ -194,8 +194,10 @@ Partial Public Class frmOtherType3
         Call TableExist(myCon, "", WSREC.DBDir, "hyj", True)
 
 
-        ' The buttons are re-enabled below only when the loop runs to the end.
+        ' The buttons are re-enabled and the connection closed below, also when a step throws.
         Call buttonEnabled(False)
+
+        Try
 
         ' Months in the period, used as the progress total. 20240115 formats as "2024-01-15", and
         ' 20240115 to 20240310 gives 2 + 1 = 3.
@@ -305,9 +307,11 @@ Partial Public Class frmOtherType3
             monthStart = Format(iYear, "0000") & Format(iMonth, "00")
         Loop
 
+        Finally
         Call buttonEnabled(True)
         msCon.Close()
         msCon = Nothing
+        End Try
 
         Call MsgBox("진료자료변환 작업이 완료되었습니다.!!", vbInformation, "클 릭 소 프 트 (주)")
     End Sub
