@@ -205,7 +205,7 @@ Partial Public Class frmOtherType3
         strSql = strSql &
                  vbLf & " AND a.ijub_date <= '" & msR.Lymd & "' "
         strSql +=
-            vbLf & " ORDER BY a.ijub_in_date ASC, a.ijub_cham ASC, a.ijub_date ASC "
+            vbLf & " ORDER BY a.ijub_in_date ASC, a.ijub_cham ASC, a.ijub_date ASC, a.ijub_dctr ASC "
         IbwonDt = MSSQL_SELECT(msCon, strSql, "")
 
         If IbwonDt.Rows.Count < 1 Then
