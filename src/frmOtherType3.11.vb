@@ -421,7 +421,7 @@ nextStep:
             selectQuery = sQuery
             selectQuery = selectQuery & " ORDER BY fy_ymd ASC "
 
-            sTable = My_SELECT(myCon, sQuery, "test")
+            sTable = My_SELECT(myCon, selectQuery, "test")
 
             ' Without price history in fyaksuga, one hjk row is written, dated by the source
             ' startDate, with all prices zero.
