@@ -419,8 +419,9 @@ Partial Public Class frmOtherType1
 
     Private Sub cmdIDir_Click(sender As Object, e As EventArgs) Handles cmdIDir.Click
         With fbdlgConv
-            .ShowDialog()
-            txtIDir.Text = .SelectedPath
+            If .ShowDialog() = DialogResult.OK Then
+                txtIDir.Text = .SelectedPath
+            End If
         End With
     End Sub
 
