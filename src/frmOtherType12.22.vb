@@ -564,10 +564,11 @@ Partial Public Class frmOtherType12
     End Sub
     Private Sub cmdIDir_Click(sender As Object, e As EventArgs) Handles cmdIDir.Click
         With fbdlgConv
-            .ShowDialog()
-            ' SelectedPath is copied whether or not the dialog was confirmed. The capture handler
+            ' SelectedPath is copied only when the dialog is confirmed. The capture handler
             ' later rejects an empty or non-existent folder.
-            txtIDir.Text = .SelectedPath
+            If .ShowDialog() = DialogResult.OK Then
+                txtIDir.Text = .SelectedPath
+            End If
         End With
     End Sub
 
