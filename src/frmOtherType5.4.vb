@@ -161,14 +161,14 @@ Partial Public Class frmOtherType5
                     If Trim(BReC.Piboname) = "" Then BReC.Piboname = WReC.Suname  '  피보험자명
                     BReC.Pibojumin = Replace(Trim(iRow("피보주민번호") & ""), "-", "")     '  *  피보험자 주민번호
                     BReC.Jungno = Replace(Trim(iRow("증번호") & ""), "\", "")
-                    '  -> 06:보건,08:산재,09:자보인 경우 증번호0은 null처리
-                    If Trim(BReC.Yuhyung) = "05" And Trim(BReC.Jungno) = "0" Then
-                        BReC.Jungno = ""
-                    End If
                     BReC.Kwange = "5"                                             '  * 관계
                     If Trim(WReC.Suname) = Trim(BReC.Piboname) Then BReC.Kwange = "1"
                     '
                     BReC.Yuhyung = welvavikYuhyungSeek(Trim(iRow("보험종류") & ""), BReC.Jongbl, BReC.saupKiho)
+                    '  -> 06:보건,08:산재,09:자보인 경우 증번호0은 null처리
+                    If Trim(BReC.Yuhyung) = "05" And Trim(BReC.Jungno) = "0" Then
+                        BReC.Jungno = ""
+                    End If
                     BReC.Upchemyung = ""                   '  *  자보및산재업체명 -> 사고차번호, 차량번호
                     BReC.Sungkiho = ""                     '  *  성명기호
                     BReC.Sagoymd = ""                      '  *  사고일시
