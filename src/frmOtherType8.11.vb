@@ -154,7 +154,7 @@ Partial Public Class frmOtherType8
         Else
             retVal = Trim(sgRs.Rows(0)!bh_sagoymd & "")
 
-            If IsDate(Format(retVal, "0000-00-00")) = False Then
+            If IsDate(Format(Val(retVal), "0000-00-00")) = False Then
                 errmessage = "재해발생 일자가 없거나 잘 못 입력되었습니다.!!"
                 retVal = ""
             End If
