@@ -391,10 +391,9 @@ Partial Public Class frmOtherType8
                                 Call jkTableInsert(jkRec)
                             End With
                         Next
+                        Call yjTableInsert(ysRec, jkRec)
                     End If
                     wTable = Nothing
-
-                    Call yjTableInsert(ysRec, jkRec)
 
                     With CType(motherForm, Object)
                         ' The percentage counts every source row, including skipped ones. For
