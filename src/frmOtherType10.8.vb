@@ -233,10 +233,11 @@ Partial Public Class frmOtherType10
             End If
             mceR.Gupyeo = ""
             ' The fee is looked up for today's date. An empty hCode means the code was not found,
-            ' so that code is converted from the old system.
+            ' so that code is converted from the old system and read again.
             wysR = oClass.ysReadFromCode(mceR.ysCode, Format(Now(), "yyyyMMdd"), "04", mceR.Gupyeo)
             If Trim(wysR.hCode) = "" Then
                 Call yakSugaConvOne(msCon, presCD, "")
+                wysR = oClass.ysReadFromCode(mceR.ysCode, Format(Now(), "yyyyMMdd"), "04", mceR.Gupyeo)
             End If
 
             mceR.ilto = CStr(ipsu)
