@@ -68,8 +68,9 @@ Partial Public Class frmOtherType9
 
         Dim fdlgTmp As OpenFileDialog = fdlgConv
 
-        fdlgTmp.ShowDialog()
-        excelFile = fdlgTmp.FileName
+        If fdlgTmp.ShowDialog() = DialogResult.OK Then
+            excelFile = fdlgTmp.FileName
+        End If
 
         ' A cancelled dialog or a missing file ends the upload here, before anything is opened.
         If File.Exists(excelFile) = False Then

@@ -88,7 +88,8 @@ Public Class Screen9Tests
 
     ' Sets the screen's inputs, clicks one of its buttons (on the tab that holds it) and returns
     ' the messages shown; check looks at the main window afterwards. The upload's file dialog is
-    ' closed as it opens, leaving the file name that setUp put in.
+    ' answered with its Open button when setUp put in the name of a file that exists, else it is
+    ' cancelled.
     Private Function Click(button As Func(Of frmOtherType9, Button), Optional setUp As Action(Of frmOtherType9) = Nothing, Optional check As Action(Of frmOtherConversion) = Nothing) As List(Of String)
         Using main As New frmOtherConversion
             Dim screen = Open(main)
@@ -96,7 +97,11 @@ Public Class Screen9Tests
             Dim b = button(screen)
             If screen.SuperTabControlPanel2.Contains(b) Then screen.tabConv.SelectedTab = screen.SuperTabItem2
             Dim shown As List(Of String) = Nothing
-            WithFileDialog(Sub() shown = Answer(Sub() b.PerformClick()), DialogResult.Cancel)
+            If IO.File.Exists(screen.fdlgConv.FileName) Then
+                WithFileOpened(Sub() shown = Answer(Sub() b.PerformClick()))
+            Else
+                WithFileDialog(Sub() shown = Answer(Sub() b.PerformClick()), DialogResult.Cancel)
+            End If
             If check IsNot Nothing Then check(main)
             Click = shown
         End Using
