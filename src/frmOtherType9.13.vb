@@ -106,6 +106,7 @@ Partial Public Class frmOtherType9
 
 
         Call buttonEnabled(False)
+        Try
 
         ' Inclusive month count over the range. A start in one month and an end two months later
         ' gives DateDiff 2, plus 1, so 3. It is the divisor for the progress bar.
@@ -241,9 +242,11 @@ Partial Public Class frmOtherType9
             Ym = (Format(thisYear, "0000") & Format(thisMonth, "00"))
         Loop
 
+        Finally
         Call buttonEnabled(True)
         ' The SQL Server connection stays open for every month and is closed only after the loop.
         ssCMD.Close() : ssCMD = Nothing
+        End Try
         MsgBox("진료자료변환 작업이 완료되었습니다.!!", MsgBoxStyle.Information, "누 리 정 보 (주)")
     End Sub
 
