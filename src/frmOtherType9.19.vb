@@ -311,6 +311,7 @@ Partial Public Class frmOtherType9
             '/// ------------------------------------------------------------------------------------------------
 
             Call buttonEnabled(False)
+            Try
 
             nCount = DateDiff("m", Format(Val(selR.Symd), "0000-00-00"), Format(Val(selR.Eymd), "0000-00-00")) + 1
 
@@ -361,9 +362,11 @@ Partial Public Class frmOtherType9
             Loop
 
 
+            Finally
             Call buttonEnabled(True)
             msCon.Close()
             msCon = Nothing
+            End Try
             MsgBox("경과자료변환 작업이 완료되었습니다.!!", vbInformation + vbOKOnly, "예시 회사 (주)")
         End If
     End Sub
