@@ -187,6 +187,7 @@ Partial Public Class frmOtherType10
         ' Buttons stay disabled while DoEvents runs, so a second click cannot start another
         ' conversion on the same connection.
         buttonEnabled(False)
+        Try
 
         Dim toYear, toMonth As Integer
         ' This is the number of calendar months, counting both ends, and it is the divisor for
@@ -251,10 +252,12 @@ Partial Public Class frmOtherType10
             monthDate = Format(toYear, "0000") & Format(toMonth, "00")
         End While
 
+        Finally
         buttonEnabled(True)
         ' The SQL Server connection is closed only after every month has been processed.
         msCon.Close()
         msCon = Nothing
+        End Try
 
         MsgBox("환자평가표 변환 작업이 완료되었습니다.!!", vbInformation + vbOKOnly, "예 시 회 사 (주)")
     End Sub
@@ -295,6 +298,7 @@ Partial Public Class frmOtherType10
         TableExist(myCon, "", WSREC.DBDir, "progressnote", True)
 
         buttonEnabled(False)
+        Try
 
         Dim toYear, toMonth As Integer
         Dim mCnt As Integer = DateDiff("m", CDate(Format(Val(selR.Symd), "0000-00-00")),
@@ -333,9 +337,11 @@ Partial Public Class frmOtherType10
             monthDate = Format(toYear, "0000") & Format(toMonth, "00")
         End While
 
+        Finally
         buttonEnabled(True)
         msCon.Close()
         msCon = Nothing
+        End Try
 
         MsgBox("경과기록 변환 작업이 완료되었습니다.!!", vbInformation + vbOKOnly, "예 시 회 사 (주)")
 
