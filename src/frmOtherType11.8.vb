@@ -159,9 +159,10 @@ Partial Public Class frmOtherType11
             iSugaN = clsCalculate.ysReadFromCode(iMcer.ysCode, Format(Now, "yyyyMMdd"), "04", iMcer.Gupyeo)
 
             ' When no price entry is found, that source code is converted individually so it
-            ' exists in the target.
+            ' exists in the target, and read again.
             If Trim(iSugaN.hCode) = "" Then
                 yakSugaConvOne(msCon, presCD, "")
+                iSugaN = clsCalculate.ysReadFromCode(iMcer.ysCode, Format(Now, "yyyyMMdd"), "04", iMcer.Gupyeo)
             End If
 
             iMcer.ilto = presQty
