@@ -62,7 +62,7 @@ Partial Public Class frmOtherType11
         ' Buttons stay disabled while DoEvents runs inside the loop, so a second click cannot
         ' start the loop again.
         buttonEnabled(False)
-
+        Try
 
         ' Counts months inclusively as the progress denominator. For example, 20190115 to 20190320
         ' gives a DateDiff of 2, plus 1, which is 3 months.
@@ -112,10 +112,12 @@ Partial Public Class frmOtherType11
             End If
             workYm = Format(workYYYY, "0000") & Format(workMM, "00")
         Loop
+        Finally
         buttonEnabled(True)
 
         msSqlCon.Close()
         msSqlCon = Nothing
+        End Try
 
         MsgBox("환자평가표 변환 작업이 완료되었습니다.!!", MsgBoxStyle.Information, "예 시 회 사 (주)")
 
