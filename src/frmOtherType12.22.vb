@@ -615,14 +615,17 @@ Partial Public Class frmOtherType12
         ' The buttons stay off while captureConv runs and are turned back on only after it
         ' returns.
         Call buttonEnabled(False)
+        Try
 
         Call captureConv(saupCon, cSymd, cEymd)
 
+        Finally
         Call buttonEnabled(True)
 
-        ' The connection is closed only after the conversion has finished.
+        ' The connection is closed after the conversion, also when it fails.
         saupCon.Close()
         saupCon = Nothing
+        End Try
         MsgBox("캡쳐자료변환이 완료되었습니다.!!!", vbInformation, "예 제 회 사 (주)")
 
     End Sub
