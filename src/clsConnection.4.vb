@@ -151,12 +151,10 @@ Partial Public Class clsConnection
                 Query = Query & " ADD mc_etc5 VARCHAR(255) DEFAULT '' AFTER mc_etc4, "
                 Query = Query & " ADD mc_etc6 VARCHAR(255) DEFAULT '' AFTER mc_etc5 "
                 DB_EXECUTE(myCon, Query, DbName)
-                myDt = TableSchema_SetDataTable(myCon, DbName, tbName)
-            End If
 
-            ' Renames the older mc_chamgo column to mc_bigo as TEXT and keeps its data. CHANGE
-            ' needs mc_chamgo to be present.
-            If Not FieldExist(myDt, "mc_bigo") Then
+                ' Renames the older mc_chamgo column to mc_bigo as TEXT and keeps its data, when
+                ' the ALTER above did not. CHANGE needs mc_chamgo to be present.
+            ElseIf Not FieldExist(myDt, "mc_bigo") Then
                 Query = " ALTER TABLE " & tbName & " "
                 Query = Query & " CHANGE mc_chamgo mc_bigo TEXT "
                 DB_EXECUTE(myCon, Query, DbName)

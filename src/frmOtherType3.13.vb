@@ -87,8 +87,7 @@ Partial Public Class frmOtherType3
 
         SQL = " UPDATE wj SET " & vbCrLf
         SQL = SQL & " wj_jinchal = '" & sqlText(jrR.Jinchal) & "', " & vbCrLf
-        SQL = SQL & " wj_kwamok = '" & sqlText(jrR.Kwamok) & "', " & vbCrLf
-        SQL = SQL & " wj_lymd = wj_lymd " & vbCrLf
+        SQL = SQL & " wj_kwamok = '" & sqlText(jrR.Kwamok) & "' " & vbCrLf
         SQL = SQL & " WHERE wj_chart = '" & sqlText(jrR.Chart) & "' " & vbCrLf
         SQL = SQL & " AND ( wj_lymd = '' OR wj_lymd < '" & sqlText(jrR.Ymd) & "' ) " & vbCrLf
 
