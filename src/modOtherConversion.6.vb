@@ -113,10 +113,10 @@ Partial Module modOtherConversion
         sysString = sysString & " '" & jrR.Yewe & "', '" & jrR.Time & "', '" & jrR.Jy & "', '" & jrR.Gongje & "', '" & jrR.Gongsang & "', " &
                                 "" & jrR.Toyak & ", " & jrR.Chong & ", " & jrR.Bon & ", " & jrR.Chung & ", " & jrR.Bigub & ", "
         sysString = sysString & " " & jrR.Gyobu & ", " & jrR.Chongto & ", " & jrR.Gigan & ", '" & jrR.ChkTime & "', '" & jrR.Username & "', " &
-                                "'" & jrR.Suname & "', " & Encryptsql(jrR.Jumin) & ", '" & jrR.Sex & "', " & jrR.Age & ", "
-        sysString = sysString & " '" & jrR.SaupKiho & "', '" & jrR.Jungno & "', '" & jrR.Piboname & "', '" & jrR.Jongbl & "', " &
+                                "'" & modCommon.SqlStr(jrR.Suname, 0) & "', " & Encryptsql(jrR.Jumin) & ", '" & jrR.Sex & "', " & jrR.Age & ", "
+        sysString = sysString & " '" & jrR.SaupKiho & "', '" & jrR.Jungno & "', '" & modCommon.SqlStr(jrR.Piboname, 0) & "', '" & jrR.Jongbl & "', " &
                                 "'" & jrR.Kwamok & "', '" & jrR.SisulKiho & "', '" & jrR.sjHuhyu & "', '" & jrR.sjGubun & "', "
-        sysString = sysString & " '" & jrR.Stat & "', '" & jrR.Simsa & "', '" & jrR.Gongdong & "', '" & jrR.Caltext & "', '" & jrR.Etc1 & "', " &
+        sysString = sysString & " '" & jrR.Stat & "', '" & jrR.Simsa & "', '" & jrR.Gongdong & "', '" & modCommon.SqlStr(jrR.Caltext, 0) & "', '" & jrR.Etc1 & "', " &
                                 "'" & jrR.Etc2 & "', '" & jrR.Etc3 & "', '" & jrR.Etc4 & "', '" & jrR.Etc5 & "', '0', "
         sysString = sysString & " '" & jrR.Vcode & "', '" & jrR.Np & "', '" & jrR.disNumber & "', " & jrR.teChongto & ", " &
                                 "DATE_FORMAT(now(),'%Y%m%d%H%i%s'), '', '', '', '', '', '', NULL, NULL, NULL, NULL, "
@@ -137,8 +137,8 @@ Partial Module modOtherConversion
                                   "jn_piboname, jn_jongbl, jn_username, jn_enctype ) "
         sysString = sysString & " VALUES ( "
         sysString = sysString & " '" & jnR.Saup & "', '" & jnR.Weibgu & "', '" & jnR.Chart & "', '" & jnR.Yuhyung & "', " &
-                                "'" & jnR.Jinchal & "', '" & jnR.SaupKiho & "', '" & jnR.Suname & "', " & Encryptsql(jnR.Jumin) & ", "
-        sysString = sysString & " '" & jnR.Jungno & "', '" & jnR.Piboname & "', '" & jnR.Jongbl & "', '" & jnR.Username & "', " &
+                                "'" & jnR.Jinchal & "', '" & jnR.SaupKiho & "', '" & modCommon.SqlStr(jnR.Suname, 0) & "', " & Encryptsql(jnR.Jumin) & ", "
+        sysString = sysString & " '" & jnR.Jungno & "', '" & modCommon.SqlStr(jnR.Piboname, 0) & "', '" & jnR.Jongbl & "', '" & jnR.Username & "', " &
                                 "'" & WSREC.Setup237 & "' ) "
         Call My_EXECUTE(myCon, sysString, dbName)
 
@@ -227,7 +227,7 @@ Partial Module modOtherConversion
                                 "'" & jyR.Yongbup & "', '" & jyR.Simya & "', '" & jyR.Extendcode & "', " & jyR.Gyobu & ", "
         sysString = sysString & " " & jyR.Kumak & ", '" & jyR.Gumsaymd & "', '" & jyR.Changeymd & "', '" & jyR.gsChk & "', " &
                                 "'" & jyR.Username & "', '" & jyR.Giwang & "', '" & jyR.dpGubun & "', '" & jyR.dpCode & "', "
-        sysString = sysString & " '" & jyR.SutakKiho & "', '" & jyR.Send & "', '" & jyR.bCode & "', '" & jyR.jCode & "', '" & jyR.Chamgo & "', " &
+        sysString = sysString & " '" & jyR.SutakKiho & "', '" & jyR.Send & "', '" & jyR.bCode & "', '" & jyR.jCode & "', '" & modCommon.SqlStr(jyR.Chamgo, 0) & "', " &
                                 "'" & jyR.Bs & "', " & jyR.rIlto & ", " & jyR.mIlto & ", " & jyR.lIlto & ", "
         sysString = sysString & " " & jyR.dIlto & ", " & jyR.bIlto & ", '" & jyR.ybChasu & "', '" & jyR.mcCode & "', '" & jyR.Etc2 & "', " &
                                 "'" & jyR.Etc3 & "', '" & jyR.Etc4 & "', '" & jyR.Etc5 & "', '0', '" & jyR.OrderDay & "', "
