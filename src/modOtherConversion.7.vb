@@ -58,7 +58,7 @@ Partial Module modOtherConversion
     Public Function myMod(ByVal Num1 As Double, ByVal Num2 As Integer) As Double
 
         If Num1 - CInt(Num1) = 0 Then myMod = Num1 Mod Num2 : Exit Function
-        If Num1 < 1 Then myMod = 1 : Exit Function
+        If Num1 >= 0 AndAlso Num1 < 1 Then myMod = Num1 : Exit Function
 
         myMod = Num1 - CDbl(CDec(Num2) * CDec(Fix(Num1 / Num2)))
 
