@@ -70,6 +70,8 @@ Module modOtherStructure
             replaceChar = ""
             limitChart = ""
 
+            hanGubun = ""
+
             Saup = ""
             Weibgu = ""
 
