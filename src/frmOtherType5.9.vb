@@ -379,7 +379,7 @@ Partial Public Class frmOtherType5
                     jcR.spCode = rVal2
                     jcR.ysCode = ""
                     jcR.jyDup = 0
-                    jcR.Chamgo = rVal3
+                    jcR.Chamgo = GetStr(rVal3, 0)
                     jcR.Username = ""
 
                     jcTableInsert(msR.jinryoDbName, msR.jcTable, jcR)
