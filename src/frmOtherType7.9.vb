@@ -487,7 +487,7 @@ Partial Public Class frmOtherType7
         jcR.spCode = ""
         jcR.ysCode = ""
         jcR.jyDup = 0
-        jcR.Chamgo = Chamgo
+        jcR.Chamgo = GetStr(Chamgo, 0)
         jcR.Username = ""
 
         Call jcTableInsert(msR.jinryoDbName, msR.jcTable, jcR)
