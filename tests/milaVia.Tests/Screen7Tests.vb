@@ -39,6 +39,7 @@ Public Class Screen7Tests
             "DELETE FROM dd WHERE dd_chart LIKE '79%'",
             "DELETE kc FROM kc JOIN wj ON kc_chart = wj_chart WHERE wj_xray LIKE '79%'",
             "DELETE bh FROM bh JOIN wj ON bh_chart = wj_chart WHERE wj_xray LIKE '79%'",
+            "DELETE FROM bh WHERE bh_chart LIKE '79%'",
             "DELETE FROM wj WHERE wj_xray LIKE '79%'",
             "DELETE FROM piinformation WHERE pi_suname LIKE '칠%'",
             "DELETE FROM jk WHERE jk_code IN (SELECT ys_code FROM ys WHERE ys_etc15 LIKE '79%' OR ys_etc15 LIKE 'S7%')",
@@ -340,6 +341,20 @@ Public Class Screen7Tests
         Click(screen.cmdJinryoConv)
         Dim jy = Rows("SELECT jy_dup, jy_yscode FROM jy199707 WHERE jy_chart = '79000001' ORDER BY jy_dup", "jinryo01")
         Assert.Equal({"1|00079001"}, jy.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
+    End Sub
+
+    ' A visit of a patient not converted yet gets the chart after the highest one and keeps its 수진자명
+    ' (a converted patient's name comes from wj_suname, quotes made backquotes), apostrophe and all, in jr and jn.
+    <Fact>
+    Public Sub A_patient_name_with_an_apostrophe_keeps_its_visit_row()
+        Patient("790009", "79999998", "칠")
+        Visits("('790002', '칠''하나', '1997-07-20', '09:30:00', 0, '1', '', '79100001', '12345678901', '칠하나', '남', '1', '2', '0', '0')")
+        Charts("9707", "('x', '', 0, '', '', '', '')", "('', 'x', 0, '', 0, '', '', '', '', '', '', '', 0, '', '', '', '')")
+        Range("1997-07-01", "1997-07-31")
+        Click(screen.cmdJinryoConv)
+        Dim jr = Rows("SELECT jr_chart, jr_ymd, jr_suname FROM jr199707 WHERE jr_chart LIKE '79%'", "jinryo01")
+        Assert.Equal({"79999999|19970720|칠'하나"}, jr.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
+        Assert.Equal(1, Rows("SELECT * FROM jn199707 WHERE jn_chart = '79999999' AND jn_suname = '칠''하나'", "jinryo01").Rows.Count)
     End Sub
 
     ' Rules the jobs rest on.
