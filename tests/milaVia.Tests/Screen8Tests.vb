@@ -226,6 +226,21 @@ Public Class Screen8Tests
         Assert.Equal(6, Rows("SELECT dd_chart FROM dd").Length)
     End Sub
 
+    ' The inpatient's own medicine keeps its 복약법 in jy_chamgo, the quotes as typed.
+    <Fact>
+    Public Sub A_usage_note_with_an_apostrophe_keeps_its_prescription_row()
+        Assert.Equal(1, My_EXECUTE(myCon, "UPDATE tb_self처방 SET 복약법 = '1일1회 ''아침''' WHERE 입원ID_s = 801", "Sense"))
+        Try
+            Click(screen.cmdConv2, screen.cmdConv3, screen.cmdConv6, screen.cmdConv9, screen.cmdConv7)
+            screen.chkNotEat.Checked = True
+            Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(screen.cmdJinryoConv))
+            Assert.Equal({"89000002|2|1일1회 '아침'"},
+                         Rows("SELECT jy_chart, jy_dup, jy_chamgo FROM jy202401 WHERE jy_myung = '자가 혈압약'", "s8jinryo01"))
+        Finally
+            My_EXECUTE(myCon, "UPDATE tb_self처방 SET 복약법 = 'QD' WHERE 입원ID_s = 801", "Sense")
+        End Try
+    End Sub
+
     <Fact>
     Public Sub The_nursing_button_writes_only_nursing_records()
         Click(screen.cmdConv2, screen.cmdConv6, screen.cmdConv7)
