@@ -1,5 +1,5 @@
 ' Issue 11: screen 7's Access path through the program's own mbLoad/mbSelect/mbExecute
-' (modOtherConversion.13.vb) on the SQLite stand-ins of data/oledb (made by its make.sh), at the
+' (modOtherConversion.CaptureInsertsAndDbConnect.vb) on the SQLite stand-ins of data/oledb (made by its make.sh), at the
 ' paths the screen builds from its data folder. OleDbConnection is held As Object: the name is also
 ' System.Data.dll's here.
 Imports System.IO
