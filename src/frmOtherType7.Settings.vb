@@ -108,7 +108,7 @@ Partial Public Class frmOtherType7
     End Sub
 
     Private Sub buttonEnabled(nEnabled As Boolean)
-        ' Locks the entire tab control rather than single buttons, so no galsavex can start while
+        ' Locks the entire tab control rather than single buttons, so no conversion can start while
         ' one runs.
         tabConv.Enabled = nEnabled
     End Sub
