@@ -51,14 +51,14 @@ Partial Public Class frmOtherType12
 
         Dim PCNT As Integer = dt.Rows.Count
         Dim pk As Integer = 0
-        Dim zhoju As String, vnsej As Integer
+        Dim nixCode As String, gb1 As Integer
         For Each dr As DataRow In dt.Rows
             Application.DoEvents()
             pk += 1
-            zhoju = Trim(dr.Item("code") & "")
-            vnsej = CInt(dr.Item("gb1"))
+            nixCode = Trim(dr.Item("code") & "")
+            gb1 = CInt(dr.Item("gb1"))
 
-            Dim Chart As String = nixChartSeek(zhoju, 0)
+            Dim Chart As String = nixChartSeek(nixCode, 0)
             ' Only rows whose chart lookup returns a number are converted. The rest write nothing.
             If IsNumeric(Chart) Then
                 wjREC.Initialize()
@@ -84,7 +84,7 @@ Partial Public Class frmOtherType12
                 ' Val then Format gives two digits. For example, "3" becomes "03", and an empty
                 ' value becomes "00".
                 wjREC.Kwamok = Format(Val(Trim(dr.Item("gb2") & "")), "00")
-                wjREC.Xray = zhoju
+                wjREC.Xray = nixCode
                 wjREC.ibDC = "000"
                 wjREC.weDC = "000"
                 wjREC.Mansung = "1"
@@ -179,12 +179,12 @@ Partial Public Class frmOtherType12
                     .Pibojumin = Trim(dr.Item("pid") & "")
                 End With
                 Dim bhREC As New bhRecord
-                Dim banjeoi As Boolean = False
+                Dim bhWritten As Boolean = False
                 Dim ihCodeKey As String = ""
                 Dim newChymd As String = ""
                 ' ihCodeKey comes from the patient's gb1 value, so it is looked up once and used
                 ' for every period of that patient.
-                Call nixYuhyungSeek(CStr(vnsej), "", ihCodeKey, "", "")
+                Call nixYuhyungSeek(CStr(gb1), "", ihCodeKey, "", "")
                 For I As Integer = 1 To 5
                     ' A period counts only if its start date forms a real date. For example,
                     ' "20150301" formats to "2015-03-01" and is accepted, while an empty value
@@ -231,12 +231,12 @@ Partial Public Class frmOtherType12
                         bhREC.Auto = bhAutoSeek(bhREC.Chart, bhREC.Chymd, bhREC.Yuhyung)
                         bhTableInsert(bhREC)
                         bhREC = Nothing
-                        banjeoi = True
+                        bhWritten = True
                     End If
                 Next
                 ' If none of the five periods had a valid date, one default row is written with
                 ' type "06", starting on the first-visit date.
-                If banjeoi = False Then
+                If bhWritten = False Then
                     bhREC.Initialize()
                     bhREC.Auto = 0
                     bhREC.wjAuto = wjREC.Auto

@@ -182,7 +182,7 @@ Partial Public Class frmOtherType12
     End Sub
 
     Private Sub bhUpdate(Jumin As String, Ymd As String, Jongbl As String)
-        Dim AgitDtb As DataTable
+        Dim bhDtb As DataTable
         Dim mySql As String
         Dim MyChart, beforeChart As String
         Dim Myauto As Double
@@ -194,17 +194,17 @@ Partial Public Class frmOtherType12
         mySql = mySql & " AND bh_yuhyung = '05' "
         mySql = mySql & " AND bh_chymd = ( SELECT bh_chymd FROM bh WHERE bh_chart = wj_chart AND bh_yuhyung = '05' AND bh_chymd < '" & Ymd & "' ORDER BY bh_chymd DESC LIMIT 1 ) "
         mySql = mySql & " ORDER BY wj_chart ASC, bh_chymd DESC "
-        AgitDtb = My_SELECT(myCon, mySql, WSREC.DBDir)
+        bhDtb = My_SELECT(myCon, mySql, WSREC.DBDir)
 
-        If AgitDtb.Rows.Count < 1 Then
-            AgitDtb.Dispose()
-            AgitDtb = Nothing
+        If bhDtb.Rows.Count < 1 Then
+            bhDtb.Dispose()
+            bhDtb = Nothing
             Exit Sub
         End If
 
-        For Each AgitDR As DataRow In AgitDtb.Rows
-            MyChart = Trim(AgitDR.Item("wj_chart") & "")
-            Myauto = AgitDR.Item("bh_auto")
+        For Each bhDR As DataRow In bhDtb.Rows
+            MyChart = Trim(bhDR.Item("wj_chart") & "")
+            Myauto = bhDR.Item("bh_auto")
 
             If Trim(beforeChart) <> Trim(MyChart) Then
                 mySql = " UPDATE bh SET "
@@ -216,8 +216,8 @@ Partial Public Class frmOtherType12
             End If
         Next
 
-        AgitDtb.Dispose()
-        AgitDtb = Nothing
+        bhDtb.Dispose()
+        bhDtb = Nothing
     End Sub
 
     Private Sub ccConv(msCon As SqlConnection)

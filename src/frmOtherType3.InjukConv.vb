@@ -319,13 +319,13 @@ Partial Public Class frmOtherType3
             End If
         End If
 
-        Dim Convers As String = Trim(IbTime)
+        Dim checkTime As String = Trim(IbTime)
         ' A blank time counts as 1000, which is inside hours in every period.
-        If Trim(Convers) = "" Then Convers = "1000"
+        If Trim(checkTime) = "" Then checkTime = "1000"
 
         ' The end time is excluded. For example, Saturday 20070303 at "1400" is at or after
         ' "1300", so code "1" becomes "3".
-        If Trim(Convers) >= Trim(timeTo) Or Trim(Convers) < Trim(timeFrom) Then
+        If Trim(checkTime) >= Trim(timeTo) Or Trim(checkTime) < Trim(timeFrom) Then
             bunWanBool = True
         End If
 

@@ -40,13 +40,13 @@ Partial Public Class frmOtherType3
         Dim susulCode As String
         Dim mokCode As String
 
-        Dim Yboone, Jgubun As String
-        Dim Xays As String
+        Dim mommConnect, Jgubun As String
+        Dim iiGubun As String
 
-        Yboone = ""
+        mommConnect = ""
         CodeGubun = ""
         mokCode = ""
-        Xays = ""
+        iiGubun = ""
 
         motherForm.barSub.Value = 0
         motherForm.lblInfoMain.Text = ""
@@ -89,14 +89,14 @@ Partial Public Class frmOtherType3
             susulCode = Trim(nRow("momm_key") & "")
             brainYscode = Trim(nRow("momm_momn") & "")
 
-            Yboone = Trim(nRow("momm_connect") & "")
-            Xays = Trim(nRow("momm_i_ii_gubun") & "")
+            mommConnect = Trim(nRow("momm_connect") & "")
+            iiGubun = Trim(nRow("momm_i_ii_gubun") & "")
 
             ysR.Initialize()
             ysR.Code = brainYscodeSeek(susulCode)
             ysR.Yakgu = Trim(nRow("momn_code_gubun1") & "")
 
-            ysR.hmCode = brainHmcodeSeek(Trim(nRow("momm_hang") & ""), Trim(nRow("momm_mok") & ""), ysR.Yakgu, Trim(nRow("momn_susul") & ""), Yboone)
+            ysR.hmCode = brainHmcodeSeek(Trim(nRow("momm_hang") & ""), Trim(nRow("momm_mok") & ""), ysR.Yakgu, Trim(nRow("momn_susul") & ""), mommConnect)
 
             ' Rows without an hmCode are skipped. They still count in RC, so the bar catches up on
             ' the next converted row.
@@ -135,16 +135,16 @@ Partial Public Class frmOtherType3
                 ysR.Day = 1
             End If
 
-            ' These codes get a yoyangno looked up from the dp table, Ilto 1.1, and Xays forced to
-            ' "1". That Xays later fills all three Gasan fields of jk.
+            ' These codes get a yoyangno looked up from the dp table, Ilto 1.1, and iiGubun forced to
+            ' "1". That iiGubun later fills all three Gasan fields of jk.
             If Microsoft.VisualBasic.Left(ysR.hmCode, 2) = "09" And Trim(ysR.Sutakgu) >= "01" Then
                 ysR.Yoyangno = dpYoyangkihoSeek("01", ysR.Sutakgu)
                 ysR.Ilto = 1.1
-                Xays = "1"
+                iiGubun = "1"
             End If
 
             If Microsoft.VisualBasic.Left(ysR.hmCode, 2) = "04" Then
-                Select Case UCase(Yboone)
+                Select Case UCase(mommConnect)
                     Case "KK010" : ysR.hmCode = "0410" '- 가압좌상법
                     Case "KK020" : ysR.hmCode = "0420" '- 가압좌하법
                     Case "KK051" : ysR.hmCode = "0430" '- 가압법
@@ -152,7 +152,7 @@ Partial Public Class frmOtherType3
                     Case "KK053" : ysR.hmCode = "0432" '- 광선법외 통증큐레동술
                     Case "KK054" : ysR.hmCode = "0441" '- 초단파
                     ' KK090 keeps its hmCode and only records the source code in DCode.
-                    Case "KK090" : ysR.DCode = Trim(Yboone)
+                    Case "KK090" : ysR.DCode = Trim(mommConnect)
                 End Select
             End If
 
@@ -231,7 +231,7 @@ Partial Public Class frmOtherType3
                 If dataSet2.Rows.Count > 0 Then
                     dataSet2 = Nothing
 
-                    Call sugaAdd(ysR.Code, brainYscode, ysR.Sutakgu, ysR.Yoyangno, Jgubun, Xays,
+                    Call sugaAdd(ysR.Code, brainYscode, ysR.Sutakgu, ysR.Yoyangno, Jgubun, iiGubun,
                                  ysR.Ilto, ysR.Haesu, ysR.Chongto)
                     GoTo nextRecord
                 End If
@@ -281,9 +281,9 @@ Partial Public Class frmOtherType3
                     jkR.jbGu = Jgubun
                     jkR.sjGu = Jgubun
 
-                    jkR.BoGasan = Xays
-                    jkR.JbGasan = Xays
-                    jkR.SjGasan = Xays
+                    jkR.BoGasan = iiGubun
+                    jkR.JbGasan = iiGubun
+                    jkR.SjGasan = iiGubun
 
                     jkR.GhCheck = ""
                     jkR.Smcheck = ""

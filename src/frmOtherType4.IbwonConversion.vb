@@ -196,7 +196,7 @@ Partial Public Class frmOtherType4
         Dim jrR As jrRecord : jrR = New jrRecord
         Dim jnR As jnRecord : jnR = New jnRecord
         Dim recCount, i As Integer
-        Dim Suands As Integer = 0
+        Dim jyCount As Integer = 0
         Dim pky, pky_old, pky2, pky2_old As String
         Dim Dup, jyDup As Integer, Gubun As Boolean
 
@@ -288,8 +288,8 @@ Partial Public Class frmOtherType4
             End If
 
             motherForm.lblinfosub.Text = "입원진료내역변환 =>  변환년월" & Format(Val(msR.Ym), "0000년 00월") & " 차트번호:" & jrR.Chart & " 수진자명:" & jrR.Suname & " 진료일자:" & Format(Val(jrR.Ymd), "0000년 00월 00일") & " 자료 변환중..."
-            Suands = 0
-            Call ibwonJyConv(msCon, msR, bjR, jrR, Suands, jyDup, (oHanbang))
+            jyCount = 0
+            Call ibwonJyConv(msCon, msR, bjR, jrR, jyCount, jyDup, (oHanbang))
             If oHanbang = False And jyDup > 0 Then Call kbConv(msCon, msR, bjR, jrR, jyDup)
             If oHanbang = False And Gubun = True Then Call adrgConv(msCon, bjR, jrR)
 
