@@ -114,7 +114,7 @@ Public Class Screen13Tests
         Assert.Equal(bh, Rows("SELECT bh_chart, bh_chymd, bh_yuhyung, bh_jongbl, bh_kwange, bh_piboname FROM bh ORDER BY 1"))
     End Sub
 
-    ' Issue 6: the Spread stand-in reads an .xls (made with LibreOffice) and an .xlsx through the
+    ' The Spread stand-in reads an .xls (made with LibreOffice) and an .xlsx through the
     ' screen's hidden grid: values by .Value, the memo column by .Text through its number format.
     <Fact>
     Public Sub Admission_sheets_upload_stages_dasomibwon_and_otherchart()

@@ -441,7 +441,7 @@ Public Class Screen1Tests
     End Sub
 
     ' ---------------------------------------------------------------------------------------------
-    ' The DevComponents stand-in as this screen uses it (issue 5)
+    ' The DevComponents stand-in as this screen uses it
 
     <Fact>
     Public Sub Radio_boxes_exclude_each_other_only_within_their_group()

@@ -1,4 +1,4 @@
-' Issue 10: the Oracle path through the program's own code (modOtherDatabaseConnect), with screen 2's
+' The Oracle path through the program's own code (modOtherDatabaseConnect), with screen 2's
 ' defaults as firstSetting fills them, on the Oracle stand-in (database orahan, table s2oracle).
 Public Class Screen2OracleTests
     Implements IDisposable

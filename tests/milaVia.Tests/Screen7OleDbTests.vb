@@ -1,4 +1,4 @@
-' Issue 11: screen 7's Access path through the program's own mbLoad/mbSelect/mbExecute
+' Screen 7's Access path through the program's own mbLoad/mbSelect/mbExecute
 ' (modOtherConversion.CaptureInsertsAndDbConnect.vb) on the SQLite stand-ins of data/oledb (made by its make.sh), at the
 ' paths the screen builds from its data folder. OleDbConnection is held As Object: the name is also
 ' System.Data.dll's here.
