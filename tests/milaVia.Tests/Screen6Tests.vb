@@ -74,8 +74,7 @@ Public Class Screen6Tests
         Using main As New frmOtherConversion
             Dim screen = Open(main)
             screen.optHanbang.Checked = True
-            Dim shown = Answer(Sub() screen.cmdConv1.PerformClick())
-            Assert.Equal({"병원정보 변환이 완료되었습니다.!!"}, shown)
+            Assert.Equal({"병원정보 변환이 완료되었습니다.!!"}, Answer(Sub() screen.cmdConv1.PerformClick()))
         End Using
         Reopen()
         Assert.Equal({"00|003|Y,Y,Y", "00|111|", "00|171|Y",
@@ -91,8 +90,7 @@ Public Class Screen6Tests
             "INSERT INTO BogamDB.insucomp VALUES (69060015, '육공보험', 'E6906')")
         Using main As New frmOtherConversion
             Dim screen = Open(main)
-            Dim shown = Answer(Sub() screen.cmdConv4.PerformClick())
-            Assert.Equal({"변환이 완료되었습니다.!!"}, shown)
+            Assert.Equal({"변환이 완료되었습니다.!!"}, Answer(Sub() screen.cmdConv4.PerformClick()))
             Assert.Equal(100, main.barSub.Value)
             Assert.True(screen.tabConv.Enabled)
         End Using
@@ -113,8 +111,7 @@ Public Class Screen6Tests
             "INSERT INTO BogamSum.PatReturn VALUES ('69060021', '6906011234567')")
         Using main As New frmOtherConversion
             Dim screen = Open(main)
-            Dim shown = Answer(Sub() screen.cmdConv11.PerformClick())
-            Assert.Equal({"인적사항변환이 완료되었습니다.!!!"}, shown)
+            Assert.Equal({"인적사항변환이 완료되었습니다.!!!"}, Answer(Sub() screen.cmdConv11.PerformClick()))
             Assert.Equal("인적사항변환(2/3) => 차트번호:69060022  수진자명:이육공", main.lblInfoSub.Text)
             Assert.Equal(100, main.barSub.Value)
         End Using

@@ -84,8 +84,7 @@ Public Class Screen7Tests
             "CREATE TABLE 환경설정 ( 설정명칭 TEXT, 설정값 TEXT )",
             "INSERT INTO 환경설정 VALUES ('요양기관번호', '79100001'), ('병원명', '칠구의원'), ('의사성명0', '칠의사'), ('전화번호', '02-790-7900'), ('출력매수', '2')")
         screen.optMedical.Checked = True
-        Dim shown = Click(screen.cmdConv1)
-        Assert.Equal({"병원정보 변환이 완료되었습니다.!!"}, shown)
+        Assert.Equal({"병원정보 변환이 완료되었습니다.!!"}, Click(screen.cmdConv1))
         Dim setup = Rows("SELECT su_kwamok, su_no, su_value FROM setup WHERE su_kwamok IN ('00', '01')")
         Dim value = Function(k As String, n As String) setup.Select("su_kwamok = '" & k & "' AND su_no = '" & n & "'")(0)("su_value")
         Assert.Equal("79100001", value("01", "001"))
@@ -101,8 +100,7 @@ Public Class Screen7Tests
         Mdb("환경\공용환경.mdb",
             "CREATE TABLE 관리설정 ( 아이디 TEXT, 성명 TEXT, 근무시작 TEXT, 면허번호 TEXT, 진료과목 TEXT, 면허종별 TEXT, 인증번호 TEXT )",
             "INSERT INTO 관리설정 VALUES ('s7one', '칠원장', '2001-03-02', '79001', '01', '1', '12-34'), ('s7two', '칠부원장', '2005-01-10', '79002', '23', '1', '')")
-        Dim shown = Click(screen.cmdConv2)
-        Assert.Equal({"의사정보 변환이 완료되었습니다.!!"}, shown)
+        Assert.Equal({"의사정보 변환이 완료되었습니다.!!"}, Click(screen.cmdConv2))
         Dim doctor = Rows("SELECT doctor_code, doctor_ymd, doctor_name, doctor_meonheo, doctor_kwamok, doctor_etc2 FROM doctor WHERE doctor_etc10 LIKE 's7%' ORDER BY doctor_code")
         Assert.Equal(2, doctor.Rows.Count)
         Assert.Equal({"01", "20010302", "칠원장", "79001", "01", "1234"}, doctor.Rows(0).ItemArray.Select(Function(v) CStr(v)))
@@ -115,8 +113,7 @@ Public Class Screen7Tests
         Mdb("기초자료\조합자료.mdb",
             "CREATE TABLE 조합자료 ( 조합코드 TEXT, 조합명칭 TEXT, 조합분류 TEXT )",
             "INSERT INTO 조합자료 VALUES ('7910-0001', '칠구공단', '1'), ('7920001', '칠구구청', '3'), ('79301', '짧은구청', '3'), ('79400001', '칠구산재', '9'), ('', '빈코드', '1')")
-        Dim shown = Click(screen.cmdConv3)
-        Assert.Equal({"사업장기호 변환이 완료되었습니다.!!!"}, shown)
+        Assert.Equal({"사업장기호 변환이 완료되었습니다.!!!"}, Click(screen.cmdConv3))
         Dim jh = Rows("SELECT jh_saupkiho, jh_saupmyung, jh_yuhyung FROM jh WHERE jh_saupmyung IN ('칠구공단', '칠구구청', '짧은구청', '칠구산재', '빈코드') ORDER BY jh_saupkiho")
         Assert.Equal({"79100001|칠구공단|04", "7920001|칠구구청|05", "79400001|칠구산재|06"},
                      jh.Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1) & "|" & Trim(r(2))))
@@ -129,8 +126,7 @@ Public Class Screen7Tests
             "INSERT INTO 검사기관설정 VALUES ('1', '79300011'), ('3', '79300033'), ('4', '')")
         TableExist(myCon, "", WSREC.DBDir, "dp", True)
         My_EXECUTE(myCon, "INSERT INTO dp (dp_gubun, dp_code, dp_yoyangkiho) VALUES ('01', '05', '79300055')", WSREC.DBDir)
-        Dim shown = Click(screen.cmdConv7)
-        Assert.Equal({"위탁검사요양기관 변환이 완료되었습니다.!!!"}, shown)
+        Assert.Equal({"위탁검사요양기관 변환이 완료되었습니다.!!!"}, Click(screen.cmdConv7))
         Dim dp = Rows("SELECT dp_code, dp_yoyangkiho FROM dp WHERE dp_gubun = '01' AND dp_code <> '00' ORDER BY dp_code")
         Assert.Equal({"01|79300011", "03|79300033"}, dp.Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1)))
     End Sub
@@ -149,8 +145,7 @@ Public Class Screen7Tests
     <Fact>
     Public Sub Patient_copy_loads_the_Excel_rows_into_test_byungcomInjuk()
         Excel({"790001", "칠하나", "800512-1234567"}, {"790002", "칠두리", "751130-2345678"})
-        Dim shown = Click(screen.cmdConv4)
-        Assert.Equal({"인적사항 복사가 완료되었습니다.!!!" & vbCrLf & "인적사항 변환을 시도하세요!"}, shown)
+        Assert.Equal({"인적사항 복사가 완료되었습니다.!!!" & vbCrLf & "인적사항 변환을 시도하세요!"}, Click(screen.cmdConv4))
         Dim copied = Rows("SELECT 필드1, 필드2, 필드3, 필드60 FROM byungcomInjuk WHERE 필드1 LIKE '79%' ORDER BY 필드1", "test")
         Assert.Equal({"790001|칠하나|800512-1234567|x", "790002|칠두리|751130-2345678|x"},
                      copied.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
@@ -173,8 +168,7 @@ Public Class Screen7Tests
                  "('790002', '칠두리', '1975-11-30', '2', '여', '02-555-0101', '', '부산 해운대구', '2번지', '2001-07-15', '2022-12-20', '', ''), " &
                  "('790003', '칠세나', '1990-01-01', '2', '여', '', '', '', '', '2005-03-03', '2005-03-03', '', '')",
                  "INSERT INTO 보험정보 VALUES ('790001', '1', '7910-00001', '칠구공단', '1', '칠하나', '12345678901', ''), ('790002', '3', '7920001', '칠구구청', '3', '칠서방', '987-654', '1')")
-        Dim shown = Click(screen.cmdConv5)
-        Assert.Equal({"인적사항변환이 완료되었습니다.!!!"}, shown)
+        Assert.Equal({"인적사항변환이 완료되었습니다.!!!"}, Click(screen.cmdConv5))
         Dim wj = Rows("SELECT wj_xray, wj_chart, wj_suname, " & Decryptsql("wj_jumin", "jumin") & ", wj_birthday, wj_sex, wj_post, wj_bunji, wj_fymd, wj_lymd FROM wj WHERE wj_xray LIKE '79%' ORDER BY wj_xray")
         Assert.Equal(2, wj.Rows.Count)
         Assert.Equal({"790001", "칠하나", "8005121234567", "19800512", "M", "04524", "1번지", "20030201", "20230405"},
@@ -206,8 +200,7 @@ Public Class Screen7Tests
         Mdb("기초자료\보상품목.mdb",
             "CREATE TABLE 보상품목 ( 청구코드 TEXT, 적용일 TEXT, 재료가 REAL )",
             "INSERT INTO 보상품목 VALUES ('A79001', '2018-06-01', 90), ('A79001', '2020-06-01', 95)")
-        Dim shown = Click(screen.cmdConv8)
-        Assert.Equal({"약수가코드변환이 완료되었습니다.!!!"}, shown)
+        Assert.Equal({"약수가코드변환이 완료되었습니다.!!!"}, Click(screen.cmdConv8))
         Dim ys = Rows("SELECT ys_code, ys_hmcode, ys_yakgu, ys_bucode, ys_yewe, ys_etc15 FROM ys WHERE ys_etc15 IN ('79001', 'S7X01', 'zbc79') ORDER BY ys_code")
         Assert.Equal({"00079001|0410|1|02|52|79001", "S7X01|1570|2|||S7X01"}, ys.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
         Dim jk = Rows("SELECT jk_code, jk_ymd, jk_ycode, jk_bodanga, jk_ildanga, jk_bogasan, jk_bogu, jk_tejang FROM jk WHERE jk_code IN ('00079001', 'S7X01') ORDER BY jk_code, jk_ymd")
@@ -230,8 +223,7 @@ Public Class Screen7Tests
             "INSERT INTO 증상 VALUES ('79S', 1, '두통', '칠두통')")
         TableExist(myCon, "", WSREC.DBDir, "mc", True)
         My_EXECUTE(myCon, "INSERT INTO mc (mc_code, mc_myung) VALUES ('S7OLD', '이전')", WSREC.DBDir)
-        Dim shown = Click(screen.cmdConv9)
-        Assert.Equal({"묶음코드변환이 완료되었습니다.!!!"}, shown)
+        Assert.Equal({"묶음코드변환이 완료되었습니다.!!!"}, Click(screen.cmdConv9))
         Dim mc = Rows("SELECT mc_code, mc_hmcode, mc_myung FROM mc WHERE mc_code IN ('S7OLD', '79A', '79B', 'cc79S') ORDER BY mc_code")
         Assert.Equal({"79A|99|칠감기", "cc79S|98|칠두통"}, mc.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
         Dim mcc = Rows("SELECT cc_mccode, cc_gubun, cc_dup, cc_myung FROM mcc WHERE cc_mccode IN ('79A', 'cc79S') ORDER BY cc_mccode")
@@ -253,8 +245,7 @@ Public Class Screen7Tests
             "CREATE TABLE 진료색인 ( 챠트번호 TEXT, 수진자명 TEXT, 진료일자 TEXT, 접수시간 TEXT, 접수취소 INTEGER, 조합구분 TEXT, 체온 REAL, 체중 REAL, 혈압1 REAL, 혈압2 REAL )",
             "INSERT INTO 진료색인 VALUES ('790001', '칠하나', '2003-05-06', '09:30', 0, '1', 36.5, 70, 120, 80), ('790001', '칠하나', '1999-12-31', '10:00', 0, '1', 36.6, 0, 0, 0), " &
             "('790001', '칠하나', '2003-05-07', '10:00', 1, '1', 37, 0, 0, 0), ('790001', '칠하나', '2003-05-08', '10:00', 0, '3', 0, 0, 0, 0)")
-        Dim shown = Click(screen.cmdConv10)
-        Assert.Equal({"기초검사 변환이 완료되었습니다.!!"}, shown)
+        Assert.Equal({"기초검사 변환이 완료되었습니다.!!"}, Click(screen.cmdConv10))
         Dim kc = Rows("SELECT kc_chart, kc_yuhyung, kc_ymd, kc_kctime, kc_1, kc_2, kc_3 FROM kc JOIN wj ON kc_chart = wj_chart WHERE wj_xray LIKE '79%'")
         Assert.Equal({"79000001|04|20030506|0930|70|36.5|120/80"}, kc.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
     End Sub
@@ -309,8 +300,7 @@ Public Class Screen7Tests
                "('1997-07-20', '790001', 1, '0', 3, '79001', '자동', '1', '04', 'A79001', '', '1', 3, '2', '3', '', '1')",
                "('1997-07-20', '2', '790001', 0, '0', 1, '79001', '칠구정', '1', '', 'A79001', '', '3', 3, '1', '3', '', '1')")
         Range("1997-07-01", "1997-07-31")
-        Dim shown = Click(screen.cmdJinryoConv)
-        Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, shown)
+        Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(screen.cmdJinryoConv))
         Dim jr = Rows("SELECT jr_saup, jr_weibgu, jr_chart, jr_yuhyung, jr_ymd, jr_chojae, jr_time, jr_kwamok FROM jr199707 WHERE jr_chart LIKE '79%'", "jinryo01")
         Assert.Equal({"01|2|79000001|04|19970720|1|0930|01"}, jr.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
         Assert.Equal(1, Rows("SELECT * FROM jn199707 WHERE jn_chart = '79000001'", "jinryo01").Rows.Count)
@@ -376,8 +366,7 @@ Public Class Screen7Tests
     <Fact>
     Public Sub A_start_date_after_the_end_date_is_refused()
         Range("1997-08-01", "1997-07-01")
-        Dim shown = Click(screen.cmdJinryoConv)
-        Assert.Equal({"시작일자가 종료일자 보다 큽니다.!!"}, shown)
+        Assert.Equal({"시작일자가 종료일자 보다 큽니다.!!"}, Click(screen.cmdJinryoConv))
     End Sub
 
     <Fact>
