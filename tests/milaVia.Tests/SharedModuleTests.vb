@@ -90,7 +90,7 @@ Public Class SharedModuleTests
         Assert.Equal("205", bsCodeSeek(myCon, "00000007", "20240101", "20240115", ""))
     End Sub
 
-    ' The copies built of the module's twice-written helpers (dups.md rows 6-8) take DBNull and Nothing.
+    ' The copies built of the module's twice-written helpers take DBNull and Nothing.
     <Theory>
     <InlineData("SqlText")>
     <InlineData("SqlStr")>
