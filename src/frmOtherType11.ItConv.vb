@@ -274,7 +274,7 @@ Partial Public Class frmOtherType11
         Try
             Using cmd As New SqlCommand(sql, msCon) With {.CommandTimeout = 600}
                 For i As Integer = 0 To values.Length - 1
-                    cmd.Parameters.AddWithValue("@p" & i, CStr(values(i) & ""))
+                    cmd.Parameters.AddWithValue("@p" & i, values(i) & "")
                 Next
                 Call New SqlDataAdapter(cmd).Fill(dt)
             End Using
