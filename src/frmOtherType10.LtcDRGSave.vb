@@ -253,7 +253,7 @@ Partial Public Class frmOtherType10
         Dim mDRG As modOtherStructure.ltcDrgListRecord : mDRG.Initialize()
         Dim i As Integer
         ' Item letters a, b, c ... z, aa, ab ...
-        Dim Sub1 = Function(n As Integer) If(n <= 26, ChrW(96 + n), "a" & ChrW(70 + n))
+        Dim ItemLetter = Function(n As Integer) If(n <= 26, ChrW(96 + n), "a" & ChrW(70 + n))
         Dim Txt = Function(col As String) Trim(dR.Item(col) & "")
         Dim Num = Function(col As String) Val(Trim(dR.Item(col) & ""))
 
@@ -277,12 +277,12 @@ Partial Public Class frmOtherType10
         mDRG.Career = Txt("a_8")
         mDRG.BPHigh = CInt(Num("a_9a"))
         mDRG.BPLow = CInt(Num("a_9b"))
-        For i = 1 To 4 : mDRG.A10(i) = Num("a_10" & Sub1(i)) : Next
+        For i = 1 To 4 : mDRG.A10(i) = Num("a_10" & ItemLetter(i)) : Next
         mDRG.A11 = Num("a_11")
         mDRG.A12_a = Num("a_12a")
         For i = 1 To 8 : mDRG.A12_b(i) = Num("a_12b" & i) : Next
         mDRG.A13 = Num("a_13")
-        For i = 1 To 7 : mDRG.A14(i) = Num("a_14" & Sub1(i)) : Next
+        For i = 1 To 7 : mDRG.A14(i) = Num("a_14" & ItemLetter(i)) : Next
 
         mDRG.B1 = CInt(Num("b_1"))
         mDRG.B2 = Txt("b_2")
@@ -291,7 +291,7 @@ Partial Public Class frmOtherType10
         mDRG.C2 = Txt("c_2")
         mDRG.C3 = Txt("c_3")
         mDRG.C4 = Txt("c_4")
-        For i = 1 To 14 : mDRG.C5(i) = Txt("c_5" & Sub1(i)) : Next
+        For i = 1 To 14 : mDRG.C5(i) = Txt("c_5" & ItemLetter(i)) : Next
         mDRG.C6_a = Txt("c_6a")
         mDRG.C6_b1 = Num("c_6b1")
         mDRG.C6_b2 = Txt("c_6b2")
@@ -307,20 +307,20 @@ Partial Public Class frmOtherType10
 
         mDRG.E1 = Num("e_1")
         mDRG.E2 = Num("e_2")
-        For i = 1 To 8 : mDRG.E3(i) = Num("e_3" & Sub1(i)) : Next
+        For i = 1 To 8 : mDRG.E3(i) = Num("e_3" & ItemLetter(i)) : Next
         mDRG.E3_g1 = Txt("e_3g1")
         mDRG.E4 = Num("e_4")
 
-        For i = 1 To 28 : mDRG.F1(i) = Num("f_1" & Sub1(i)) : Next
+        For i = 1 To 28 : mDRG.F1(i) = Num("f_1" & ItemLetter(i)) : Next
         mDRG.F1_a1_a = Txt("f_1a1a")
         mDRG.F1_a1_b1 = Num("f_1a1b1")
         mDRG.F1_a1_b2 = Num("f_1a1b2")
         mDRG.F1_a2_a = Txt("f_1a2a")
         mDRG.F1_a2_b1 = Num("f_1a2b1")
         mDRG.F1_a2_b2 = Txt("f_1a2b2")
-        For i = 1 To 8 : mDRG.F2(i) = Num("f_2" & Sub1(i)) : Next
+        For i = 1 To 8 : mDRG.F2(i) = Num("f_2" & ItemLetter(i)) : Next
 
-        For i = 1 To 7 : mDRG.G1(i) = Num("g_1" & Sub1(i)) : Next
+        For i = 1 To 7 : mDRG.G1(i) = Num("g_1" & ItemLetter(i)) : Next
         mDRG.G1_a1 = Num("g_1a1")
         mDRG.G1_a2 = Num("g_1a2")
         mDRG.G2_a = Num("g_2a")
@@ -346,14 +346,14 @@ Partial Public Class frmOtherType10
         mDRG.H4_b = Txt("h_4b")
 
         For i = 1 To 4
-            mDRG.I1_a(i) = Num("i_1" & Sub1(i) & "1")
-            mDRG.I1_b(i) = Num("i_1" & Sub1(i) & "2")
+            mDRG.I1_a(i) = Num("i_1" & ItemLetter(i) & "1")
+            mDRG.I1_b(i) = Num("i_1" & ItemLetter(i) & "2")
         Next
         mDRG.I2_a = Num("i_2a")
         mDRG.I2_b = Txt("i_2b")
         mDRG.I3 = Num("i_3")
-        For i = 1 To 5 : mDRG.I4(i) = Num("i_4" & Sub1(i)) : Next
-        For i = 1 To 7 : mDRG.I5(i) = Num("i_5" & Sub1(i)) : Next
+        For i = 1 To 5 : mDRG.I4(i) = Num("i_4" & ItemLetter(i)) : Next
+        For i = 1 To 7 : mDRG.I5(i) = Num("i_5" & ItemLetter(i)) : Next
         mDRG.I5_d1 = Num("i_5d1")
         mDRG.I5_d2 = Num("i_5d2")
         mDRG.I5_e1 = Num("i_5e1")
@@ -364,7 +364,7 @@ Partial Public Class frmOtherType10
         mDRG.J3 = Num("j_3")
         mDRG.J4 = Num("j_4")
 
-        For i = 1 To 12 : mDRG.K1(i) = Num("k_1" & Sub1(i)) : Next
+        For i = 1 To 12 : mDRG.K1(i) = Num("k_1" & ItemLetter(i)) : Next
         mDRG.K1_e1 = Num("k_1e1")
         mDRG.K1_e2 = Num("k_1e2")
         mDRG.K1_j1 = Num("k_1j1")
