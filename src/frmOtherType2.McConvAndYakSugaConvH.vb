@@ -146,7 +146,7 @@ Partial Public Class frmOtherType2
 
     Private Sub yakSugaConvH(orCon As OracleConnection)
 
-        Dim hjkTable As DataTable
+        Dim codeTable As DataTable
         Dim selectQuery As String
 
         Dim recCount As Integer
@@ -173,46 +173,46 @@ Partial Public Class frmOtherType2
         selectQuery = selectQuery & " AND codeflag > 'B' "
         selectQuery = selectQuery & " AND incomeflag <> '52' "
         selectQuery = selectQuery & " ORDER BY macode ASC "
-        hjkTable = or_Select(orCon, selectQuery)
+        codeTable = or_Select(orCon, selectQuery)
 
         ' Unlike the bundle conversion, an empty source ends silently without a message.
-        If hjkTable.Rows.Count < 1 Then
-            hjkTable = Nothing
+        If codeTable.Rows.Count < 1 Then
+            codeTable = Nothing
             Exit Sub
         End If
 
-        recCount = hjkTable.Rows.Count
+        recCount = codeTable.Rows.Count
         tmpRecCount = 0
 
-        For Each cHypy As DataRow In hjkTable.Rows
+        For Each codeRow As DataRow In codeTable.Rows
             System.Windows.Forms.Application.DoEvents()
             tmpRecCount = tmpRecCount + 1
 
             Dim maCode As String
             Dim mbCode As String
             Dim mark As String
-            Dim forDel As String
+            Dim bilClsFlag As String
 
 
             Dim gubun As String
 
-            maCode = Trim(cHypy.Item("maCode") & "")
-            mbCode = Trim(cHypy.Item("stdrdcode") & "")
+            maCode = Trim(codeRow.Item("maCode") & "")
+            mbCode = Trim(codeRow.Item("stdrdcode") & "")
             ' A blank stdrdcode falls back to edpscode.
             If Trim(mbCode) = "" Then
-                mbCode = Trim(cHypy.Item("edpscode") & "")
+                mbCode = Trim(codeRow.Item("edpscode") & "")
             End If
 
 
-            forDel = Trim(cHypy.Item("bilClsFlag") & "")
+            bilClsFlag = Trim(codeRow.Item("bilClsFlag") & "")
 
             hysRec.Initialize()
 
             ' The converted code, not the source maCode, is the key used for fyaksuga and every
             ' target table.
             hysRec.Code = friposCodeSeek(maCode)
-            hysRec.Yakgu = friposHYakguSeek(Trim(cHypy.Item("codeflag") & ""))
-            hysRec.hmCode = hmCodeSeek(forDel, Trim(cHypy.Item("actCode") & ""))
+            hysRec.Yakgu = friposHYakguSeek(Trim(codeRow.Item("codeflag") & ""))
+            hysRec.hmCode = hmCodeSeek(bilClsFlag, Trim(codeRow.Item("actCode") & ""))
 
             ' Codes with no hmCode are skipped entirely, with no hys, hjk or hyj rows. The
             ' progress bar is not advanced for them.
@@ -259,16 +259,16 @@ Partial Public Class frmOtherType2
             hysRec.Etc5 = ""
             ' The stop date is copied as text from endDate. A null endDate becomes an empty
             ' string.
-            hysRec.Jungji = Trim(cHypy.Item("endDate") & "")
+            hysRec.Jungji = Trim(codeRow.Item("endDate") & "")
 
             hysTableInsert(hysRec)
 
-            motherForm.lblInfoSub.Text = "약수가 변환 => 약수가코드:" & hysRec.Code & " 약수가명칭:" & Trim(cHypy.Item("makorname") & "")
+            motherForm.lblInfoSub.Text = "약수가 변환 => 약수가코드:" & hysRec.Code & " 약수가명칭:" & Trim(codeRow.Item("makorname") & "")
 
             ' Clears the temporary rows of the previous code so tempAdd starts from an empty set
             ' for this code.
             Call tmpTableDelete()
-            Call tempAdd(orCon, hysRec.Code, Trim(cHypy.Item("maCode") & ""), "bas515t")
+            Call tempAdd(orCon, hysRec.Code, Trim(codeRow.Item("maCode") & ""), "bas515t")
 
             '-------금액--------------------------------------
             Dim sQuery As String
@@ -289,18 +289,18 @@ Partial Public Class frmOtherType2
 
                 hjkRec.Initialize()
                 hjkRec.Code = Trim(hysRec.Code)
-                hjkRec.Ymd = Trim(cHypy.Item("startDate") & "")
-                mark = Trim(cHypy.Item("priceflag") & "")
+                hjkRec.Ymd = Trim(codeRow.Item("startDate") & "")
+                mark = Trim(codeRow.Item("priceflag") & "")
                 hjkRec.yCode = mbCode
 
-                hjkRec.korMyung = GetStr(Trim(cHypy.Item("makorname") & ""), 0)
+                hjkRec.korMyung = GetStr(Trim(codeRow.Item("makorname") & ""), 0)
                 hjkRec.engMyung = Trim(hjkRec.korMyung)
                 hjkRec.boGu = "0"
                 hjkRec.jbGu = "0"
                 hjkRec.sjGu = "0"
-                hjkRec.boGasan = Trim(cHypy.Item("codetype2") & "")
-                hjkRec.jbGasan = Trim(cHypy.Item("codetype2") & "")
-                hjkRec.sjGasan = Trim(cHypy.Item("codetype2") & "")
+                hjkRec.boGasan = Trim(codeRow.Item("codetype2") & "")
+                hjkRec.jbGasan = Trim(codeRow.Item("codetype2") & "")
+                hjkRec.sjGasan = Trim(codeRow.Item("codetype2") & "")
 
                 ' A blank codetype2 defaults all three gasan values to "1".
                 If Trim(hjkRec.boGasan) = "" Then
@@ -355,64 +355,64 @@ Partial Public Class frmOtherType2
 
             Else
 
-                Dim minusDate As String
+                Dim priceYmd As String
 
-                Dim Boss As String
-                Dim Jbss As String
-                Dim SrayN As String
-                Dim tBoss As String
-                Dim tJbss As String
-                Dim tSrayN As String
-
-
-                Boss = 0
-                Jbss = 0
-                SrayN = 0
+                Dim lastBoDanga As String
+                Dim lastJbDanga As String
+                Dim lastIlDanga As String
+                Dim boDanga As String
+                Dim jbDanga As String
+                Dim ilDanga As String
 
 
-                For Each sHuanja As DataRow In sTable.Rows
+                lastBoDanga = 0
+                lastJbDanga = 0
+                lastIlDanga = 0
 
-                    minusDate = Trim(sHuanja.Item("fy_ymd") & "")
-                    tBoss = sHuanja.Item("fy_bodanga")
-                    tSrayN = sHuanja.Item("fy_ildanga")
-                    tJbss = sHuanja.Item("fy_jbdanga")
+
+                For Each priceRow As DataRow In sTable.Rows
+
+                    priceYmd = Trim(priceRow.Item("fy_ymd") & "")
+                    boDanga = priceRow.Item("fy_bodanga")
+                    ilDanga = priceRow.Item("fy_ildanga")
+                    jbDanga = priceRow.Item("fy_jbdanga")
 
                     ' A zero price in a row reuses the last non-zero price from an earlier row of
                     ' the same code. For example, bodanga 1200 then 0 gives the second row 1200.
-                    If Val(tBoss) = 0 And Val(Boss) <> 0 Then tBoss = Boss
-                    If Val(tJbss) = 0 And Val(Jbss) <> 0 Then tJbss = Jbss
-                    If Val(tSrayN) = 0 And Val(SrayN) <> 0 Then tSrayN = SrayN
+                    If Val(boDanga) = 0 And Val(lastBoDanga) <> 0 Then boDanga = lastBoDanga
+                    If Val(jbDanga) = 0 And Val(lastJbDanga) <> 0 Then jbDanga = lastJbDanga
+                    If Val(ilDanga) = 0 And Val(lastIlDanga) <> 0 Then ilDanga = lastIlDanga
 
                     ' Zero insurance and daily prices fall back to the base price, so a row
                     ' holding only bodanga 900 stores 900 in all three columns.
-                    If Trim(tJbss) = 0 Then tJbss = tBoss
-                    If Trim(tSrayN) = 0 Then tSrayN = tBoss
+                    If Trim(jbDanga) = 0 Then jbDanga = boDanga
+                    If Trim(ilDanga) = 0 Then ilDanga = boDanga
                     ' For a Yakgu of "1", all three prices always equal the base price, whatever
                     ' the source row holds.
                     If Trim(hysRec.Yakgu) = "1" Then
-                        tJbss = tBoss
-                        tSrayN = tBoss
+                        jbDanga = boDanga
+                        ilDanga = boDanga
                     End If
 
                     ' Carries this row's final prices forward for the next row's zero check.
-                    Boss = tBoss
-                    Jbss = tJbss
-                    SrayN = tSrayN
+                    lastBoDanga = boDanga
+                    lastJbDanga = jbDanga
+                    lastIlDanga = ilDanga
 
                     hjkRec.Initialize()
                     hjkRec.Code = Trim(hysRec.Code)
-                    hjkRec.Ymd = Trim(minusDate)
+                    hjkRec.Ymd = Trim(priceYmd)
 
                     hjkRec.yCode = mbCode
 
-                    hjkRec.korMyung = GetStr(Trim(cHypy.Item("makorname") & ""), 0)
+                    hjkRec.korMyung = GetStr(Trim(codeRow.Item("makorname") & ""), 0)
                     hjkRec.engMyung = Trim(hjkRec.korMyung)
                     hjkRec.boGu = "0"
                     hjkRec.jbGu = "0"
                     hjkRec.sjGu = "0"
-                    hjkRec.boGasan = Trim(cHypy.Item("codetype2") & "")
-                    hjkRec.jbGasan = Trim(cHypy.Item("codetype2") & "")
-                    hjkRec.sjGasan = Trim(cHypy.Item("codetype2") & "")
+                    hjkRec.boGasan = Trim(codeRow.Item("codetype2") & "")
+                    hjkRec.jbGasan = Trim(codeRow.Item("codetype2") & "")
+                    hjkRec.sjGasan = Trim(codeRow.Item("codetype2") & "")
 
                     If Trim(hjkRec.boGasan) = "" Then
                         hjkRec.boGasan = "1"
@@ -420,7 +420,7 @@ Partial Public Class frmOtherType2
                         hjkRec.sjGasan = "1"
                     End If
 
-                    mark = Trim(cHypy.Item("priceflag") & "")
+                    mark = Trim(codeRow.Item("priceflag") & "")
 
                     Select Case mark
                         Case "2", "8"
@@ -440,13 +440,13 @@ Partial Public Class frmOtherType2
                     hjkRec.XrayCheck = ""
                     hjkRec.MaCheck = ""
                     hjkRec.yCodeCheck = ""
-                    hjkRec.BoDanga = tBoss
+                    hjkRec.BoDanga = boDanga
                     hjkRec.BoKDanga = 0
                     hjkRec.BoSDanga = 0
-                    hjkRec.jbDanga = tJbss
+                    hjkRec.jbDanga = jbDanga
                     hjkRec.JbKDanga = 0
                     hjkRec.JbSDanga = 0
-                    hjkRec.IlDanga = tSrayN
+                    hjkRec.IlDanga = ilDanga
                     hjkRec.NoinCheck = ""
 
                     hjkRec.Extend = ""
@@ -480,7 +480,7 @@ Partial Public Class frmOtherType2
 
         Next
 
-        hjkTable = Nothing
+        codeTable = Nothing
 
         MsgBox("한방약수가코드 변환이 완료되었습니다.!!!", MsgBoxStyle.Information, "예 제 회 사 (주)")
 
