@@ -26,10 +26,10 @@ Partial Module modOtherConversion
         jsql = jsql & " VALUES ( "
 
         jsql = jsql & " " & jyR.Auto & ", " & jyR.jrAuto & ", '" & jyR.Saup & "', '" & jyR.Weibgu & "', '" & jyR.Chart & "', '" & jyR.Yuhyung & "', '" & jyR.Jinchal & "', '" & jyR.Dd & "', '" & jyR.Ymd & "', "
-        jsql = jsql & " " & jyR.Dup & ", " & jyR.mcAuto & ", '" & jyR.ysCode & "', '" & jyR.Basis & "', '" & jyR.seCode & "', '" & jyR.Myung & "', '" & jyR.Gu & "', '" & jyR.Wecode & "', '" & jyR.hCode & "', '" & jyR.mCode & "', " & jyR.Danga & ", "
-        jsql = jsql & " " & jyR.Jumsu & ", " & jyR.Ilto & ", " & jyR.Haesu & ", " & jyR.Chongto & ", " & jyR.Htoyak & ", '" & jyR.Yongbup & "', '" & jyR.Chim & "', '" & jyR.Hyul1 & "', '" & jyR.Hyul2 & "', '" & jyR.Hyul3 & "', '" & jyR.Simya & "', '" & jyR.Extendcode & "', " & jyR.Gyobu & ", "
+        jsql = jsql & " " & jyR.Dup & ", " & jyR.mcAuto & ", '" & jyR.ysCode & "', '" & jyR.Basis & "', '" & jyR.seCode & "', '" & modCommon.SqlStr(jyR.Myung, 0) & "', '" & jyR.Gu & "', '" & jyR.Wecode & "', '" & jyR.hCode & "', '" & jyR.mCode & "', " & jyR.Danga & ", "
+        jsql = jsql & " " & jyR.Jumsu & ", " & jyR.Ilto & ", " & jyR.Haesu & ", " & jyR.Chongto & ", " & jyR.Htoyak & ", '" & modCommon.SqlStr(jyR.Yongbup, 0) & "', '" & jyR.Chim & "', '" & jyR.Hyul1 & "', '" & jyR.Hyul2 & "', '" & jyR.Hyul3 & "', '" & jyR.Simya & "', '" & jyR.Extendcode & "', " & jyR.Gyobu & ", "
         jsql = jsql & " " & jyR.Kumak & ", '" & jyR.Gumsaymd & "', '" & jyR.Changeymd & "', '" & jyR.gsChk & "', '" & jyR.Username & "', '" & jyR.Giwang & "', '" & jyR.dpGubun & "', '" & jyR.dpCode & "', "
-        jsql = jsql & " '" & jyR.SutakKiho & "', '" & jyR.Send & "', '" & jyR.bCode & "', '" & jyR.jCode & "', '" & jyR.Chamgo & "', '" & jyR.Bs & "', " & jyR.rIlto & ", " & jyR.mIlto & ", " & jyR.lIlto & ", "
+        jsql = jsql & " '" & jyR.SutakKiho & "', '" & jyR.Send & "', '" & jyR.bCode & "', '" & jyR.jCode & "', '" & modCommon.SqlStr(jyR.Chamgo, 0) & "', '" & jyR.Bs & "', " & jyR.rIlto & ", " & jyR.mIlto & ", " & jyR.lIlto & ", "
         jsql = jsql & " " & jyR.dIlto & ", " & jyR.bIlto & ", '" & jyR.ybChasu & "', '" & jyR.mcCode & "', '" & jyR.Etc2 & "', '" & jyR.Etc3 & "', '" & jyR.Etc4 & "', '" & jyR.Etc5 & "', '0', '" & jyR.OrderDay & "', "
         jsql = jsql & " " & jyR.OrderChongto & ", '" & jyR.TewonYak & "', '', '', '', '', 0, 0, 0, '', '', '', '', '', '', '', '', '', '', '', '', '', '', '', '" & jyR.docDate & "', '" & jyR.dcDate & "', '" & jyR.puDate & "', "
         jsql = jsql & " '" & jyR.actDate & "', '" & jyR.docUser & "', '" & jyR.upUser & "', '" & jyR.dcUser & "', '" & jyR.puUser & "', '" & jyR.actUser & "', NULL, NULL, NULL, NULL, NULL, NULL, "

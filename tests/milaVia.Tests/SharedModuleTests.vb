@@ -46,6 +46,20 @@ Public Class SharedModuleTests
         Assert.Equal("", doctorKwamokSeek("01", "20191231"))
     End Sub
 
+    ' An order's name, usage and remark are free text, and may hold a quote or a backslash.
+    <Theory>
+    <InlineData("hjinryo", "jy209901")>
+    Public Sub Order_inserts_keep_quotes_in_the_name_usage_and_remark(area As String, table As String)
+        TableExist(myCon, area, WSREC.DBDir, table, True)
+        Dim jyR As New pelnodexCalculateStructure.clsCalculateStructure.jyRecord
+        jyR.Initialize()
+        jyR.Saup = "01" : jyR.Weibgu = "2" : jyR.Chart = "00000001" : jyR.Yuhyung = "04" : jyR.Jinchal = "01" : jyR.Ymd = "20240105" : jyR.Dup = 1
+        jyR.Myung = "O'Neil \ 탕" : jyR.Yongbup = "식후 '30분'" : jyR.Chamgo = "Lee's"
+        If area = "hjinryo" Then hjyTableInsert(WSREC.DBDir, table, jyR) Else jyTableInsert(WSREC.DBDir, table, jyR)
+        Dim row = My_SELECT(myCon, "SELECT jy_myung, jy_yongbup, jy_chamgo FROM " & table, WSREC.DBDir).Rows(0)
+        Assert.Equal({"O'Neil \ 탕", "식후 '30분'", "Lee's"}, {CStr(row(0)), CStr(row(1)), CStr(row(2))})
+    End Sub
+
     ' Screen 1's scanned forms: each page goes compressed into emr.emrf<form code> (emrflibtest is this test's).
     <Fact>
     Public Sub emrFormTableInsert_stores_the_compressed_page()
