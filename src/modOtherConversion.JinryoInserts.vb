@@ -224,7 +224,7 @@ Partial Module modOtherConversion
                                 "'" & modCommon.SqlStr(jyR.Myung, 0) & "', '" & jyR.Gu & "', '" & jyR.Wecode & "', '" & jyR.hCode & "', " &
                                 "'" & jyR.mCode & "', " & jyR.Danga & ", "
         sysString = sysString & " " & jyR.Jumsu & ", " & jyR.Ilto & ", " & jyR.Haesu & ", " & jyR.Chongto & ", " & jyR.Htoyak & ", " &
-                                "'" & jyR.Yongbup & "', '" & jyR.Simya & "', '" & jyR.Extendcode & "', " & jyR.Gyobu & ", "
+                                "'" & modCommon.SqlStr(jyR.Yongbup, 0) & "', '" & jyR.Simya & "', '" & jyR.Extendcode & "', " & jyR.Gyobu & ", "
         sysString = sysString & " " & jyR.Kumak & ", '" & jyR.Gumsaymd & "', '" & jyR.Changeymd & "', '" & jyR.gsChk & "', " &
                                 "'" & jyR.Username & "', '" & jyR.Giwang & "', '" & jyR.dpGubun & "', '" & jyR.dpCode & "', "
         sysString = sysString & " '" & jyR.SutakKiho & "', '" & jyR.Send & "', '" & jyR.bCode & "', '" & jyR.jCode & "', '" & modCommon.SqlStr(jyR.Chamgo, 0) & "', " &

@@ -49,6 +49,7 @@ Public Class SharedModuleTests
     ' An order's name, usage and remark are free text, and may hold a quote or a backslash.
     <Theory>
     <InlineData("hjinryo", "jy209901")>
+    <InlineData("jinryo", "jy209902")>
     Public Sub Order_inserts_keep_quotes_in_the_name_usage_and_remark(area As String, table As String)
         TableExist(myCon, area, WSREC.DBDir, table, True)
         Dim jyR As New pelnodexCalculateStructure.clsCalculateStructure.jyRecord
