@@ -52,7 +52,7 @@ Partial Public Class clsConnection
             End If
             If Not IndexExist(R, "emrwjindex") Then
                 SqlString = " ALTER TABLE " & DbName & "." & tbName & " "
-                SqlString += " MODIFY wj_memo TEXT "
+                SqlString += " ADD INDEX emrwjindex ( wj_chart , wj_suname, wj_jumin, wj_birthday, wj_um ) "
                 DB_EXECUTE(myCon, SqlString, DbName)
             End If
             If Not FieldTypeExist(R, "wj_bunji", "VARCHAR(255)") Then

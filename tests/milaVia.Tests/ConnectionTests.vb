@@ -161,6 +161,14 @@ Public Class ConnectionTests
     End Sub
 
     <Fact>
+    Public Sub Second_call_adds_the_emrwjindex_of_an_older_wj()
+        My_EXECUTE(myCon, "DROP TABLE IF EXISTS wj", ConnectionDb.Db)
+        My_EXECUTE(myCon, "CREATE TABLE wj (wj_auto BIGINT NOT NULL AUTO_INCREMENT, wj_chart VARCHAR(8) NOT NULL, wj_suname VARCHAR(50) DEFAULT '', wj_jumin VARCHAR(13) DEFAULT '', wj_bunji VARCHAR(50) DEFAULT '', wj_um CHAR(1) DEFAULT '', wj_memo TEXT, wj_birthday VARCHAR(8) DEFAULT '', PRIMARY KEY (wj_auto))", ConnectionDb.Db)
+        db.Create("", "wj")
+        Assert.Equal(5, My_SELECT(myCon, "SHOW INDEX FROM wj WHERE Key_name = 'emrwjindex'", ConnectionDb.Db).Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub Second_call_moves_the_notes_of_mc_chamgo_into_mc_bigo_of_hmc()
         My_EXECUTE(myCon, "DROP TABLE IF EXISTS hmc", ConnectionDb.Db)
         My_EXECUTE(myCon, "CREATE TABLE hmc (mc_code VARCHAR(8) NOT NULL, mc_jinchal VARCHAR(2) DEFAULT '', mc_myung VARCHAR(60) DEFAULT '', mc_etc1 VARCHAR(255) DEFAULT '', mc_etc2 VARCHAR(255) DEFAULT '', mc_etc3 VARCHAR(255) DEFAULT '', mc_chamgo VARCHAR(255) DEFAULT '', PRIMARY KEY (mc_code))", ConnectionDb.Db)
