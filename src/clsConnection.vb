@@ -97,13 +97,11 @@ Partial Public Class clsConnection
                     UserDir = DoGetHostAddresses(UserDir)
                 End If
 
-                mido = "DRIVER={MySQL ODBC 3.51 Driver};"
-                mido = mido & "SERVER=" & UserDir & ";"
+                mido = "SERVER=" & UserDir & ";"
                 mido = mido & "PORT=" & Port & ";" ' 3306은 디폴트 포트임.
                 mido = mido & "UID=" & dbID & ";"
                 mido = mido & "PWD=" & dbPass & ";"
                 mido = mido & "DATABASE=" & LCase(DbDir) & ";"
-                mido = mido & "OPTION=16427"
 
                 Con.ConnectionString = mido
                 Con.Open()

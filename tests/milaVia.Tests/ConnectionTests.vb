@@ -200,6 +200,18 @@ Public Class ConnectionTests
         Assert.True(db.Columns("civilasslist").ContainsKey("cal_form"))
     End Sub
 
+    ' Connection with connector 3 opens the class's own connection on the given database.
+    <Fact>
+    Public Sub Connection_with_connector_3_opens_the_database()
+        Dim cls As Object = CreateObject("clsConnection_NET.clsConnection")
+        Try
+            Assert.True(cls.Connection("3", "127.0.0.1", ConnectionDb.Db, tappPath:=AppDir))
+            Assert.Equal(ConnectionDb.Db, CStr(cls.Con.Database))
+        Finally
+            If cls.Con IsNot Nothing Then cls.Con.Close()
+        End Try
+    End Sub
+
     ' The screens write doctor_skwamok "00"; a fresh doctor table must keep both characters.
     <Fact>
     Public Sub Fresh_doctor_table_keeps_a_two_character_doctor_skwamok()
