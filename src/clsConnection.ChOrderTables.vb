@@ -25,9 +25,9 @@ Partial Public Class clsConnection
             Query = Query & " ibwhakin_ymd VARCHAR(8) DEFAULT '', "
             Query = Query & " ibwhakin_saupkiho VARCHAR(2) DEFAULT '', "
             Query = Query & " ibwhakin_suname VARCHAR(50) DEFAULT '', "
-            ' The create leaves sujumin at 13 characters and adds no enctype column. A table made
-            ' here is therefore altered by the Else branch the next time this runs.
-            Query = Query & " ibwhakin_sujumin VARCHAR(13) DEFAULT '', "
+            ' New tables get enctype below, so the Else branch, which runs only when enctype is
+            ' absent, never reaches them: sujumin is made 48 wide here, as it sets.
+            Query = Query & " ibwhakin_sujumin VARCHAR(48) DEFAULT '', "
             Query = Query & " ibwhakin_sutel VARCHAR(15) DEFAULT '', "
             Query = Query & " ibwhakin_supost VARCHAR(6) DEFAULT '', "
             Query = Query & " ibwhakin_subunji VARCHAR(100) DEFAULT '', "
@@ -55,6 +55,7 @@ Partial Public Class clsConnection
             Query = Query & " ibwhakin_skcode8 VARCHAR(10) DEFAULT '', "
             Query = Query & " ibwhakin_skcode9 VARCHAR(10) DEFAULT '', "
             Query = Query & " ibwhakin_skcode10 VARCHAR(10) DEFAULT '', "
+            Query = Query & " ibwhakin_enctype VARCHAR(1) DEFAULT 'Y', "
             Query = Query & " PRIMARY KEY ( ibwhakin_num ), "
             Query = Query & " INDEX name ( ibwhakin_num, ibwhakin_chartnum )) "
             ' Table options must follow the closing parenthesis of the column list, so this is

@@ -186,8 +186,10 @@ Public Class ConnectionTests
     <InlineData("gnrojindan", "gnro_num", "gnro_sujumin")>
     <InlineData("urclient", "ur_num", "ur_hostjumin")>
     <InlineData("ilsuorder", "num", "sujumin")>
+    <InlineData("ibwhakin", "ibwhakin_num", "ibwhakin_sujumin")>
     Public Sub New_table_keeps_an_encrypted_resident_number_whole(table As String, key As String, column As String)
         db.Create("", table)
+        Assert.True(db.Columns(table).Keys.Any(Function(c) c.ToLower().EndsWith("enctype")), table & " has no enctype column")
         My_EXECUTE(myCon, "INSERT INTO " & table & " (" & key & ", " & column & ") VALUES ('1', HEX(AES_ENCRYPT('8001011234567', 'k')))", ConnectionDb.Db)
         Assert.Equal("8001011234567", CStr(My_SELECT(myCon, "SELECT IFNULL(CAST(AES_DECRYPT(UNHEX(" & column & "), 'k') AS CHAR), '') FROM " & table & " WHERE " & key & " = '1'", ConnectionDb.Db).Rows(0)(0)))
     End Sub
