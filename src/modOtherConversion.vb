@@ -385,7 +385,7 @@ Partial Module modOtherConversion
 
         Dim MyDt As DataTable = Nothing
         Dim strSQL As String = ""
-        strSQL = " SELECT IFNULL(MAX(wj_chart), 0) AS maxchart FROM wj "
+        strSQL = " SELECT MAX(wj_chart) AS maxchart FROM wj "
         ' A limit applies only when it parses to a number above 0, so "0", "" or text gives the
         ' overall maximum.
         If Val(limitChart) > 0 Then

@@ -116,6 +116,16 @@ Public Class SharedModuleTests
         Assert.Equal("", helper.Invoke(Nothing, {Nothing}))
     End Sub
 
+    ' New chart numbers start at the limit, or follow the highest chart at or above it.
+    <Fact>
+    Public Sub maxChartSeek_starts_at_the_limit_then_follows_the_highest_chart()
+        TableExist(myCon, "", WSREC.DBDir, "wj", True)
+        My_EXECUTE(myCon, "INSERT INTO wj (wj_chart) VALUES ('00000005')", WSREC.DBDir)
+        Assert.Equal("00002000", maxChartSeek("00002000"))
+        My_EXECUTE(myCon, "INSERT INTO wj (wj_chart) VALUES ('00002003')", WSREC.DBDir)
+        Assert.Equal("00002004", maxChartSeek("00002000"))
+    End Sub
+
     ' The conversion loops walk month by month; each month ends on Ym & NalsuGaesan2(year, month).
     <Fact>
     Public Sub Month_ends_across_a_year_end()
