@@ -506,8 +506,8 @@ Partial Public Class clsConnection
 
     End Sub
     ''' <summary>
-    ''' General diagnosis certificate table. Unlike the other tables, a fresh one is created without
-    ''' an enctype column.
+    ''' General diagnosis certificate table. A fresh one is created with its enctype column and a
+    ''' 48-wide hilban_sujumin, as the upgrade below leaves an older one.
     ''' </summary>
     Private Sub HJindanCreate(myCon As MySqlConnection, DbName As String, tbName As String)
         Dim strCmd As String = ""
@@ -522,8 +522,7 @@ Partial Public Class clsConnection
             strCmd += " hilban_ymd VARCHAR(8) DEFAULT '', "
             strCmd += " hilban_saupkiho VARCHAR(2) DEFAULT '', "
             strCmd += " hilban_suname VARCHAR(50) DEFAULT '', "
-            ' Created at 13 characters. The upgrade below widens it to 48.
-            strCmd += " hilban_sujumin VARCHAR(13) DEFAULT '', "
+            strCmd += " hilban_sujumin VARCHAR(48) DEFAULT '', "
             strCmd += " hilban_sutel VARCHAR(15) DEFAULT '', "
             strCmd += " hilban_supost VARCHAR(6) DEFAULT '', "
             strCmd += " hilban_subunji VARCHAR(100) DEFAULT '', "
@@ -539,6 +538,7 @@ Partial Public Class clsConnection
             strCmd += " hilban_gumsa3 VARCHAR(1) DEFAULT '', "
             strCmd += " hilban_username VARCHAR(20) DEFAULT '', "
             strCmd += " hilban_yuhyung VARCHAR(2) DEFAULT '', "
+            strCmd += " hilban_enctype VARCHAR(1) DEFAULT 'Y', "
             strCmd += " PRIMARY KEY ( hilban_num ), "
             strCmd += " INDEX name ( hilban_num, hilban_chartnum )) "
             If WSREC.DBEtc = "4" Then
@@ -547,9 +547,8 @@ Partial Public Class clsConnection
 
             DB_EXECUTE(myCon, strCmd, DbName)
         Else
-            ' A table created above has no hilban_enctype, so the first later call on it takes
-            ' this branch. That adds hilban_enctype and widens hilban_sujumin from 13 to 48
-            ' characters, NOT NULL.
+            ' Only an older table without hilban_enctype takes this branch. That adds
+            ' hilban_enctype and widens hilban_sujumin from 13 to 48 characters, NOT NULL.
             If FieldExist(rDt, "hilban_enctype") = False Then
                 strCmd = " ALTER TABLE " & tbName & " "
                 strCmd += " ADD hilban_enctype VARCHAR(1) DEFAULT 'Y', "
