@@ -21,7 +21,7 @@ Partial Public Class clsConnection
             SQL = SQL & " request_num VARCHAR(10) NOT NULL, "
             SQL = SQL & " request_chartnum VARCHAR(8) DEFAULT '', "
             SQL = SQL & " request_suname VARCHAR(50) DEFAULT '', "
-            SQL = SQL & " request_sujumin VARCHAR(13) DEFAULT '', "
+            SQL = SQL & " request_sujumin VARCHAR(48) DEFAULT '', "
             SQL = SQL & " request_sutel VARCHAR(15) DEFAULT '', "
             SQL = SQL & " request_supost VARCHAR(6) DEFAULT '', "
             SQL = SQL & " request_subunji VARCHAR(100) DEFAULT '', "
@@ -46,6 +46,7 @@ Partial Public Class clsConnection
             SQL = SQL & " request_code9 VARCHAR(10) DEFAULT '', "
             SQL = SQL & " request_code10 VARCHAR(10) DEFAULT '', "
             SQL = SQL & " request_check VARCHAR(1) DEFAULT '', "
+            SQL = SQL & " request_enctype VARCHAR(1) DEFAULT 'Y', "
             SQL = SQL & " PRIMARY KEY(request_num), "
             ' "name" is the index's identifier, not a column. Its leading column is the primary
             ' key column.

@@ -188,6 +188,7 @@ Public Class ConnectionTests
     <InlineData("ilsuorder", "num", "sujumin")>
     <InlineData("ibwhakin", "ibwhakin_num", "ibwhakin_sujumin")>
     <InlineData("hilban", "hilban_num", "hilban_sujumin")>
+    <InlineData("request", "request_num", "request_sujumin")>
     Public Sub New_table_keeps_an_encrypted_resident_number_whole(table As String, key As String, column As String)
         db.Create("", table)
         Assert.True(db.Columns(table).Keys.Any(Function(c) c.ToLower().EndsWith("enctype")), table & " has no enctype column")
