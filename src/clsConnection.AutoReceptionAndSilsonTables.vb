@@ -343,7 +343,7 @@ Partial Public Class clsConnection
             Query += " sanghei_ymd VARCHAR(8) DEFAULT '', "                     '  진료일자 
             Query += " sanghei_saupkiho VARCHAR(2) DEFAULT '', "                '  사업장기호
             Query += " sanghei_suname VARCHAR(50) DEFAULT '', "                 '  수진자명
-            Query += " sanghei_sujumin VARCHAR(13) DEFAULT '', "                '  수진자주민
+            Query += " sanghei_sujumin VARCHAR(48) DEFAULT '', "                '  수진자주민
             Query += " sanghei_sutel VARCHAR(15) DEFAULT '', "                  '  수진자전화
             Query += " sanghei_supost VARCHAR(6) DEFAULT '', "                  '  수진자우편
             Query += " sanghei_subunji VARCHAR(100) DEFAULT '', "               '  수진자주소
@@ -383,9 +383,10 @@ Partial Public Class clsConnection
             Query += " sanghei_version VARCHAR(8) NOT NULL, "
             Query += " sanghei_ibymd VARCHAR(8) NOT NULL, "
             Query += " sanghei_teymd VARCHAR(8) NOT NULL, "
+            ' A table created here has sanghei_enctype and a 48-wide sanghei_sujumin already, so the
+            ' upgrade branch, which adds that column and widens sanghei_sujumin, never reaches it.
+            Query += " sanghei_enctype VARCHAR(1) DEFAULT 'Y', "
             Query += " PRIMARY KEY ( sanghei_num ), "
-            ' A table created here has no sanghei_enctype column. The next call therefore takes
-            ' the upgrade branch, which adds that column and widens sanghei_sujumin.
             Query += " INDEX name ( sanghei_num, sanghei_chartnum, sanghei_ymd, sanghei_saupkiho )) "
 
             If WSREC.DBEtc = "4" Then Query += " ENGINE=Aria, Row_Format=Page, Transactional=0 "

@@ -181,6 +181,7 @@ Public Class ConnectionTests
 
     ' Schema part 2: a new table that already carries its enctype column is never widened by the
     ' upgrade, so its resident-number column must hold the encrypted form (HEX of AES, 32 characters).
+    ' others: its NOT NULL columns without a default (", a, b"), given blanks.
     <Theory>
     <InlineData("engjindan", "Eng_num", "Eng_sujumin")>
     <InlineData("gnrojindan", "gnro_num", "gnro_sujumin")>
@@ -189,10 +190,12 @@ Public Class ConnectionTests
     <InlineData("ibwhakin", "ibwhakin_num", "ibwhakin_sujumin")>
     <InlineData("hilban", "hilban_num", "hilban_sujumin")>
     <InlineData("request", "request_num", "request_sujumin")>
-    Public Sub New_table_keeps_an_encrypted_resident_number_whole(table As String, key As String, column As String)
+    <InlineData("sanghei", "sanghei_num", "sanghei_sujumin", ", sanghei_version, sanghei_ibymd, sanghei_teymd")>
+    Public Sub New_table_keeps_an_encrypted_resident_number_whole(table As String, key As String, column As String, Optional others As String = "")
         db.Create("", table)
         Assert.True(db.Columns(table).Keys.Any(Function(c) c.ToLower().EndsWith("enctype")), table & " has no enctype column")
-        My_EXECUTE(myCon, "INSERT INTO " & table & " (" & key & ", " & column & ") VALUES ('1', HEX(AES_ENCRYPT('8001011234567', 'k')))", ConnectionDb.Db)
+        Dim blanks = String.Concat(Enumerable.Repeat(", ''", others.Count(Function(c) c = ","c)))
+        My_EXECUTE(myCon, "INSERT INTO " & table & " (" & key & ", " & column & others & ") VALUES ('1', HEX(AES_ENCRYPT('8001011234567', 'k'))" & blanks & ")", ConnectionDb.Db)
         Assert.Equal("8001011234567", CStr(My_SELECT(myCon, "SELECT IFNULL(CAST(AES_DECRYPT(UNHEX(" & column & "), 'k') AS CHAR), '') FROM " & table & " WHERE " & key & " = '1'", ConnectionDb.Db).Rows(0)(0)))
     End Sub
 
