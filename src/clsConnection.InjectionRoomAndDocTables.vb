@@ -441,7 +441,7 @@ Partial Public Class clsConnection
             strQuery += " js_supost VARCHAR(6) DEFAULT '', "
             strQuery += " js_sujuso VARCHAR(200) DEFAULT '', "
             strQuery += " js_jangsung VARCHAR(8) DEFAULT '', "
-            strQuery += " js_jangjumin VARCHAR(13) DEFAULT '', "
+            strQuery += " js_jangjumin VARCHAR(48) DEFAULT '', "
             strQuery += " js_so VARCHAR(8) DEFAULT '', "
             strQuery += " js_ja VARCHAR(4) DEFAULT '', "
             strQuery += " js_yongdo VARCHAR(20) DEFAULT '', "
@@ -487,8 +487,8 @@ Partial Public Class clsConnection
                 DB_EXECUTE(myCon, strQuery, DbName)
             End If
 
-            ' This check does not depend on js_enctype. A table created above, with js_jangjumin
-            ' at VARCHAR(13), is widened here on the next run that finds the table present.
+            ' This check does not depend on js_enctype. An older table with js_jangjumin at
+            ' VARCHAR(13) is widened here; one created above is already 48 wide.
             If FieldTypeExist(dt, "js_jangjumin", "VARCHAR(48)") = False Then
                 strQuery = " ALTER TABLE " & tbName & " "
                 strQuery += " MODIFY js_jangjumin VARCHAR(48) NOT NULL "

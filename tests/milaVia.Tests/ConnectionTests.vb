@@ -191,6 +191,7 @@ Public Class ConnectionTests
     <InlineData("hilban", "hilban_num", "hilban_sujumin")>
     <InlineData("request", "request_num", "request_sujumin")>
     <InlineData("sanghei", "sanghei_num", "sanghei_sujumin", ", sanghei_version, sanghei_ibymd, sanghei_teymd")>
+    <InlineData("jangsu", "js_num", "js_jangjumin", ", js_chartnum")>
     Public Sub New_table_keeps_an_encrypted_resident_number_whole(table As String, key As String, column As String, Optional others As String = "")
         db.Create("", table)
         Assert.True(db.Columns(table).Keys.Any(Function(c) c.ToLower().EndsWith("enctype")), table & " has no enctype column")
