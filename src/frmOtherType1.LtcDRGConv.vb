@@ -36,7 +36,7 @@ Partial Public Class frmOtherType1
 
             Dim strNextYm As String
 
-            strNextYm = Format(DateAdd("m", 1, Format(Val(ichR.Startymd), "0000-00-00")), "yyyymmdd")
+            strNextYm = Format(DateAdd("m", 1, Format(Val(ichR.Startymd), "0000-00-00")), "yyyyMMdd")
 
             sSql = " SELECT * FROM patientestimate "
             sSql = sSql & " WHERE 필드1 = '" & Strings.Left(strNextYm, 6) & "' "

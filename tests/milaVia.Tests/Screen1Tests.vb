@@ -197,6 +197,38 @@ Public Class Screen1Tests
         Assert.Equal({"20190325 20190326 12345678 김철수", "20190501 20190502 12345678 김철수"}, Lines("SELECT ldl_startymd, ldl_ymd, ldl_yoyangkiho, ldl_suname FROM ltcdrglist ORDER BY ldl_startymd"))
     End Sub
 
+    ' Patient 1901 (김철수) with the long-term-care stay of adm number 11 and the given rating rows,
+    ' copied and converted up to 입퇴원변환 (cmdConv5).
+    Private Sub LongTermStay(admitted As String, discharged As String, ParamArray ratings As String())
+        Export("patient", Fields(28, 1, "1901", 2, "김철수", 5, "800101-1234567", 11, "1", 15, "4"))
+        Export("patient1", Fields(24, 1, "1901"))
+        Export("adm", Fields(40, 1, "11", 2, "1901", 5, "23", 6, admitted, 7, "09:30:00", 9, discharged, 10, "11:00:00", 16, "1", 19, "4"))
+        Export("patientestimate", ratings)
+        Export("jsi2019", Fields(45, 1, "1", 2, "11", 3, "1901", 4, admitted))
+        Open()
+        CopyOnly(screen.chkCopy3, screen.chkCopy5, screen.chkCopy9)
+        Click(screen.cmdCopy)
+        Click(screen.cmdConv3)
+        TreatmentRange(#2019-01-01#, #2019-12-31#)
+        screen.optIb.Checked = True
+        Click(screen.cmdJinryoCopy)
+        Tab(0)
+        screen.optLongterm.Checked = True
+    End Sub
+
+    ' A rating of stay 11 for month ym, made on ymd.
+    Private Shared Function Rating(ym As String, ymd As String) As String
+        Return Fields(8, 1, ym, 2, "1901", 3, "11", 4, ymd, 5, "12345678" & New String("1"c, 257), 6, "2")
+    End Function
+
+    ' The admission month has no rating: it takes the one of the month after.
+    <Fact>
+    Public Sub A_first_month_without_a_rating_takes_the_next_months()
+        LongTermStay("2019-03-25", "2019-04-10", Rating("201904", "2019-04-02"))
+        Assert.Equal({"입퇴원변환이 완료되었습니다.!!!"}, Click(screen.cmdConv5))
+        Assert.Equal({"20190325 20190402", "20190401 20190402"}, Lines("SELECT ldl_startymd, ldl_ymd FROM ltcdrglist ORDER BY ldl_startymd"))
+    End Sub
+
     ' 약수가: drugs from sugacode, then fees from examcode (sugaConv), with their dated prices.
     <Fact>
     Public Sub Drug_and_fee_conversion_writes_codes_prices_and_labs()
