@@ -416,30 +416,46 @@ Partial Public Class frmOtherType1
         strTmp = strTmp & " ldl_etc6, ldl_etc7, ldl_etc8, ldl_etc9, ldl_etc10, ldl_dc, ldl_dcdate, ldl_dcuser, ldl_insign, ldl_upsign, ldl_dcsign, ldl_incert, ldl_upcert, ldl_dccert, ldl_etc11, "
         strTmp = strTmp & " ldl_etc12, ldl_etc13, ldl_etc14, ldl_etc15, ldl_enctype )"
 
+        ' The text values go in as parameters: Param adds one to the command and returns its name.
+        Dim cmd As New MySqlCommand("", myCon) With {.CommandTimeout = 600}
+        Dim Param = Function(value As Object) As String
+                        Dim name As String = "@p" & cmd.Parameters.Count
+                        cmd.Parameters.AddWithValue(name, value & "")
+                        Return name
+                    End Function
+
         strTmp = strTmp & " VALUES ( "
-        strTmp = strTmp & " " & uLDLRec.Auto & ", '" & uLDLRec.Ymd & "', '" & uLDLRec.Saup & "', '" & uLDLRec.Chart & "', '" & uLDLRec.Yuhyung & "', '" & uLDLRec.Ibymd & "', '" & uLDLRec.Startymd & "', "
-        strTmp = strTmp & " '" & uLDLRec.YoyangKiho & "', '" & uLDLRec.Suname & "', '" & uLDLRec.Sex & "', '" & uLDLRec.Nai & "', " & Encryptsql(uLDLRec.Jumin) & ", '" & uLDLRec.Byungsil & "', "
-        strTmp = strTmp & " '" & uLDLRec.Gubun & "', '" & uLDLRec.Stay & "', '" & uLDLRec.Career & "', " & uLDLRec.BPHigh & ", " & uLDLRec.BPLow & ", " & uLDLRec.B1 & ", '" & uLDLRec.B2 & "', '" & uLDLRec.C1 & "', '" & uLDLRec.C2 & "', "
-        strTmp = strTmp & " '" & uLDLRec.C3 & "', '" & uLDLRec.C4 & "', '" & uLDLRec.C5(1) & "', '" & uLDLRec.C5(2) & "', '" & uLDLRec.C5(3) & "', '" & uLDLRec.C5(4) & "', '" & uLDLRec.C5(5) & "', '" & uLDLRec.C5(6) & "', '" & uLDLRec.C5(7) & "', "
-        strTmp = strTmp & " '" & uLDLRec.C5(8) & "', '" & uLDLRec.C5(9) & "', '" & uLDLRec.C5(10) & "', '" & uLDLRec.C5(11) & "', '" & uLDLRec.C5(12) & "', '" & uLDLRec.C5(13) & "', '" & uLDLRec.C5(14) & "', '" & uLDLRec.C6_a & "', " & uLDLRec.C6_b1 & ", "
-        strTmp = strTmp & " '" & uLDLRec.C6_b2 & "', " & uLDLRec.D(1) & ", " & uLDLRec.D(2) & ", " & uLDLRec.D(3) & ", " & uLDLRec.D(4) & ", " & uLDLRec.D(5) & ", " & uLDLRec.D(6) & ", " & uLDLRec.D(7) & ", " & uLDLRec.D(8) & ", " & uLDLRec.D(9) & ", "
+        strTmp = strTmp & " " & uLDLRec.Auto & ", " & Param(uLDLRec.Ymd) & ", " & Param(uLDLRec.Saup) & ", " & Param(uLDLRec.Chart) & ", " & Param(uLDLRec.Yuhyung) & ", " & Param(uLDLRec.Ibymd) & ", " & Param(uLDLRec.Startymd) & ", "
+        strTmp = strTmp & " " & Param(uLDLRec.YoyangKiho) & ", " & Param(uLDLRec.Suname) & ", " & Param(uLDLRec.Sex) & ", " & Param(uLDLRec.Nai) & ", " & Encryptsql(uLDLRec.Jumin) & ", " & Param(uLDLRec.Byungsil) & ", "
+        strTmp = strTmp & " " & Param(uLDLRec.Gubun) & ", " & Param(uLDLRec.Stay) & ", " & Param(uLDLRec.Career) & ", " & uLDLRec.BPHigh & ", " & uLDLRec.BPLow & ", " & uLDLRec.B1 & ", " & Param(uLDLRec.B2) & ", " & Param(uLDLRec.C1) & ", " & Param(uLDLRec.C2) & ", "
+        strTmp = strTmp & " " & Param(uLDLRec.C3) & ", " & Param(uLDLRec.C4) & ", " & Param(uLDLRec.C5(1)) & ", " & Param(uLDLRec.C5(2)) & ", " & Param(uLDLRec.C5(3)) & ", " & Param(uLDLRec.C5(4)) & ", " & Param(uLDLRec.C5(5)) & ", " & Param(uLDLRec.C5(6)) & ", " & Param(uLDLRec.C5(7)) & ", "
+        strTmp = strTmp & " " & Param(uLDLRec.C5(8)) & ", " & Param(uLDLRec.C5(9)) & ", " & Param(uLDLRec.C5(10)) & ", " & Param(uLDLRec.C5(11)) & ", " & Param(uLDLRec.C5(12)) & ", " & Param(uLDLRec.C5(13)) & ", " & Param(uLDLRec.C5(14)) & ", " & Param(uLDLRec.C6_a) & ", " & uLDLRec.C6_b1 & ", "
+        strTmp = strTmp & " " & Param(uLDLRec.C6_b2) & ", " & uLDLRec.D(1) & ", " & uLDLRec.D(2) & ", " & uLDLRec.D(3) & ", " & uLDLRec.D(4) & ", " & uLDLRec.D(5) & ", " & uLDLRec.D(6) & ", " & uLDLRec.D(7) & ", " & uLDLRec.D(8) & ", " & uLDLRec.D(9) & ", "
         strTmp = strTmp & " " & uLDLRec.D(10) & ", " & uLDLRec.D11 & ", " & uLDLRec.D12_a & ", " & uLDLRec.D12_b & ", " & uLDLRec.D12_c & ", " & uLDLRec.E1 & ", " & uLDLRec.E2 & ", " & uLDLRec.E3(1) & ", " & uLDLRec.E3(2) & ", " & uLDLRec.E3(3) & ", "
-        strTmp = strTmp & " " & uLDLRec.E3(4) & ", " & uLDLRec.E3(5) & ", " & uLDLRec.E3(6) & ", " & uLDLRec.E3(7) & ", " & uLDLRec.E3(8) & ", " & uLDLRec.F1(1) & ", '" & uLDLRec.F1_a1_a & "', " & uLDLRec.F1_a1_b1 & ", " & uLDLRec.F1_a1_b2 & ", "
-        strTmp = strTmp & " '" & uLDLRec.F1_a2_a & "', " & uLDLRec.F1_a2_b1 & ", '" & uLDLRec.F1_a2_b2 & "', " & uLDLRec.F1(2) & ", " & uLDLRec.F1(3) & ", " & uLDLRec.F1(4) & ", " & uLDLRec.F1(5) & ", " & uLDLRec.F1(6) & ", " & uLDLRec.F1(7) & ", "
+        strTmp = strTmp & " " & uLDLRec.E3(4) & ", " & uLDLRec.E3(5) & ", " & uLDLRec.E3(6) & ", " & uLDLRec.E3(7) & ", " & uLDLRec.E3(8) & ", " & uLDLRec.F1(1) & ", " & Param(uLDLRec.F1_a1_a) & ", " & uLDLRec.F1_a1_b1 & ", " & uLDLRec.F1_a1_b2 & ", "
+        strTmp = strTmp & " " & Param(uLDLRec.F1_a2_a) & ", " & uLDLRec.F1_a2_b1 & ", " & Param(uLDLRec.F1_a2_b2) & ", " & uLDLRec.F1(2) & ", " & uLDLRec.F1(3) & ", " & uLDLRec.F1(4) & ", " & uLDLRec.F1(5) & ", " & uLDLRec.F1(6) & ", " & uLDLRec.F1(7) & ", "
         strTmp = strTmp & " " & uLDLRec.F1(8) & ", " & uLDLRec.F1(9) & ", " & uLDLRec.F1(10) & ", " & uLDLRec.F1(11) & ", " & uLDLRec.F1(12) & ", " & uLDLRec.F1(13) & ", " & uLDLRec.F1(14) & ", " & uLDLRec.F1(15) & ", " & uLDLRec.F1(16) & ", "
         strTmp = strTmp & " " & uLDLRec.F1(17) & ", " & uLDLRec.F1(18) & ", " & uLDLRec.F1(19) & ", " & uLDLRec.F1(20) & ", " & uLDLRec.F1(21) & ", " & uLDLRec.F1(22) & ", " & uLDLRec.F1(23) & ", " & uLDLRec.F2(1) & ", " & uLDLRec.F2(2) & ", " & uLDLRec.F2(3) & ", "
         strTmp = strTmp & " " & uLDLRec.F2(4) & ", " & uLDLRec.F2(5) & ", " & uLDLRec.F2(6) & ", " & uLDLRec.F2(7) & ", " & uLDLRec.F2(8) & ", " & uLDLRec.G1(1) & ", " & uLDLRec.G1(2) & ", " & uLDLRec.G1(3) & ", " & uLDLRec.G1(4) & ", " & uLDLRec.G1(5) & ", "
-        strTmp = strTmp & " " & uLDLRec.G2(1) & ", " & uLDLRec.G2(2) & ", " & uLDLRec.G2(3) & ", " & uLDLRec.G3_a & ", " & uLDLRec.G3_b & ", " & uLDLRec.G4 & ", " & uLDLRec.H1 & ", " & uLDLRec.H21_a & ", " & uLDLRec.H21_b1 & ", '" & uLDLRec.H21_b2 & "', "
-        strTmp = strTmp & " " & uLDLRec.H22 & ", " & uLDLRec.H3_a & ", " & uLDLRec.H3_b & ", '" & uLDLRec.H4_a & "', '" & uLDLRec.H4_b & "', " & uLDLRec.I1_a(1) & ", " & uLDLRec.I1_a(2) & ", " & uLDLRec.I1_a(3) & ", " & uLDLRec.I1_a(4) & ", "
-        strTmp = strTmp & " " & uLDLRec.I1_b(1) & ", " & uLDLRec.I1_b(2) & ", " & uLDLRec.I1_b(3) & ", " & uLDLRec.I1_b(4) & ", " & uLDLRec.I2_a & ", '" & uLDLRec.I2_b & "', " & uLDLRec.I3 & ", " & uLDLRec.I4(1) & ", " & uLDLRec.I4(2) & ", " & uLDLRec.I4_b1 & ", "
+        strTmp = strTmp & " " & uLDLRec.G2(1) & ", " & uLDLRec.G2(2) & ", " & uLDLRec.G2(3) & ", " & uLDLRec.G3_a & ", " & uLDLRec.G3_b & ", " & uLDLRec.G4 & ", " & uLDLRec.H1 & ", " & uLDLRec.H21_a & ", " & uLDLRec.H21_b1 & ", " & Param(uLDLRec.H21_b2) & ", "
+        strTmp = strTmp & " " & uLDLRec.H22 & ", " & uLDLRec.H3_a & ", " & uLDLRec.H3_b & ", " & Param(uLDLRec.H4_a) & ", " & Param(uLDLRec.H4_b) & ", " & uLDLRec.I1_a(1) & ", " & uLDLRec.I1_a(2) & ", " & uLDLRec.I1_a(3) & ", " & uLDLRec.I1_a(4) & ", "
+        strTmp = strTmp & " " & uLDLRec.I1_b(1) & ", " & uLDLRec.I1_b(2) & ", " & uLDLRec.I1_b(3) & ", " & uLDLRec.I1_b(4) & ", " & uLDLRec.I2_a & ", " & Param(uLDLRec.I2_b) & ", " & uLDLRec.I3 & ", " & uLDLRec.I4(1) & ", " & uLDLRec.I4(2) & ", " & uLDLRec.I4_b1 & ", "
         strTmp = strTmp & " " & uLDLRec.I4_b2 & ", " & uLDLRec.I4(3) & ", " & uLDLRec.I4(4) & ", " & uLDLRec.I4(5) & ", " & uLDLRec.I5(1) & ", " & uLDLRec.I5(2) & ", " & uLDLRec.I5(3) & ", " & uLDLRec.I5(4) & ", " & uLDLRec.I5_d1 & ", " & uLDLRec.I5_d2 & ", "
         strTmp = strTmp & " " & uLDLRec.I5(5) & ", " & uLDLRec.I5_e1 & ", " & uLDLRec.I5_e2 & ", " & uLDLRec.I5(6) & ", " & uLDLRec.I5(7) & ", " & uLDLRec.J1 & ", " & uLDLRec.K1(1) & ", " & uLDLRec.K1(2) & ", " & uLDLRec.K1(3) & ", " & uLDLRec.K1(4) & ", "
         strTmp = strTmp & " " & uLDLRec.K1(5) & ", " & uLDLRec.K1(6) & ", " & uLDLRec.K1(7) & ", " & uLDLRec.K1(8) & ", " & uLDLRec.K1(9) & ", " & uLDLRec.K1(10) & ", " & uLDLRec.K1(11) & ", " & uLDLRec.K1(12) & ", " & uLDLRec.K2 & ", "
-        strTmp = strTmp & " '" & uLDLRec.Tester & "', '" & uLDLRec.Tester & "', DATE_FORMAT(now(),'%Y%m%d%H%i%s'), '', '', '" & uLDLRec.Etc1 & "', '" & uLDLRec.Etc2 & "', '" & uLDLRec.Etc3 & "', "
-        strTmp = strTmp & " '" & uLDLRec.Etc4 & "', '" & uLDLRec.Etc5 & "', '" & uLDLRec.Etc6 & "', '" & uLDLRec.Etc7 & "', '" & uLDLRec.Etc8 & "', '" & uLDLRec.Etc9 & "', '" & uLDLRec.Etc10 & "', '0', '', '', NULL, NULL, NULL, "
-        strTmp = strTmp & " '" & uLDLRec.inCert & "', '', '', '" & uLDLRec.Etc11 & "', '" & uLDLRec.Etc12 & "', '" & uLDLRec.Etc13 & "', '" & uLDLRec.Etc14 & "', '" & uLDLRec.Etc15 & "', '" & WSREC.Setup237 & "' ) "
+        strTmp = strTmp & " " & Param(uLDLRec.Tester) & ", " & Param(uLDLRec.Tester) & ", DATE_FORMAT(now(),'%Y%m%d%H%i%s'), '', '', " & Param(uLDLRec.Etc1) & ", " & Param(uLDLRec.Etc2) & ", " & Param(uLDLRec.Etc3) & ", "
+        strTmp = strTmp & " " & Param(uLDLRec.Etc4) & ", " & Param(uLDLRec.Etc5) & ", " & Param(uLDLRec.Etc6) & ", " & Param(uLDLRec.Etc7) & ", " & Param(uLDLRec.Etc8) & ", " & Param(uLDLRec.Etc9) & ", " & Param(uLDLRec.Etc10) & ", '0', '', '', NULL, NULL, NULL, "
+        strTmp = strTmp & " " & Param(uLDLRec.inCert) & ", '', '', " & Param(uLDLRec.Etc11) & ", " & Param(uLDLRec.Etc12) & ", " & Param(uLDLRec.Etc13) & ", " & Param(uLDLRec.Etc14) & ", " & Param(uLDLRec.Etc15) & ", " & Param(WSREC.Setup237) & " ) "
 
-        My_EXECUTE(myCon, strTmp, WSREC.DBDir)
+        ' As My_EXECUTE: in the main database, a failure written to the error log.
+        If UCase(myCon.Database) <> UCase(WSREC.DBDir) Then myCon.ChangeDatabase(WSREC.DBDir)
+        cmd.CommandText = strTmp
+        Try
+            cmd.ExecuteNonQuery()
+        Catch ex As Exception
+            ErrLog2(ex.Message & "/ Query => " & strTmp)
+        End Try
+        cmd.Dispose()
         dt = Nothing
     End Sub
 End Class

@@ -229,6 +229,16 @@ Public Class Screen1Tests
         Assert.Equal({"20190325 20190402", "20190401 20190402"}, Lines("SELECT ldl_startymd, ldl_ymd FROM ltcdrglist ORDER BY ldl_startymd"))
     End Sub
 
+    ' A patient and a tester (the rating's last characters) whose names hold an apostrophe.
+    <Fact>
+    Public Sub Names_with_an_apostrophe_are_stored_in_the_rating()
+        LongTermStay("2019-03-05", "2019-03-20", Rating("201903", "2019-03-06"))
+        My_EXECUTE(myCon, "UPDATE patientestimate SET 필드5 = CONCAT(LEFT(필드5, 259), 'O''Hara')", "test")
+        My_EXECUTE(myCon, "UPDATE wj SET wj_suname = 'D''Arcy'", Screen1Db.Main)
+        Assert.Equal({"입퇴원변환이 완료되었습니다.!!!"}, Click(screen.cmdConv5))
+        Assert.Equal({"20190305 D'Arcy O'Hara"}, Lines("SELECT ldl_startymd, ldl_suname, ldl_tester FROM ltcdrglist"))
+    End Sub
+
     ' 약수가: drugs from sugacode, then fees from examcode (sugaConv), with their dated prices.
     <Fact>
     Public Sub Drug_and_fee_conversion_writes_codes_prices_and_labs()
