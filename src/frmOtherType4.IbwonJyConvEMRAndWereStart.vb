@@ -108,6 +108,7 @@ Partial Public Class frmOtherType4
         Dim tUbound As Integer = 0
         Dim repeatYn As Boolean = False
 
+        Maxil = 0
         jyR = Nothing
         ' The array starts with one unused slot 0. Every loop reads from index 1.
         ReDim Preserve jyR(0)
@@ -178,6 +179,12 @@ Partial Public Class frmOtherType4
             ibwonJyConvEMR = False
             Exit Function
         End If
+
+        ' Maxil returns the longest days of a drug line (03, 04), as ibwonJyConv does, before the
+        ' repeat below counts the lines' days down.
+        For i As Integer = 1 To UBound(jyR)
+            If (Trim(jyR(i).hCode) = "03" Or Trim(jyR(i).hCode) = "04") And jyR(i).Chongto > Maxil Then Maxil = jyR(i).Chongto
+        Next
 
         repeatYn = False
         If bjR.teChongto > 0 Then

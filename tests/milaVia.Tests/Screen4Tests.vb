@@ -379,6 +379,8 @@ Public Class Screen4Tests
                       "00004901|20240301|3|00000124|혈액검사|2|*|01|2|1|1||0|",
                       "00004901|20240301|4||지참 혈압약|8|*||1|1|1||0|아침",
                       "00004901|20240302|1|00000123|타이레놀정||*|03|1|3|1|041|0|"}, Jy())
+        ' The day's prescription number with the longest days of its drug lines.
+        Assert.Equal({"00004901|7|2"}, Values(Rows("SELECT kb_chart, kb_gyobu, kb_chongto FROM kb202403", Screen4Source.Jinryo)))
     End Sub
 
     <Fact>
