@@ -303,6 +303,7 @@ Partial Public Class frmOtherType4
         Dim fCodeD As String = ""
         Dim fProgress As String = ""
         Dim fDup As Integer = 0
+        Dim fRow As DataRow = Nothing
 
         SQL = " SELECT * FROM onote  "
         SQL = SQL & " WHERE note_cham = '" & bjR.Cham & "' "
@@ -336,6 +337,7 @@ Partial Public Class frmOtherType4
             Else
                 fProgress = fProgress & Mid(mDate, 7)
             End If
+            fRow = oRow
 
             fRowCnt = fRowCnt + 1
 
@@ -353,6 +355,13 @@ Partial Public Class frmOtherType4
             End If
 skipProg1:
         Next
+
+        ' fRowCnt counts no RTF rows, so with one among the day's rows the last-row check above
+        ' never holds: the text notes still gathered are saved here, under their last row's time.
+        If Trim(fProgress) <> "" Then
+            fDup = fDup + 1
+            Call progConvFromDr(fRow, jrR, fDup, Trim(fRow.Item("note_time") & ""), fProgress, "")
+        End If
 
         dt0 = Nothing
     End Sub

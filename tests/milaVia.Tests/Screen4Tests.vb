@@ -415,6 +415,33 @@ Public Class Screen4Tests
         Assert.Equal({"00004901|20240301|1000|경과 양호"}, Values(Rows("SELECT prog_chart, prog_ymd, prog_time, prog_progress FROM progressnote")))
     End Sub
 
+    ''' <summary>
+    ''' The EMR day's progress notes (time|text|RTF) when notes (time, number, text, RTF) are added
+    ''' to the day's 1000 note 경과 양호.
+    ''' </summary>
+    Private Function ProgressNotes(ParamArray notes()() As String) As String()
+        EmptyJinryo()
+        Screen4Source.Exec("DROP TABLE IF EXISTS progressnote")
+        For Each n As String() In notes
+            Screen4Source.Exec("INSERT INTO brocs.onote VALUES ('4901', '0', '20240301', '20240301', '1', @p0, @p1, @p2, @p3, '김의사')", n)
+        Next
+        Try
+            Dim screen = OpenJinryo()
+            ConvertMasters(screen)
+            screen.chkBrainEMR.Checked = True
+            screen.optIb.Checked = True
+            Click(screen.cmdJinryoConv)
+            Return Values(Rows("SELECT prog_time, prog_progress, prog_rtf FROM progressnote ORDER BY prog_time, prog_dup"))
+        Finally
+            Screen4Source.Exec("DELETE FROM brocs.onote WHERE NOT (note_time = '1000' AND note_cnt = '1')")
+        End Try
+    End Function
+
+    <Fact>
+    Public Sub Progress_notes_keep_the_text_notes_of_a_day_with_an_RTF_note()
+        Assert.Equal({"1000|경과 양호|", "1100||{rtf 수면 양호}"}, ProgressNotes({"1100", "1", "", "{rtf 수면 양호}"}))
+    End Sub
+
     <Fact>
     Public Sub Treatment_converts_only_the_days_in_the_range()
         EmptyJinryo()
