@@ -332,32 +332,34 @@ Partial Public Class frmOtherType4
                 GoTo skipProg1
             End If
 
+            fRowCnt = fRowCnt + 1
+
+            fCodeD = m1 & m2
+
+            ' A new group (type and time) first saves the text gathered for the group before it,
+            ' under that group's last row and time; this row then starts the new group.
+            If Trim(fCodeOld) <> Trim(fCodeD) Then
+                If Trim(fCodeOld) <> "" Then
+                    If Trim(fProgress) <> "" Then
+                        fDup = fDup + 1
+                        Call progConvFromDr(fRow, jrR, fDup, Trim(fRow.Item("note_time") & ""), fProgress, "")
+                    End If
+                    fProgress = ""
+                End If
+                fCodeOld = fCodeD
+            End If
+
             If Trim(fProgress) = "" Then
                 fProgress = Mid(mDate, 7)
             Else
                 fProgress = fProgress & Mid(mDate, 7)
             End If
             fRow = oRow
-
-            fRowCnt = fRowCnt + 1
-
-            fCodeD = m1 & m2
-
-            If Trim(fCodeOld) <> Trim(fCodeD) Or fRowCnt = dt0.Rows.Count Then
-                If Trim(fCodeOld) <> "" Or fRowCnt = dt0.Rows.Count Then
-                    If Trim(fProgress) <> "" Then
-                        fDup = fDup + 1
-                        Call progConvFromDr(oRow, jrR, fDup, m2, fProgress, "")
-                    End If
-                    fProgress = ""
-                End If
-                fCodeOld = fCodeD
-            End If
 skipProg1:
         Next
 
-        ' fRowCnt counts no RTF rows, so with one among the day's rows the last-row check above
-        ' never holds: the text notes still gathered are saved here, under their last row's time.
+        ' The last group's text notes are saved here, under their last row's time, also when an
+        ' RTF row comes after them.
         If Trim(fProgress) <> "" Then
             fDup = fDup + 1
             Call progConvFromDr(fRow, jrR, fDup, Trim(fRow.Item("note_time") & ""), fProgress, "")

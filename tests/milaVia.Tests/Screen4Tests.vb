@@ -438,6 +438,11 @@ Public Class Screen4Tests
     End Function
 
     <Fact>
+    Public Sub Progress_notes_of_one_time_share_a_row_under_that_time()
+        Assert.Equal({"1000|경과 양호식사 양호|", "1100|수면 양호|"}, ProgressNotes({"1000", "2", "000000식사 양호", ""}, {"1100", "1", "000000수면 양호", ""}))
+    End Sub
+
+    <Fact>
     Public Sub Progress_notes_keep_the_text_notes_of_a_day_with_an_RTF_note()
         Assert.Equal({"1000|경과 양호|", "1100||{rtf 수면 양호}"}, ProgressNotes({"1100", "1", "", "{rtf 수면 양호}"}))
     End Sub
