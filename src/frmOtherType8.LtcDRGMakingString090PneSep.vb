@@ -311,9 +311,8 @@ Partial Public Class frmOtherType8
         sepR.Q22 = HMid(naR.평가표내용(1), 11, 1)
         sepR.Q23 = HMid(naR.평가표내용(1), 12, 1)
         sepR.Q24 = HMid(naR.평가표내용(1), 13, 1)
-        sepR.Ymd = HMid(naR.평가표내용(1), 14, 8)
-        sepR.Doctor = HMid(naR.평가표내용(1), 15, 1)
-        sepR.Tester = HMid(naR.평가표내용(1), 16, 20)
+        sepR.Doctor = HMid(naR.평가표내용(1), 14, 1)
+        sepR.Tester = HMid(naR.평가표내용(1), 15, 20)
 
         sepR.inUser = naR.수정자
         sepR.inDate = naR.작성일자

@@ -241,6 +241,34 @@ Public Class Screen8Tests
         End Try
     End Sub
 
+    ' A long-term care stay of 2019-10 with a sep sheet (문서구분 3, before 2019-11-01): the sheet's
+    ' text is the date, five answers, one doctor character and the tester.
+    <Fact>
+    Public Sub A_sep_sheet_keeps_its_date_doctor_and_tester()
+        Dim inserts As String() = {
+            "INSERT INTO tb_입원정보 VALUES (802, 0, '89000002', '1', '0', '2019-10-01', '09:00:00', '', '01', '0', '0', '2019-10-02', '10:00:00', '3병동', '301', '1', '1', '1', '', '01', '3')",
+            "INSERT INTO tb_진료기본 VALUES ('2019', '10', '01', '2019-10-01', '89000002', 7005, '1', '0', '0', '0', '3', '', '01', '01', 'u1', '09:00:00', '802', '', '', 0, '', '', 0, 1, '', 1, 0, '', '')",
+            "INSERT INTO tb_환자평가표기본 VALUES (901, '89000002', 3, '2019-10-01', '2019-10-02', 'u1', '2019-10-01', 'n1', '2019-10-01', '', '', '', 802, '2019-10-01', 0, '', '', '', 'u1')",
+            "INSERT INTO tb_환자평가표내용 VALUES ('89000002', 901, 1, '20191001101012최검사')"}
+        For Each sql As String In inserts
+            Assert.Equal(1, My_EXECUTE(myCon, sql, "Sense"))
+        Next
+        Try
+            screen.optLongterm.Checked = True
+            screen.dtpSymd.Value = New Date(2019, 10, 1)
+            screen.dtpEymd.Value = New Date(2019, 10, 2)
+            Click(screen.cmdConv2, screen.cmdConv3, screen.cmdConv6, screen.cmdConv7)
+            Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(screen.cmdJinryoConv))
+            Assert.Equal({"89000002|20191001|20191001|1|0|1|0|1|2|최검사|n1"},
+                         Rows("SELECT sep_chart, sep_startymd, sep_ymd, sep_q1, sep_q21, sep_q22, sep_q23, sep_q24, sep_doctor, sep_tester, sep_inuser FROM seplist"))
+        Finally
+            For Each sql As String In {"DELETE FROM tb_입원정보 WHERE 입원ID = 802", "DELETE FROM tb_진료기본 WHERE 진료번호 = 7005",
+                                       "DELETE FROM tb_환자평가표기본 WHERE 일련번호 = 901", "DELETE FROM tb_환자평가표내용 WHERE 평가표ID = 901"}
+                My_EXECUTE(myCon, sql, "Sense")
+            Next
+        End Try
+    End Sub
+
     <Fact>
     Public Sub The_nursing_button_writes_only_nursing_records()
         Click(screen.cmdConv2, screen.cmdConv6, screen.cmdConv7)
