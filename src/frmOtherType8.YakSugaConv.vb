@@ -463,7 +463,7 @@ Jump:
 
     ''' <summary>
     ''' Shortens the code from the right, one character per step, until HLen of the result is at
-    ''' most tLen. An empty input skips the loop and is returned unchanged.
+    ''' most tLen. A code that already fits, and an empty input, are returned unchanged.
     ''' </summary>
     Private Function mcCodeMake(ByVal 묶음코드 As String, tLen As Integer) As String
         Dim jLen, i As Integer
@@ -471,7 +471,7 @@ Jump:
 
         varCode = 묶음코드
         jLen = Microsoft.VisualBasic.Len(묶음코드)
-        For i = jLen To 1 Step -1
+        For i = jLen + 1 To 1 Step -1
             varCode = Microsoft.VisualBasic.Left(묶음코드, i - 1)
             If HLen(varCode) <= (tLen) Then
                 Exit For

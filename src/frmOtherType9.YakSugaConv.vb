@@ -397,15 +397,15 @@ Partial Public Class frmOtherType9
         End If
     End Sub
     ''' <summary>
-    ''' This trims from the right until HLen fits tLen. The first pass already drops a character, so
-    ''' "ABCD" comes back as "ABC" even when it would fit. Empty input returns empty.
+    ''' This trims from the right until HLen fits tLen. A code that already fits comes back whole.
+    ''' Empty input returns empty.
     ''' </summary>
     Private Function mcCodeMake(묶음코드 As String, tLen As Integer) As String
         Dim i As Integer, makeCode As String
 
         makeCode = 묶음코드
 
-        For i = Len(묶음코드) To 1 Step -1
+        For i = Len(묶음코드) + 1 To 1 Step -1
             makeCode = Microsoft.VisualBasic.Left(묶음코드, i - 1)
 
             If HLen(makeCode) <= tLen Then Exit For

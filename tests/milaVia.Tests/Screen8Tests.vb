@@ -166,6 +166,18 @@ Public Class Screen8Tests
         Assert.Equal({"한방1|1|H1"}, Rows("SELECT mce_code, mce_dup, mce_yscode FROM hmce"))
     End Sub
 
+    ' A second bundle of the same code takes the code and a counter; a code that fits is kept whole.
+    <Fact>
+    Public Sub A_repeated_bundle_code_keeps_the_code_before_its_counter()
+        Assert.Equal(1, My_EXECUTE(myCon, "INSERT INTO tb_묶음코드 VALUES ('감기1', '0', '감기묶음2')", "Sense"))
+        Try
+            Assert.Equal({"묶음코드변환이 완료되었습니다.!!!"}, Click(screen.cmdConv10))
+            Assert.Equal({"감기1", "감기1-1"}, Rows("SELECT mc_code FROM mc ORDER BY mc_code"))
+        Finally
+            My_EXECUTE(myCon, "DELETE FROM tb_묶음코드 WHERE 명칭 = '감기묶음2'", "Sense")
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Usages_go_into_br()
         Assert.Equal({"용법변환이 완료되었습니다.!!!"}, Click(screen.cmdConv11))
