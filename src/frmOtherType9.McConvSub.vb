@@ -158,6 +158,7 @@ Partial Public Class frmOtherType9
                         mceRec.Chamgo = Trim(rsData("처방명칭") & "")
                     Else
                         mceRec.ysCode = Me.epYscodeSeek(strTemp)
+                        mceRec.Gupyeo = ""
                         Select Case Trim(strBoheom)
                             Case "비급여"
                                 mceRec.Gupyeo = "2"
@@ -196,7 +197,6 @@ Partial Public Class frmOtherType9
                         mceRec.ilto = CStr(dQty * CDbl(mceRec.Haesu))
                         mceRec.Yongbup = Trim(rsData("용법코드") & "")
                         mceRec.Yewe = ""
-                        mceRec.Gupyeo = ""
                         ' Sutakgu is compared as a string, not as a number.
                         If Trim(rsHos.hCode) = "09" And Trim(rsHos.Sutakgu) > "00" Then
                             mceRec.ilto = CStr(1.1)

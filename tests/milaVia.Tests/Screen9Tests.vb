@@ -298,7 +298,7 @@ Public Class Screen9Tests
         Assert.Equal({"9909CT|20|구공CT|G0002|영상", "9909MC|99|구공감기세트|G0001|감기", "공통01|38|구공묶음|G0003|구공그룹"},
                      Rows("SELECT mc_code, mc_hmcode, mc_myung, mc_lgroup, mc_lgroupname FROM mc ORDER BY mc_code"))
         ' A row without a fee code is a note; 보험적용 1 is 3 and 비급여 is 2.
-        Assert.Equal({"9909CT|1|C9909||1|1|1||", "9909MC|1|09909001|3|1|3|3|TID|", "9909MC|2|||||||물 많이 드세요", "공통01|1|09909001|2|2|3|3|TID|식후"},
+        Assert.Equal({"9909CT|1|C9909|2|1|1|1||", "9909MC|1|09909001|3|1|3|3|TID|", "9909MC|2|||||||물 많이 드세요", "공통01|1|09909001|2|2|3|3|TID|식후"},
                      Rows("SELECT mce_code, mce_dup, mce_yscode, mce_gupyeo, mce_ilto, mce_chongto, mce_haesu, mce_yongbup, mce_chamgo FROM mce ORDER BY mce_code, mce_dup"))
         Assert.Equal({"99|G0001|감기", "20|G0002|영상", "38|G0003|구공그룹"}, Rows("SELECT gb_gubun, gb_group, gb_groupname FROM groupbase ORDER BY gb_group"))
         ' Fee codes that were not converted yet are converted from the source on the way.
