@@ -471,7 +471,7 @@ Public Class Screen10Tests
         End Try
     End Sub
 
-    ' Before 201911 the older sheet, mdh_pyung, gives a row without a version.
+    ' Before 201911 the older sheet, mdh_pyung, gives a row without a version; a null score is stored as 0.
     <Fact>
     Public Sub Assessments_before_201911_take_the_older_sheet()
         Stay("1", "20191001", "20191020")
@@ -481,15 +481,15 @@ Public Class Screen10Tests
                     ", g_3a, g_3b, g_4, h_1, h_21a, h_21b1, h_21b2, h_22, h_3a, h_3b, h_4a, h_4b, " & Items("i_1", 4, "1") & ", " & Items("i_1", 4, "2") & ", i_2a, i_2b, i_3, " &
                     Items("i_4", 5) & ", i_4b1, i_4b2, " & Items("i_5", 7) & ", i_5d1, i_5d2, i_5e1, i_5e2, j_1, " & Items("k_1", 12) & ", jk_name"
         Source("mdh_pyung", String.Join(", ", sheet.Split(","c).Select(Function(c) If(c.Trim().Contains(" "), c, c.Trim() & " VARCHAR(8) DEFAULT '0'"))))
-        Exec("INSERT INTO mdh_pyung (chyymm, chartno1, chartno2, insurangb, a_1, a_3, a_4, a_5, a_6, a_9a, d_12a, f_1v1, jk_name) " &
-             "VALUES ('201910', 10, 900001, '0', '일공입원', '20191001', '20191001', '2', '20191002', '125', '4', '1', '박평가')", "kcomdb1")
+        Exec("INSERT INTO mdh_pyung (chyymm, chartno1, chartno2, insurangb, a_1, a_3, a_4, a_5, a_6, a_9a, d_1, d_12a, f_1v1, jk_name) " &
+             "VALUES ('201910', 10, 900001, '0', '일공입원', '20191001', '20191001', '2', '20191002', '125', NULL, '4', '1', '박평가')", "kcomdb1")
         Try
             Doctors()
             Assert.Equal({"입퇴원변환이 완료되었습니다.!!!"}, Click(screen.cmdConv7))
             Period(#10/1/2019#, #10/31/2019#)
             Assert.Equal({"환자평가표 변환 작업이 완료되었습니다.!!"}, Click(screen.cmdLDRG))
-            Assert.Equal({"0||10900001|04|20191001|20191001|일공입원|2|20191002|125|4|1|박평가"},
-                         Rows("SELECT ldl_index, ldl_version, ldl_chart, ldl_yuhyung, ldl_ibymd, ldl_startymd, ldl_suname, ldl_gubun, ldl_ymd, ldl_bphigh, ldl_d12_a, ldl_f1_v, ldl_tester FROM ltcdrglist WHERE ldl_chart LIKE '109%'"))
+            Assert.Equal({"0||10900001|04|20191001|20191001|일공입원|2|20191002|125|0|4|1|박평가"},
+                         Rows("SELECT ldl_index, ldl_version, ldl_chart, ldl_yuhyung, ldl_ibymd, ldl_startymd, ldl_suname, ldl_gubun, ldl_ymd, ldl_bphigh, ldl_d1, ldl_d12_a, ldl_f1_v, ldl_tester FROM ltcdrglist WHERE ldl_chart LIKE '109%'"))
         Finally
             My_EXECUTE(myCon, "DELETE FROM ltcdrglist WHERE ldl_chart LIKE '109%'", "milavia")
             DeleteStay()
