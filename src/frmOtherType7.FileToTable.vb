@@ -26,6 +26,7 @@ Partial Public Class frmOtherType7
         Dim tArr() As String = Nothing
 
         Dim infoBarVal As String = ""
+        Dim bFail As Boolean = False
 
         sPath = txtExcel.Text
 
@@ -104,11 +105,12 @@ Partial Public Class frmOtherType7
                     sqlNewIns = sqlNewIns & " '" & SqlStr(tArr(52), 0) & "', '" & SqlStr(tArr(53), 0) & "', '" & SqlStr(tArr(54), 0) & "', '" & SqlStr(tArr(55), 0) & "', "
                     sqlNewIns = sqlNewIns & " '" & SqlStr(tArr(56), 0) & "', '" & SqlStr(tArr(57), 0) & "', '" & SqlStr(tArr(58), 0) & "', '" & SqlStr(tArr(59), 0) & "') "
 
-                    My_EXECUTE(myCon, sqlNewIns, "test")
+                    If My_EXECUTE(myCon, sqlNewIns, "test") = -1 Then bFail = True
                 Catch ex As Exception
                     ' A failed row is logged with its SQL and skipped. The loop continues, and the
-                    ' function still returns True.
+                    ' function returns False at the end.
                     Call ErrLog2(ex.Message & vbLf & sqlNewIns, True)
+                    bFail = True
                 End Try
 
                 With motherForm.barSub
@@ -123,7 +125,7 @@ Partial Public Class frmOtherType7
         End With
 
         sheetView1.Dispose()
-        FileToTable = True
+        FileToTable = Not bFail
 
     End Function
 

@@ -151,6 +151,24 @@ Public Class Screen7Tests
                      copied.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
     End Sub
 
+    ' A row that cannot be copied (a sheet of 59 columns, or a byungcomInjuk of another layout left
+    ' in test) is not reported as copied.
+    <Fact>
+    Public Sub Patient_copy_with_a_row_left_out_is_not_reported_as_done()
+        screen.txtExcel.Text = Path.Combine(dataDir, "injuk59.xlsx")
+        WriteXlsx(screen.txtExcel.Text, "yyyy-mm-dd", {Enumerable.Range(1, 59).Select(Function(i) CObj("필드" & i)).ToArray(),
+                                                       Enumerable.Range(1, 59).Select(Function(i) CObj("790001")).ToArray()})
+        Assert.Empty(Click(screen.cmdConv4))
+        Excel({"790001", "칠하나", "800512-1234567"})
+        Try
+            My_EXECUTE(myCon, "DROP TABLE IF EXISTS byungcomInjuk", "test")
+            My_EXECUTE(myCon, "CREATE TABLE byungcomInjuk ( 필드1 VARCHAR(20) NOT NULL, 필드3 VARCHAR(100) NOT NULL )", "test")
+            Assert.Empty(Click(screen.cmdConv4))
+        Finally
+            My_EXECUTE(myCon, "DROP TABLE IF EXISTS byungcomInjuk", "test")
+        End Try
+    End Sub
+
     ' 환자정보 and 보험정보 share their insurance columns, as the join reads them (b.조합구분, ...).
     Private Sub Patients(ParamArray statements As String())
         Mdb("진료자료\환자정보.mdb",
