@@ -8,7 +8,7 @@ Partial Public Class frmOtherConversion
     ''' Shows the selection dialog, then opens the dialog chosen by TYPE1NO. Each dialog is modal,
     ''' so each one finishes before the next opens.
     ''' </summary>
-    Sub loadotherType20()
+    Sub loadotherType20(Optional ByVal bReopened As Boolean = False)
         Dim otherType1 As New frmOtherType1
         otherType1.ShowDialog()
         ' TYPE1NO is read only after the selection dialog closes, so its value at that moment
@@ -75,9 +75,9 @@ Partial Public Class frmOtherConversion
                 otherType.Dispose()
 
             ' Any unmatched value, including "1" and "2", reopens the selection dialog once and
-            ' then returns without opening a type dialog.
+            ' then opens the dialog of the new choice; an unmatched value again returns without one.
             Case Else
-                otherType1.ShowDialog()
+                If Not bReopened Then Call loadotherType20(True)
 
         End Select
         otherType1.Dispose()
