@@ -123,7 +123,7 @@ Partial Public Class frmOtherType7
             Else
                 jyR.Yakgu = Trim(jyRow1("코드구분") & "")
             End If
-            jyR.Chongto = Val(jyRow1("일수"))
+            jyR.Chongto = Val(jyRow1("일수") & "")
             jyR.Ilto = Trim(jyRow1("일투") & "")
             jyR.Haesu = Val(Trim(jyRow1("횟수") & ""))
             jyR.Yongbup = Trim(jyRow1("용법") & "")
@@ -203,7 +203,7 @@ Partial Public Class frmOtherType7
                 ' 0.
                 If Trim(jyRow1("순번") & "") = "1" Then
                     ItoChongto = Trim(jyRow1("연번호") & "")
-                    ChongChongto = Trim(jyRow1("일수") & "")
+                    ChongChongto = Val(Trim(jyRow1("일수") & ""))
                 End If
             End If
 

@@ -335,6 +335,21 @@ Public Class Screen7Tests
         Assert.Equal(100, main.barMain.Value)
     End Sub
 
+    ' An order and a prescription with no 일수 (Null) give 0 days; the visit is still converted.
+    <Fact>
+    Public Sub Orders_with_no_일수_take_0_days()
+        Patient("790001", "79000001", "칠하나")
+        FeeCode()
+        Visits("('790001', '칠하나', '1997-07-20', '09:30:00', 0, '1', '', '79100001', '12345678901', '칠하나', '남', '1', '2', '0', '1')")
+        Charts("9707", "('790001', '1997-07-20', 1, 'J06.9', '1', '', '1')",
+               "('1997-07-20', '790001', 0, '0', 1, '79001', '칠구정', '1', '04', 'A79001', '', '1', NULL, '2', '3', '', '1')",
+               "('1997-07-20', '2', '790001', 0, '0', 1, '79001', '칠구정', '1', '', 'A79001', '', '3', NULL, '1', '3', '', '1')")
+        Range("1997-07-01", "1997-07-31")
+        Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(screen.cmdJinryoConv))
+        Dim jy = Rows("SELECT jy_dup, jy_chongto, jy_kumak FROM jy199707 WHERE jy_chart = '79000001' ORDER BY jy_dup", "jinryo01")
+        Assert.Equal({"1|0|0", "2|0|0"}, jy.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
+    End Sub
+
     ' An order of a usage group not listed (30) with a blank 행위가산 is left out; the visit's other
     ' lines are still converted.
     <Fact>
