@@ -78,10 +78,18 @@ Namespace pelnodexModCommon
 
         ''' <summary>Runs a statement on database dbName (blank: WSREC.DBDir); returns the rows affected, -1 on error.</summary>
         Public Function My_EXECUTE(ByVal con As MySqlConnection, ByVal sql As String, Optional ByVal dbName As String = "") As Integer
+            Return My_EXECUTE(con, sql, dbName, New Object() {})
+        End Function
+
+        ''' <summary>My_EXECUTE with the values as parameters @p0, @p1, ...</summary>
+        Public Function My_EXECUTE(ByVal con As MySqlConnection, ByVal sql As String, ByVal dbName As String, ByVal ParamArray values() As Object) As Integer
             If Trim(dbName) = "" Then dbName = WSREC.DBDir
             If UCase(con.Database) <> UCase(dbName) Then con.ChangeDatabase(dbName)
             Try
                 Using cmd As New MySqlCommand(sql, con) With {.CommandTimeout = 600}
+                    For i As Integer = 0 To values.Length - 1
+                        cmd.Parameters.AddWithValue("@p" & i, values(i))
+                    Next
                     Return cmd.ExecuteNonQuery()
                 End Using
             Catch ex As Exception

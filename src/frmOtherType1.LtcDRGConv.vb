@@ -416,12 +416,11 @@ Partial Public Class frmOtherType1
         strTmp = strTmp & " ldl_etc6, ldl_etc7, ldl_etc8, ldl_etc9, ldl_etc10, ldl_dc, ldl_dcdate, ldl_dcuser, ldl_insign, ldl_upsign, ldl_dcsign, ldl_incert, ldl_upcert, ldl_dccert, ldl_etc11, "
         strTmp = strTmp & " ldl_etc12, ldl_etc13, ldl_etc14, ldl_etc15, ldl_enctype )"
 
-        ' The text values go in as parameters: Param adds one to the command and returns its name.
-        Dim cmd As New MySqlCommand("", myCon) With {.CommandTimeout = 600}
+        ' The text values go in as parameters: Param adds one to the list and returns its name.
+        Dim values As New List(Of Object)
         Dim Param = Function(value As Object) As String
-                        Dim name As String = "@p" & cmd.Parameters.Count
-                        cmd.Parameters.AddWithValue(name, value & "")
-                        Return name
+                        values.Add(value & "")
+                        Return "@p" & (values.Count - 1)
                     End Function
 
         strTmp = strTmp & " VALUES ( "
@@ -447,15 +446,7 @@ Partial Public Class frmOtherType1
         strTmp = strTmp & " " & Param(uLDLRec.Etc4) & ", " & Param(uLDLRec.Etc5) & ", " & Param(uLDLRec.Etc6) & ", " & Param(uLDLRec.Etc7) & ", " & Param(uLDLRec.Etc8) & ", " & Param(uLDLRec.Etc9) & ", " & Param(uLDLRec.Etc10) & ", '0', '', '', NULL, NULL, NULL, "
         strTmp = strTmp & " " & Param(uLDLRec.inCert) & ", '', '', " & Param(uLDLRec.Etc11) & ", " & Param(uLDLRec.Etc12) & ", " & Param(uLDLRec.Etc13) & ", " & Param(uLDLRec.Etc14) & ", " & Param(uLDLRec.Etc15) & ", " & Param(WSREC.Setup237) & " ) "
 
-        ' As My_EXECUTE: in the main database, a failure written to the error log.
-        If UCase(myCon.Database) <> UCase(WSREC.DBDir) Then myCon.ChangeDatabase(WSREC.DBDir)
-        cmd.CommandText = strTmp
-        Try
-            cmd.ExecuteNonQuery()
-        Catch ex As Exception
-            ErrLog2(ex.Message & "/ Query => " & strTmp)
-        End Try
-        cmd.Dispose()
+        My_EXECUTE(myCon, strTmp, WSREC.DBDir, values.ToArray())
         dt = Nothing
     End Sub
 End Class
