@@ -142,15 +142,15 @@ Partial Public Class clsConnection
         Exit Function
 
 ErrTrap:
-        ' Any error returns False instead of raising. Only connector 3 drops Con; for connector 4
-        ' the failed Con object is kept.
+        ' Any error returns False instead of raising. Only connector 3 replaces Con with a new,
+        ' closed connection, so a later call can open it; for connector 4 the failed Con object is kept.
         tResult = False
 
         Select Case Connector
             Case "1"
             Case "2"
             Case "3"
-                Con = Nothing
+                Con = New MySqlConnection
             Case Else
 
         End Select

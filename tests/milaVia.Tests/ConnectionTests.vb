@@ -208,11 +208,13 @@ Public Class ConnectionTests
         Assert.True(db.Columns("civilasslist").ContainsKey("cal_form"))
     End Sub
 
-    ' Connection with connector 3 opens the class's own connection on the given database.
+    ' Connection with connector 3 opens the class's own connection on the given database,
+    ' also after a failed call on the same instance.
     <Fact>
     Public Sub Connection_with_connector_3_opens_the_database()
         Dim cls As Object = CreateObject("clsConnection_NET.clsConnection")
         Try
+            Assert.False(cls.Connection("3", "127.0.0.1", "no_such_database", tappPath:=AppDir))
             Assert.True(cls.Connection("3", "127.0.0.1", ConnectionDb.Db, tappPath:=AppDir))
             Assert.Equal(ConnectionDb.Db, CStr(cls.Con.Database))
         Finally
