@@ -309,7 +309,7 @@ Partial Public Class frmOtherType14
             bshR.Chart = itR.Chart
             bshR.Ibymd = itR.Ibymd
             bshR.Ymd = Replace(Trim(row("변경일자") & ""), "-", "")
-            bshR.Time = Replace(Trim(row("변경시간") & ""), ":", "")
+            bshR.Time = Microsoft.VisualBasic.Left(Replace(Trim(row("변경시간") & ""), ":", ""), 4)
             bshR.bsCode = otherBsCodeSeek(Trim(row("병실명") & ""), Trim(row("침대명") & ""))
             bshR.Jinchal = itR.Jinchal
             bshR.Sayu = ""
