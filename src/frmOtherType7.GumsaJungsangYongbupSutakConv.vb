@@ -224,7 +224,7 @@ Partial Public Class frmOtherType7
             End If
 
             ' 2005.08.23
-            motherForm.lblInfor.Caption = ConvChart & "-" & NewJuyoJungsang
+            motherForm.lblInfoSub.Text = ConvChart & "-" & NewJuyoJungsang
 
             '바 증가
             motherForm.Barsub.Value = CLng((RowCount / AllCount) * 100)
