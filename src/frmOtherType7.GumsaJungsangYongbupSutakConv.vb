@@ -83,6 +83,8 @@ Partial Public Class frmOtherType7
             ConvJumin = Trim(row.Item("수진자명") & "")
 
             ConvChart = ByungComChartSeek(ConvChartOld, "") '환자 고유번호 설정
+            ' A chart not yet in wj is skipped, so patients missing there do not share one new chart.
+            If wjAutoSeek(ConvChart) = 0 Then Continue For
 
             ConvUpsoOld = Trim(row.Item("조합구분") & "")
             ConvUpso = byungcomYuhyungSeek(ConvUpsoOld, "", "", "", "", "", "", "")
@@ -195,6 +197,8 @@ Partial Public Class frmOtherType7
             '환자 고유번호 찾아서 설정
             ConvChartOld = Trim(row.Item("챠트번호") & "")
             ConvChart = ByungComChartSeek(ConvChartOld, "")
+            ' A chart not yet in wj is skipped, so patients missing there do not share one new chart.
+            If wjAutoSeek(ConvChart) = 0 Then Continue For
 
             ' Grouping uses the converted chart number, not the old one, so each write holds all
             ' consecutive rows that map to the same new chart.

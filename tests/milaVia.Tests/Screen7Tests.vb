@@ -37,6 +37,7 @@ Public Class Screen7Tests
         Next
         For Each sql As String In {
             "DELETE FROM dd WHERE dd_chart LIKE '79%'",
+            "DELETE FROM sjc WHERE sjc_jc LIKE '79%'",
             "DELETE kc FROM kc JOIN wj ON kc_chart = wj_chart WHERE wj_xray LIKE '79%'",
             "DELETE bh FROM bh JOIN wj ON bh_chart = wj_chart WHERE wj_xray LIKE '79%'",
             "DELETE FROM bh WHERE bh_chart LIKE '79%'",
@@ -266,6 +267,18 @@ Public Class Screen7Tests
         Assert.Equal({"기초검사 변환이 완료되었습니다.!!"}, Click(screen.cmdConv10))
         Dim kc = Rows("SELECT kc_chart, kc_yuhyung, kc_ymd, kc_kctime, kc_1, kc_2, kc_3 FROM kc JOIN wj ON kc_chart = wj_chart WHERE wj_xray LIKE '79%'")
         Assert.Equal({"79000001|04|20030506|0930|70|36.5|120/80"}, kc.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
+    End Sub
+
+    ' The history of patients not in wj is left out, not joined under one new chart.
+    <Fact>
+    Public Sub Histories_go_into_sjc_only_for_patients_in_wj()
+        Patient("790001", "79000001", "칠하나")
+        Mdb("진료자료\과거력.mdb", "CREATE TABLE 과거력 ( 챠트번호 TEXT, 순번 INTEGER, 내용 TEXT )",
+            "INSERT INTO 과거력 VALUES ('790001', 1, '79 기침'), ('790002', 1, '79 두통'), ('790003', 1, '79 복통')")
+        screen.cmdConv11.Enabled = True ' the button is made disabled; its handler still runs the job
+        Assert.Equal({"주요증상 변환이 완료되었습니다.!!"}, Click(screen.cmdConv11))
+        Dim sjc = Rows("SELECT sjc_chart, sjc_jc FROM sjc WHERE sjc_jc LIKE '79%'")
+        Assert.Equal({"79000001|79 기침"}, sjc.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
     End Sub
 
     ' The visits of 진료색인.mdb (and the 병리검사.mdb that the job opens).
