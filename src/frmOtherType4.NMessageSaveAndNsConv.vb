@@ -311,7 +311,7 @@ Partial Public Class frmOtherType4
                     cR.admdisNumber = cR.disNumber
                     cR.admSpecialcode = cR.Specialcode
                     cR.admrequestYn = cR.requestYn
-                    cR.admDate = Trim(uRow("ojsu_cfno") & "")
+                    cR.admDate = Trim(uRow("ojsu_send_date") & "")
                     cR.admProgram = "24028145901"
                     cR.canType = ""
                     cR.candmdRest = 0

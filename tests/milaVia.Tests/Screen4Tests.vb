@@ -457,6 +457,31 @@ Public Class Screen4Tests
     End Sub
 
     <Fact>
+    Public Sub Medical_aid_outpatient_day_saves_its_card_approval_with_the_approval_date()
+        EmptyJinryo()
+        ' Organisation part 5 makes the 20240305 visit 의료급여 (05); its M3 row approves at 10:15.
+        Screen4Source.Table("brwonmu", "wojsu", "ojsu_cham ojsu_date ojsu_tprt ojsu_dctr ojsu_mtype ojsu_mcode ojsu_cframt:0 ojsu_client_info ojsu_user_jumin " &
+                            "ojsu_send_date ojsu_nae_days:0 ojsu_tuyak_days:0 ojsu_iramt:0 ojsu_cfdamt:0 ojsu_mramt:0 ojsu_dism ojsu_cfno",
+                            {"4902", "20240305", "0", "1", "M1", "", "0", "", "", "20240305100000"},
+                            {"4902", "20240305", "0", "1", "M3", "", "0", "", "", "20240305101500", "3", "3", "0", "0", "0", "J00", "A123456789"})
+        Screen4Source.Exec("INSERT INTO brwonmu.worgm (orgm_key, orgm_name, orgm_part) VALUES ('55', '의료급여', '5')")
+        Screen4Source.Exec("UPDATE brwonmu.wojub SET ojub_orgm = '55'")
+        Try
+            TableExist(myCon, "", Screen4Source.Target, "nmessage2", True)
+            TableExist(myCon, "", Screen4Source.Target, "nmessage4", True)
+            Screen4Source.Exec("DELETE FROM nmessage4")
+            Dim screen = OpenJinryo()
+            ConvertMasters(screen)
+            Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(screen.cmdJinryoConv))
+            Assert.Equal({"00004902|A123456789|20240305101500"}, Values(Rows("SELECT msg4_chart, msg4_admnumber, msg4_admdate FROM nmessage4")))
+        Finally
+            Screen4Source.Exec("UPDATE brwonmu.wojub SET ojub_orgm = '1234567'")
+            Screen4Source.Exec("DELETE FROM brwonmu.worgm WHERE orgm_key = '55'")
+            Screen4Source.Exec("DROP TABLE brwonmu.wojsu")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Treatment_checks_the_dates_and_the_site()
         Dim screen = OpenJinryo()
         screen.dtpSymd.Value = New Date(2024, 4, 1)
