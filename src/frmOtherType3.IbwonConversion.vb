@@ -65,7 +65,7 @@ Partial Public Class frmOtherType3
                 strSql +=
                     vbLf & " VALUES ("
                 strSql = strSql &
-                         vbLf & " " & jrR.Auto & ", '" & jrR.Saup & "', '" & jrR.Weibgu & "', '" & jrR.Chart & "', '" & jrR.Yuhyung & "', '" & Trim(dr.Item("tjs_dctr") & "") & "', '" & Mid(dr.Item("tjs_Ymd"), 7, 2) & "', '" & dr.Item("tjs_Ymd") & "', "
+                         vbLf & " " & jrR.Auto & ", '" & jrR.Saup & "', '" & jrR.Weibgu & "', '" & jrR.Chart & "', '" & jrR.Yuhyung & "', '" & Trim(dr.Item("tjs_jinchal") & "") & "', '" & Mid(dr.Item("tjs_Ymd"), 7, 2) & "', '" & dr.Item("tjs_Ymd") & "', "
                 strSql = strSql &
                          vbLf & " " & maxCnt & ", '" & jsR.skCode & "', '" & jsR.Kwamok & "', '" & dr.Item("tjs_Ymd") & "', '" & jsR.Sanghae & "', '" & jsR.SpecialCode & "', '" & jsR.Result & "', "
                 strSql +=
