@@ -70,7 +70,7 @@ Partial Public Class frmOtherType3
                          vbLf & " " & maxCnt & ", '" & jsR.skCode & "', '" & jsR.Kwamok & "', '" & dr.Item("tjs_Ymd") & "', '" & jsR.Sanghae & "', '" & jsR.SpecialCode & "', '" & jsR.Result & "', "
                 strSql +=
                     vbLf & " '" & jsR.Username & "', '" & jsR.Part & "', ' ', ' ', ' ', '" & jrR.Etc10 & "', '" & jrR.Etc11 & "', ' ', ' ' ) "
-                Call My_EXECUTE(myCon, strSql, "")
+                Call My_EXECUTE(myCon, strSql, msR.jinryoDbName)
             Next
 
             maxRsDt = Nothing
