@@ -38,21 +38,21 @@ Partial Public Class frmOtherType3
             vbLf & " ORDER BY tjs_cnt ASC "
         maxRsDt = My_SELECT(myCon, strSql, "test")
 
-        If maxRsDt.Rows.Count > 1 Then
+        If maxRsDt.Rows.Count > 0 Then
             For Each dr As DataRow In maxRsDt.Rows
-                maxCnt = Trim(maxRsDt.Rows(0).Item("tjs_cnt") & "")
-                jsR.skCode = Trim(maxRsDt.Rows(0).Item("tjs_sk") & "")
+                maxCnt = Trim(dr.Item("tjs_cnt") & "")
+                jsR.skCode = Trim(dr.Item("tjs_sk") & "")
                 If Len(jsR.skCode) > 3 Then jsR.skCode = Microsoft.VisualBasic.Left(jsR.skCode, 3) & "." & Mid(jsR.skCode, 4)
-                jsR.Kwamok = Format(Val(Trim(maxRsDt.Rows(0).Item("tjs_kwamok") & "")), "00")
+                jsR.Kwamok = Format(Val(Trim(dr.Item("tjs_kwamok") & "")), "00")
                 jsR.Sanghae = ""
-                jsR.SpecialCode = Trim(maxRsDt.Rows(0).Item("tjs_specialCode") & "")
+                jsR.SpecialCode = Trim(dr.Item("tjs_specialCode") & "")
                 jsR.Result = "1"
                 If Trim(jsR.skCode) = "" Then Continue For
                 strSql = " SELECT * FROM " & msR.jsTable & " "
                 strSql +=
                     vbLf & " WHERE js_chart = '" & jrR.Chart & "' "
                 strSql = strSql &
-                         vbLf & " AND js_symd = '" & maxRsDt.Rows(0).Item("tjs_Ymd") & "' "
+                         vbLf & " AND js_symd = '" & dr.Item("tjs_Ymd") & "' "
                 strSql +=
                     vbLf & " AND js_skcode = '" & jsR.skCode & "' "
                 If My_SELECT(myCon, strSql, msR.jinryoDbName).Rows.Count > 0 Then Continue For

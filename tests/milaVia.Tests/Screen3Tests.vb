@@ -351,6 +351,32 @@ Public Class Screen3Tests
         End Try
     End Sub
 
+    ' Diagnoses prepared for a stay in tempjs (database test) go to js in place of the source's: a lone row, then each row of several.
+    <Fact>
+    Public Sub Prepared_diagnoses_of_a_stay_go_to_js()
+        Dim t = GetType(frmOtherType3), nonPublic = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim msR As ValueType = Activator.CreateInstance(t.GetNestedType("monthSelectRecord", nonPublic)), bjR As ValueType = Activator.CreateInstance(t.GetNestedType("brainJinryoRecord", nonPublic))
+        msR.GetType().GetField("jsTable").SetValue(msR, "js203903")
+        msR.GetType().GetField("jinryoDbName").SetValue(msR, "jinryo01")
+        bjR.GetType().GetField("Ibymd").SetValue(bjR, "20390305")
+        Dim jrR As New pelnodexCalculateStructure.clsCalculateStructure.jrRecord With {.Chart = "39000004", .Weibgu = "1"}
+        Dim conv = Sub() t.GetMethod("ibwonJsConv", nonPublic).Invoke(screen, {Nothing, msR, bjR, jrR})
+        TableExist(myCon, "jinryo", "jinryo01", "js203903", True)
+        If Not TableExist(myCon, "", "test", "tempjs") Then t.GetMethod("TempJsCreate", nonPublic).Invoke(screen, Nothing)
+        Try
+            Exec("INSERT INTO tempjs VALUES ('39000004', '20390305', '39', '1', '20390305', '1', 'J39', '', '', '')", "test")
+            conv()
+            Assert.Equal({"J39"}, Rows("SELECT js_skcode FROM js203903 WHERE js_chart LIKE '39%'", "jinryo01"))
+            Exec("INSERT INTO tempjs VALUES ('39000004', '20390305', '39', '1', '20390305', '2', 'K39', '', '', '')", "test")
+            conv()
+            Assert.Equal({"39000004|20390305|1|J39|39|01", "39000004|20390305|2|K39|39|01"},
+                         Rows("SELECT js_chart, js_ymd, js_dup, js_skcode, js_jinchal, js_kwamok FROM js203903 WHERE js_chart LIKE '39%' ORDER BY js_dup", "jinryo01"))
+        Finally
+            Exec("DELETE FROM tempjs WHERE tjs_chart LIKE '39%'", "test")
+            DeleteTreatments("jinryo01", "203903")
+        End Try
+    End Sub
+
     ' 한방 (doctor 38): an inpatient day whose order lines stand in the ijub row, and an outpatient visit.
     <Fact>
     Public Sub Hanbang_treatments_go_to_the_hanbang_database()
