@@ -99,6 +99,8 @@ Partial Public Class frmOtherType4
         TableExist(myCon, "", WSREC.DBDir, "ichlog", True)
         TableExist(myCon, "", WSREC.DBDir, "bsh", True)
         TableExist(myCon, "", WSREC.DBDir, "bshlog", True)
+        TableExist(myCon, "", WSREC.DBDir, "nmessage2", True)
+        TableExist(myCon, "", WSREC.DBDir, "nmessage4", True)
         TableExist(myCon, "", WSREC.DBDir, "ltcdrglist", True)
         TableExist(myCon, "", WSREC.DBDir, "pnelist", True)
         TableExist(myCon, "", WSREC.DBDir, "seplist", True)

@@ -467,9 +467,7 @@ Public Class Screen4Tests
         Screen4Source.Exec("INSERT INTO brwonmu.worgm (orgm_key, orgm_name, orgm_part) VALUES ('55', '의료급여', '5')")
         Screen4Source.Exec("UPDATE brwonmu.wojub SET ojub_orgm = '55'")
         Try
-            TableExist(myCon, "", Screen4Source.Target, "nmessage2", True)
-            TableExist(myCon, "", Screen4Source.Target, "nmessage4", True)
-            Screen4Source.Exec("DELETE FROM nmessage4")
+            Screen4Source.Exec("DROP TABLE IF EXISTS nmessage4") ' the conversion makes it
             Dim screen = OpenJinryo()
             ConvertMasters(screen)
             Assert.Equal({"진료자료변환 작업이 완료되었습니다.!!"}, Click(screen.cmdJinryoConv))
